@@ -1,0 +1,150 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Security;
+
+namespace ObmeRel
+{
+    public partial class ArcFitter : IDisposable
+    {
+
+        unsafe VsStArcFitter* ptFitArc;
+
+        public double[] dNominalCenter;
+        public double dNominalRadius;
+        public double dSearchRadiusRange;
+        public double dSearchMinAngle;
+        public double dSearchMaxAngle;
+        public enum FindWhat
+        {
+            FITARC_FIND_BOTH = 0x02,
+            FITARC_FIND_RADIUS = 0x01,
+            FITARC_FIND_CENTER = 0
+        }
+        public FindWhat sFindWhat;
+        public enum UseWhichEdges
+        {
+            FITARC_MAX_GRADIENTS = 0x03,
+            FITARC_OUTER_EDGES = 0x02,
+            FITARC_INNER_EDGES = 0x01,
+            FITARC_MIDDLE_EDGES = 0
+        }
+        public UseWhichEdges sUseWhichEdges;
+        public enum DesiredAlg
+        {
+            EDGE_HIGH_PRECISION_SUBPIX = 0x04,
+            EDGE_SUBPIX = 0x03,
+            EDGE_GRAYTHRESH = 0x02,
+            EDGE_BINARY = 0x01
+        }
+        public DesiredAlg lDesiredAlg;
+        public enum DrawEdgePoints
+        {
+            DRAW_ALL_EDGE_POINTS = 0x02,
+            DRAW_USED_EDGE_POINTS = 0x01,
+            DRAW_NO_EDGE_POINTS = 0
+        }
+        public DrawEdgePoints eDrawEdgePoints;
+        public short sGradDiffWidth;
+        public short sBitPlane;
+        public short sThresh;
+        public short yBrightCircle;
+        public short sMaxEdgePoints;
+        public DisplayMode eDisplayMode;
+        public short yDrawOnly;
+        public int yDrawFittedArc;
+        public short sMaxIterations;
+        public double dSigmaFilter;
+        public double dMinFilterDist;
+        /// <summary>
+        /// Unsigned so the full 32-bit masks and the all-bits failure marker fit without overflow.
+        /// </summary>
+        public enum ResultFlags : uint
+        {
+            OK = 0x00,
+            FITARC_OVERFLOW = 0x20000,
+            FITARC_CLIPPED = 0x10000,
+            FITARC_NO_LICENSE = 0x0100,
+            FITARC_INCONSISTANT_ARGS = 0x80,
+            FITARC_ALLOC_FAILED = 0x40,
+            FITARC_MAP_IMAGE_FAILED = 0x20,
+            FITARC_INVALID_CAM_IMAGE = 0x10,
+            FITARC_INVALID_ACQUISITION = 0x08,
+            FITARC_GRAPHICS_ALLOC_FAILED = 0x04,
+            FITARC_TOO_FEW_POINTS_FOR_FIT = 0x02,
+            FITARC_UNREASONABLE_COORD = 0x01,
+            /// <summary>
+            /// Bits 16 to 31 are warnings and bits 0 to 15 errors; the two masks split every value.
+            /// Example: 0x10002 masked with FITARC_ERROR_MASK gives 0x02 (too few points), and with
+            /// FITARC_WARNING_MASK gives 0x10000 (clipped).
+            /// </summary>
+            FITARC_WARNING_MASK = 0xffff0000,
+            FITARC_ERROR_MASK = 0x0ffff
+        }
+        public ResultFlags iResultFlags;
+        public double dFoundRadius;
+        public double[] dFoundCenter;
+        public short sNumEdgesFound;
+        public short sNumEdgesUsed;
+        public double dRMS;
+        public unsafe ArcFitter(long oCamImage)
+        {
+            // Fixed byte count for the native struct that vsCreateArcFitter fills.
+            void* pMemory = Module1.malloc(736ul);
+            ptFitArc = (VsStArcFitter*)pMemory;
+            dNominalCenter = new double[2];
+            dFoundCenter = new double[2];
+
+            var iRetVal = Module1.vsCreateArcFitter((void*)oCamImage, ptFitArc);
+            // Runs whether or not creation succeeded.
+            InitInputs();
+            if (iRetVal != 0)
+            {
+                // All 32 bits set, so both masked parts are nonzero and every flag reads as set.
+                iResultFlags = (ResultFlags)0xffffffff;
+            }
+        }
+
+        public unsafe int FitArc()
+        {
+            CopyInputs();
+            var iRetVal = Module1.vsFitArc(ptFitArc);
+            // CopyOutputs receives 1 only when vsFitArc returned zero, otherwise 0.
+            int no = ((iRetVal == 0) ? 1 : 0);
+
+            CopyOutputs(no);
+            return iRetVal;
+        }
+
+        public unsafe string ErrorString()
+        {
+            return Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptFitArc)));
+        }
+
+
+        unsafe void FreeNative()
+        {
+            Module1.free(ptFitArc);
+        }
+
+        [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
+        protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
+        {
+            if (disposing)
+            {
+                // vsDispose must run while the block is still allocated, so it comes before free.
+                Module1.vsDispose(ptFitArc);
+                Module1.free(ptFitArc);
+            }
+            else
+            {
+                FreeNative();
+            }
+        }
+
+        public void Dispose()
+        {
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+    }
+}

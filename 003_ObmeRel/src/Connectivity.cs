@@ -1,0 +1,226 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Runtime.ExceptionServices;
+using System.Security.Permissions;
+using Microsoft.Win32.SafeHandles;
+
+namespace ObmeRel
+{
+    /// <summary>
+    /// Blob analysis over one native connectivity environment held in ptConnEnv. The query methods
+    /// read from that environment, so call them only after a run and before Dispose.
+    /// </summary>
+    public class Connectivity : IDisposable
+    {
+        // feature selectors
+        public enum Feature : int
+        {
+            /// <summary>
+            /// Each code is passed to the native library unchanged as an int, so the values must
+            /// not be renumbered. They fall into a 351xxx group and a 352xxx group, and the last
+            /// three digits run from 000 to 036.
+            /// </summary>
+            CONN_SUM_XY = 352036,
+            CONN_SUM_YY = 352035,
+            CONN_SUM_XX = 352034,
+            CONN_SUM_Y = 352033,
+            CONN_SUM_X = 352032,
+            CONN_RMS_RADIUS = 352031,
+            CONN_MAX_RADIUS_ANG = 352030,
+            CONN_MIN_RADIUS_ANG = 352029,
+            CONN_MAX_RADIUS = 352028,
+            CONN_MIN_RADIUS = 352027,
+            CONN_ECCENTRICITY = 352026,
+            CONN_MIN_AXIS_ANG = 352025,
+            CONN_MAJ_AXIS_ANG = 352024,
+            CONN_MIN_AXIS_LEN = 352023,
+            CONN_MAJ_AXIS_LEN = 352022,
+            CONN_Y_CENTROID = 352021,
+            CONN_X_CENTROID = 352020,
+            CONN_HAS_SIBLING = 351019,
+            CONN_HAS_PARENT = 351018,
+            CONN_BOX_AREA = 352017,
+            CONN_Y_MAX = 352016,
+            CONN_X_MAX = 352015,
+            CONN_Y_MIN = 352014,
+            CONN_X_MIN = 352013,
+            CONN_HOLE_AREA = 352012,
+            CONN_HOLE_COUNT = 351011,
+            CONN_BLOB_AREA = 352010,
+            CONN_ROUNDNESS = 352009,
+            CONN_PERIM = 352008,
+            CONN_NUM_BND_SEGS = 351007,
+            CONN_Y_PERIM = 352006,
+            CONN_X_PERIM = 352005,
+            CONN_LENGTH = 352004,
+            CONN_WIDTH = 352003,
+            CONN_COLOR = 351002,
+            CONN_CLIPPED_BY_BORDER = 351001,
+            CONN_BLOB_INDEX = 351000,
+        }
+
+        /// <summary>
+        /// These negative values are passed unchanged as the relation argument of
+        /// FindConnectivityBlob.
+        /// </summary>
+        public enum Relation : int
+        {
+            CONN_PARENT_BLOB = -4,
+            CONN_CHILD_BLOB = -3,
+            CONN_NEXT_BLOB = -2,
+            CONN_FIRST_BLOB = -1,
+        }
+
+        /// <summary>
+        /// Sides are numbered clockwise from the top: top 0, right 1, bottom 2, left 3.
+        /// </summary>
+        public enum WhichSide : int
+        {
+            CONN_IMAGE_LEFT = 3,
+            CONN_IMAGE_BOTTOM = 2,
+            CONN_IMAGE_RIGHT = 1,
+            CONN_IMAGE_TOP = 0,
+        }
+
+        /// <summary>
+        /// A zero marks the end of a chain. The moves 1 to 4 go clockwise: right, down, left, up.
+        /// </summary>
+        public enum ChainDirections : int
+        {
+            CHAIN_END = 0,
+            CHAIN_MOVE_U = 4,
+            CHAIN_MOVE_L = 3,
+            CHAIN_MOVE_D = 2,
+            CHAIN_MOVE_R = 1,
+        }
+
+        // result flags
+        public enum ResultFlags : int
+        {
+            OK = 0,
+            CONN_INVALID_WHITE_TO_BLACK = 0x00080000,
+            CONN_INVALID_BLACK_TO_WHITE = 0x00040000,
+            CONN_INVALID_BITPLANE = 0x00020000,
+            CONN_TOOL_RECT_CLIPPED = 0x00010000,
+            CONN_16BIT_MULTILEVEL = 0x00002000,
+            CONN_TMP_SURF_CREATE_FAILED =0x00001000,
+            CONN_NO_LICENSE = 0x00000800,
+            CONN_INVALID_ACQUISITION = 0x00000400,
+            CONN_RUN_LENGTHS_EXHAUSTED = 0x00000200,
+            CONN_BLOB_TABLE_EXHAUSTED = 0x00000100,
+            CONN_BLOB_SUPPLY_EXHAUSTED = 0x00000080,
+            CONN_NO_CURRENT_BLOB = 0x00000040,
+            CONN_RECYCLE_FAILED = 0x00000020,
+            CONN_INVALID_ENV_TO_RECYCLE = 0x00000010,
+            CONN_INVALID_ENV = 0x00000008,
+            CONN_ALLOC_ENV_FAILED = 0x00000004,
+            CONN_INIT_ENV_FAILED = 0x00000002,
+            CONN_INVALID_PARAMETER = 0x00000001,
+        }
+
+        unsafe private VsStConnectivityEnviron* ptConnEnv; // Tool Structure Pointer
+
+        // data structure for the object
+        unsafe private void* _oCamImage = null;
+
+        // the inputs
+        public int yFirstMoments;
+        public int ySecondMoments;
+        public int ySenseLineCount;
+        public int yGrayscaleInput;
+        public int yThreshold;
+        public int yGPRLInput;
+        public short sBackground;
+        public short sBitPlane;
+        public short sEncoderPerLine;
+        public int lWhiteToBlack;
+        public int lBlackToWhite;
+        public vbVsToolRect tToolRect;
+        public int lMinArea;
+        public int lMaxArea;
+        public int lMinHoleArea;
+
+        // display options
+        public DisplayMode eDisplayMode;
+
+        public int yDrawBoundingBox;
+        public int yDrawCentroid;
+        public int yDrawBestEllipse;
+        public int yDrawBoundary;
+        public int yDrawRadii;
+
+        // the outputs
+        public ResultFlags iResultFlags;
+        public int yBlobDiscarded;
+        public int iNumTopLevelBlobs;
+        public int iNumTotalBlobs;
+
+        // the methods
+
+        unsafe public int FindConnectivityBlob(Relation eRelation)
+        {
+            // Returns the native result as is, with no check or mapping of any kind.
+            return Module1.vsFindConnectivityBlob(ptConnEnv, (int)eRelation);
+        }
+
+        /// <summary>
+        /// The coordinates pass through unchanged as doubles, with no rounding to whole pixels.
+        /// </summary>
+        unsafe public int FindConnectivityBlobAtLoc(double dXLoc, double dYLoc)
+        {
+            return Module1.vsFindConnectivityBlobAtLoc(ptConnEnv, dXLoc, dYLoc);
+        }
+
+        /// <summary>
+        /// Neither getter checks which getter a feature belongs to. The caller must pick
+        /// GetConnectivityDoubleFeature or GetConnectivityLongFeature for the feature it asks for.
+        /// </summary>
+        unsafe public double GetConnectivityDoubleFeature(Feature eFeature)
+        {
+            return Module1.vsGetConnectivityDoubleFeature(ptConnEnv, (int)eFeature);
+        }
+
+        unsafe public int GetConnectivityLongFeature(Feature eFeature)
+        {
+            return Module1.vsGetConnectivityLongFeature(ptConnEnv, (int)eFeature);
+        }
+
+        unsafe public String ErrorString()
+        {
+            return (Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptConnEnv))));
+        }
+
+        unsafe private void ReleaseManagedObject()
+        {
+            Module1.vsDispose(ptConnEnv);
+            Module1.free(ptConnEnv);
+        }
+
+        unsafe private void ReleaseUnmanagedObject()
+        {
+            Module1.free(ptConnEnv);
+        }
+
+        [HandleProcessCorruptedStateExceptions]
+        protected virtual unsafe void Dispose(Boolean p)
+        {
+            // Both paths free ptConnEnv. Only p true calls vsDispose, and it calls it before free
+            // because both take the same pointer.
+            if (p == false)  // stack unwind
+            {
+                ReleaseUnmanagedObject();
+            }
+            else // real dispose
+            {
+                Module1.vsDispose(ptConnEnv);
+                Module1.free(ptConnEnv);
+            }
+        }
+
+        public void Dispose()
+        {
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+    }
+}

@@ -1,0 +1,95 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Security;
+
+namespace ObmeRel
+{
+    /// <summary>
+    /// Holds separate input and output image pointers; the native struct it owns is released in
+    /// Dispose.
+    /// </summary>
+    public class EdgeFilter : IDisposable
+    {
+
+        unsafe VsStEdgeFilter* ptEdgeFilter;
+
+        unsafe void* _oInCamImage;
+        unsafe void* _oOutCamImage;
+        public vbVsToolRect tToolRect;
+        public double[] dOutCenter;
+        public int iInShift;
+        public int iInMSB;
+        public enum Method
+        {
+            EFILTER_CROSS_GRADIENT = 0x01,
+            EFILTER_SOBEL = 0
+        }
+        public int yThreshold;
+        public int iThreshold;
+        public int iOutShift;
+        public int iOutBitPlane;
+        public int yProtectBits;
+        public DisplayMode eInDisplayMode;
+        public DisplayMode eOutDisplayMode;
+        /// <summary>
+        /// Bit flags, so several can be set together; test each with a bitwise AND rather than
+        /// equality.
+        /// </summary>
+        public enum ResultFlags
+        {
+            OK = 0x00,
+            EFILTER_SMALL_CHANGE = 0x80000,
+            EFILTER_BIG_CHANGE = 0x40000,
+            EFILTER_LOAD_LUT = 0x20000,
+            EFILTER_RECT_CLIPPED = 0x10000,
+            EFILTER_NO_LICENSE = 0x1000,
+            EFILTER_UNSUPPORTED = 0x0800,
+            EFILTER_INVALID_ACQUISITION = 0x0400,
+            EFILTER_INVALID_PROTECT = 0x0200,
+            EFILTER_ALLOC_FAILED = 0x0100,
+            EFILTER_RECT_OUT_BOUND = 0x80,
+            EFILTER_INVALID_RECT = 0x40,
+            EFILTER_INVALID_BITPLANE = 0x20,
+            EFILTER_INVALID_OPTION = 0x10,
+            EFILTER_INVALID_SHIFT = 0x08,
+            EFILTER_INVALID_MSB = 0x04,
+            EFILTER_INVALID_STRUCT = 0x02,
+            EFILTER_INVALID_CAM_IMAGE = 0x01
+        }
+        public ResultFlags iResultFlags;
+        public unsafe string ErrorString()
+        {
+            // PtrToStringAnsi copies the native text into a managed string and returns null when
+            // the pointer is null.
+            return Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptEdgeFilter)));
+        }
+
+
+        unsafe void FreeNative()
+        {
+            Module1.free(ptEdgeFilter);
+        }
+
+        [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
+        protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
+        {
+            if (disposing)
+            {
+                // vsDispose is given the struct before free releases it; the reverse order would
+                // pass freed memory.
+                Module1.vsDispose(ptEdgeFilter);
+                Module1.free(ptEdgeFilter);
+            }
+            else
+            {
+                FreeNative();
+            }
+        }
+
+        public void Dispose()
+        {
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+    }
+}

@@ -1,0 +1,20 @@
+Option Strict Off
+Option Explicit On
+Imports System.Object
+Imports System.Math
+Imports Microsoft.VisualBasic
+Imports System.Globalization.CultureInfo
+Imports System.Security.Cryptography
+Imports PVCOMM
+Partial Public Class dlgPreferences
+    Inherits System.Windows.Forms.Form
+
+    Private Sub txtTimestampFormat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTimestampFormat.TextChanged, txtTimestampExample.TextChanged
+        vsTimeStampFormat = txtTimestampFormat.Text
+        ' Each edit stores the pattern and renders the current time with it, so the sample
+        ' always matches what was typed.
+        txtTimestampExample.Text = Now.ToString(vsTimeStampFormat)
+    End Sub
+
+
+End Class

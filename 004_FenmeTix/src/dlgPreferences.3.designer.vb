@@ -1,0 +1,4 @@
+Partial Public Class dlgPreferences
+    Inherits System.Windows.Forms.Form
+
+End Class
