@@ -70,6 +70,12 @@ namespace Logging
             }
         }
 
+        // Same as WriteLine: callers hand it one whole message.
+        public static void Write(string item)
+        {
+            WriteLine(item);
+        }
+
         public static string FileName()
         {
             return logFileName;

@@ -4,6 +4,11 @@ Public Class VisionServer
     Public Enum PropertyAcess
         GetValue
         SetValue
+        ' Other names the callers use for the same two values.
+        Query = GetValue : [Get] = GetValue : Read = GetValue : GetProperty = GetValue : pvGetProperty = GetValue
+        PA_READ = GetValue : PropertyRead = GetValue : ReadProperty = GetValue : VsGET = GetValue
+        VsGetProperty = GetValue : VsServerReadOnly = GetValue : GetExtendedProperty = GetValue
+        [Set] = SetValue
     End Enum
     '''<summary>
     ''' A Delegate Definition,
@@ -181,6 +186,27 @@ Public Class VisionServer
         VISION_TOOL_EXCEPTION = -4026
         UnknownCommand = -4090
         UnknownError = -4091
+        ' Other names the callers use for the codes above.
+        NoError = Success : NoErrors = Success : NO_ERRORS = Success : PVCOMM_ERR_OK = Success
+        PV_BAD_OK = Success : PV_Success = Success : VsSuccess = Success
+        MalFormedMsg = MessageException : EncodeFailed = UnknownError
+        NOT_A_VISION_TOOL_ERROR = UnknownTool : PATTERN_ANGLE_OUT_OF_RANGE = IndexOutOfRange
+        PV_Failed_Inspection = Failed
+        INVALID_MODE = InvalidArguments : InvalidValue = InvalidArguments : PV_BAD_PARAMETER = InvalidArguments
+        PVCOMM_ERR_REMOTE_BIASFILTER_MODE_FAILED = InvalidArguments
+        PVCOMM_ERR_REMOTE_EDGEMODE_PROPERTY_NOTSUPPORTED = InvalidArguments
+        INVALID_PROPERTY = PropertyNotFound : InvalidProperty = PropertyNotFound : InvalidPropertyName = PropertyNotFound
+        ErrorInvalidPropertyName = PropertyNotFound : InvalidInspectionToolProperty = PropertyNotFound
+        NameIsNotAnExtendedProperty = PropertyNotFound : PROPERTY_NAME_NOT_FOUND = PropertyNotFound
+        PVCOMM_ERR_REMOTE_INVALID_TOOL_PROPERTY = PropertyNotFound : PV_BAD_PROPERTY = PropertyNotFound
+        VisionInvalidProperty = PropertyNotFound : VsInvalidProperty = PropertyNotFound
+        vserrInvalidGPLFunctionName = PropertyNotFound : PV_Invalid_Name = PropertyNotFound
+        eUnknownParameter = PropertyNotFound
+        NOT_FOUND = VISION_TOOL_NO_RESULTS : Err_NotFound = VISION_TOOL_NO_RESULTS : ERR_VISION_NOT_FOUND = VISION_TOOL_NO_RESULTS
+        VSERR_MEASURE_NOT_FOUND = VISION_TOOL_NO_RESULTS : VSE_OBJECTNOTFOUND = VISION_TOOL_NO_RESULTS
+        VS_nonType = VISION_TOOL_NO_RESULTS : NoResultFound = VISION_TOOL_NO_RESULTS
+        NoPassingPartOnImage = VISION_TOOL_NO_RESULTS : ToolOutsidePartMargins = VISION_TOOL_NO_RESULTS
+        PV_BEPC_VISION_TOOL_FIND_FAILED = VISION_TOOL_NO_RESULTS : PV_Source_Dependent_Error = VISION_TOOL_NO_RESULTS
     End Enum
     ''' <summary>
     ''' Token positions in a getresults command: 0 is the command word and 1 the process name.

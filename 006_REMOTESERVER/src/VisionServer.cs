@@ -1,7 +1,8 @@
 using System;
 using System.Collections;
 using Microsoft.VisualBasic.CompilerServices;
-using PVCOMM.VisionServer;
+using PVCOMM;
+using static PVCOMM.VisionServer;
 
 namespace REMOTESERVER
 {
@@ -102,7 +103,7 @@ namespace REMOTESERVER
 				{
 					_pvComm.ConnectionClosed -= HandlerC;
 					_pvComm.DiagnosticMessage -= HandlerD;
-					ServerClass.IncomingMessage -= HandlerI;
+					_pvComm.IncomingMessage -= HandlerI;
 				}
 
 				_pvComm = value;
@@ -110,7 +111,7 @@ namespace REMOTESERVER
 				{
 					_pvComm.ConnectionClosed += HandlerC;
 					_pvComm.DiagnosticMessage += HandlerD;
-					ServerClass.IncomingMessage += HandlerI;
+					_pvComm.IncomingMessage += HandlerI;
 				}
 			}
 		}

@@ -31,6 +31,11 @@ Public Class EventClientClass
     Private Const S_char As Byte = 83
 
     Event GplEvent(ByVal e As ArrayList)
+
+    Public Sub New(ByVal IpAddress As String, ByVal evForm As System.Windows.Forms.Form)
+        Me.ipAddress = IpAddress
+        eventForm = evForm
+    End Sub
     Private Delegate Sub RaiseMainEventDelegate(ByVal e As ArrayList)
 
     Public Sub StartClientThread()
