@@ -18,7 +18,9 @@ namespace ObmeRel
         {
             FITARC_FIND_BOTH = 0x02,
             FITARC_FIND_RADIUS = 0x01,
-            FITARC_FIND_CENTER = 0
+            FITARC_FIND_CENTER = 0,
+            // Other names the callers use for the values above.
+            ENUM_FIND_CENTER_AND_RADIUS = FITARC_FIND_BOTH, ENUM_FIND_CENTER_INSPECTION = FITARC_FIND_CENTER, ENUM_FIND_RADIUS_INSPECTION = FITARC_FIND_RADIUS
         }
         public FindWhat sFindWhat;
         public enum UseWhichEdges
@@ -26,7 +28,9 @@ namespace ObmeRel
             FITARC_MAX_GRADIENTS = 0x03,
             FITARC_OUTER_EDGES = 0x02,
             FITARC_INNER_EDGES = 0x01,
-            FITARC_MIDDLE_EDGES = 0
+            FITARC_MIDDLE_EDGES = 0,
+            // Other names the callers use for the values above.
+            ENUM_GAMMA_MIDDLE_EDGES = FITARC_MIDDLE_EDGES, ALL_EDGES = FITARC_MIDDLE_EDGES, ENUM_GAMMA_INNER_EDGES = FITARC_INNER_EDGES, ENUM_GAMMA_OUTER_EDGES = FITARC_OUTER_EDGES, ENUM_GAMMA_MAX_GRADIENTS = FITARC_MAX_GRADIENTS
         }
         public UseWhichEdges sUseWhichEdges;
         public enum DesiredAlg
@@ -34,14 +38,18 @@ namespace ObmeRel
             EDGE_HIGH_PRECISION_SUBPIX = 0x04,
             EDGE_SUBPIX = 0x03,
             EDGE_GRAYTHRESH = 0x02,
-            EDGE_BINARY = 0x01
+            EDGE_BINARY = 0x01,
+            // Other names the callers use for the values above.
+            BOTH = EDGE_SUBPIX
         }
         public DesiredAlg lDesiredAlg;
         public enum DrawEdgePoints
         {
             DRAW_ALL_EDGE_POINTS = 0x02,
             DRAW_USED_EDGE_POINTS = 0x01,
-            DRAW_NO_EDGE_POINTS = 0
+            DRAW_NO_EDGE_POINTS = 0,
+            // Other names the callers use for the values above.
+            FALSE = DRAW_NO_EDGE_POINTS, TRUE = DRAW_USED_EDGE_POINTS
         }
         public DrawEdgePoints eDrawEdgePoints;
         public short sGradDiffWidth;

@@ -38,13 +38,20 @@ namespace ObmeRel
             ARITH_MINIMUM = 3,
             ARITH_MAXIMUM = 2,
             ARITH_SUBTRACT = 1,
-            ARITH_ADD = 0
+            ARITH_ADD = 0,
+            // Other names the callers use for the values above.
+            subtraction = ARITH_SUBTRACT, SUBTRACT = ARITH_SUBTRACT, addition = ARITH_ADD, ADD = ARITH_ADD, SUBTRACT_CLIP = ARITH_SUBTRACT_CLIP, AND = ARITH_AND, OR = ARITH_OR, XOR = ARITH_XOR, MAX = ARITH_MAXIMUM, MIN = ARITH_MINIMUM, OPERATION_ABS_DIFF = 11
         }
 
         /// <summary>
         /// The upper bits (0x10000 to 0x40000) report change or clipping. The lower bits report
         /// failures.
         /// </summary>
+        public enum eRetCodes
+        {
+            Success = 0
+        }
+
         public enum ResultFlags
         {
             OK = 0,
@@ -66,6 +73,48 @@ namespace ObmeRel
         /// <summary>
         /// The message is taken from the native struct, not from iResultFlags.
         /// </summary>
+        public unsafe Arithmetic(long oInCamImageA, long oInCamImageB, vbVsToolRect vbToolRect, Operation eOperation, long oOutCamImage)
+        {
+            ptArithmetic = (VsStArithmetic*)Module1.malloc((ulong)sizeof(VsStArithmetic));
+            _oInCamImageA = (void*)oInCamImageA;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptArithmetic->h, VsTools.Arithmetic, _oInCamImageA, _oOutCamImage, &ptArithmetic->a);
+            _oInCamImageB = (void*)oInCamImageB;
+            tToolRectA = vbToolRect;
+            dCenterB = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            iInMSB_A = iInMSB_B = iOutMSB = 7;
+            this.eOperation = eOperation;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsArithmetic(ptArithmetic);
+            iResultFlags = (ResultFlags)ptArithmetic->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptArithmetic->a.tToolRect = VsNRect.From(tToolRectA);
+            ptArithmetic->a.dOutX = dOutCenter[0];
+            ptArithmetic->a.dOutY = dOutCenter[1];
+            ptArithmetic->a.iInMSB = iInMSB_A;
+            ptArithmetic->a.iOutMSB = iOutMSB;
+            ptArithmetic->a.iOutBitPlane = 7;
+            ptArithmetic->a.yProtectBits = 0;
+            ptArithmetic->a.eInDisplayMode = (int)eInDisplayMode;
+            ptArithmetic->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptArithmetic->pImageB = _oInCamImageB;
+            ptArithmetic->dBX = dCenterB[0];
+            ptArithmetic->dBY = dCenterB[1];
+            ptArithmetic->iInMSB_B = iInMSB_B;
+            ptArithmetic->iOutShift = iOutShift;
+            ptArithmetic->eOperation = (int)eOperation;
+            ptArithmetic->iLUTNum = iLUTNum;
+        }
+
         public unsafe string ErrorString()
         {
             byte* _pcTemp;

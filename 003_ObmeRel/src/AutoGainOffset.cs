@@ -46,6 +46,35 @@ namespace ObmeRel
         /// <summary>
         /// The message is taken from the native struct, not from iResultFlags.
         /// </summary>
+        public unsafe AutoGainOffset(long oCamImage, vbVsToolRect vbToolRect)
+        {
+            ptAutoGainOffset = (VsStAutoGainOffset*)Module1.malloc((ulong)sizeof(VsStAutoGainOffset));
+            _oCamImage = (void*)oCamImage;
+            Module1.vsCreateImageTool(&ptAutoGainOffset->h, VsTools.AutoGainOffset, _oCamImage, _oCamImage, &ptAutoGainOffset->a);
+            tToolRect = vbToolRect;
+            iMaxInMSB = 7;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsAutoGainOffset(ptAutoGainOffset);
+            iResultFlags = (ResultFlags)ptAutoGainOffset->h.iResultFlags;
+            dGain = ptAutoGainOffset->dGain;
+            dOffset = ptAutoGainOffset->dOffset;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptAutoGainOffset->a.tToolRect = VsNRect.From(tToolRect);
+            ptAutoGainOffset->lAllowedLowSaturate = lAllowedLowSaturate;
+            ptAutoGainOffset->lAllowedHighSaturate = lAllowedHighSaturate;
+            ptAutoGainOffset->bAvoidLow = bAvoidLow;
+            ptAutoGainOffset->bAvoidHigh = bAvoidHigh;
+            ptAutoGainOffset->yApply = yApply;
+        }
+
         public unsafe string ErrorString()
         {
             byte* _pcTemp;

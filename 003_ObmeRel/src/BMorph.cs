@@ -28,7 +28,9 @@ namespace ObmeRel
             BMORPH_USER = 3,
             BMORPH_BOUNDARY = 2,
             BMORPH_DILATE = 1,
-            BMORPH_ERODE = 0
+            BMORPH_ERODE = 0,
+            // Other names the callers use for the values above.
+            ERODE = BMORPH_ERODE, MORPH_EROSION7 = BMORPH_ERODE, DIALATE = BMORPH_DILATE
         }
 
         /// <summary>
@@ -57,6 +59,44 @@ namespace ObmeRel
         /// <summary>
         /// The message is taken from the native struct, not from iResultFlags.
         /// </summary>
+        public unsafe BMorph(long oInCamImage, int iInBitPlane, vbVsToolRect vbToolRect, Operation eOperation, long oOutCamImage, int iOutBitPlane, int yProtectBits)
+        {
+            ptBMorph = (VsStBMorph*)Module1.malloc((ulong)sizeof(VsStBMorph));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptBMorph->h, VsTools.BMorph, _oInCamImage, _oOutCamImage, &ptBMorph->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            this.iInBitPlane = iInBitPlane;
+            this.eOperation = eOperation;
+            this.iOutBitPlane = iOutBitPlane;
+            this.yProtectBits = yProtectBits;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsBMorph(ptBMorph);
+            iResultFlags = (ResultFlags)ptBMorph->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptBMorph->a.tToolRect = VsNRect.From(tToolRect);
+            ptBMorph->a.dOutX = dOutCenter[0];
+            ptBMorph->a.dOutY = dOutCenter[1];
+            ptBMorph->a.iInMSB = iInBitPlane;
+            ptBMorph->a.iOutMSB = iOutBitPlane;
+            ptBMorph->a.iOutBitPlane = iOutBitPlane;
+            ptBMorph->a.yProtectBits = yProtectBits;
+            ptBMorph->a.eInDisplayMode = (int)eInDisplayMode;
+            ptBMorph->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptBMorph->iInBitPlane = iInBitPlane;
+            ptBMorph->eOperation = (int)eOperation;
+            ptBMorph->iMapIndex = iMapIndex;
+        }
+
         public unsafe string ErrorString()
         {
             byte* _pcTemp;

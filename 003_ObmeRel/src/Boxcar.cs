@@ -41,6 +41,39 @@ namespace ObmeRel
 
         public ResultFlags iResultFlags;
 
+        public unsafe Boxcar(long oInCamImage, vbVsToolRect vbToolRect, int iKernelRadius, long oOutCamImage)
+        {
+            ptBoxcar = (VsStBoxcar*)Module1.malloc((ulong)sizeof(VsStBoxcar));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptBoxcar->h, VsTools.Boxcar, _oInCamImage, _oOutCamImage, &ptBoxcar->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            this.iKernelRadius = iKernelRadius;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsBoxcar(ptBoxcar);
+            iResultFlags = (ResultFlags)ptBoxcar->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptBoxcar->a.tToolRect = VsNRect.From(tToolRect);
+            ptBoxcar->a.dOutX = dOutCenter[0];
+            ptBoxcar->a.dOutY = dOutCenter[1];
+            ptBoxcar->a.iInMSB = 7;
+            ptBoxcar->a.iOutMSB = 7;
+            ptBoxcar->a.iOutBitPlane = 7;
+            ptBoxcar->a.yProtectBits = 0;
+            ptBoxcar->a.eInDisplayMode = (int)eInDisplayMode;
+            ptBoxcar->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptBoxcar->iKernelRadius = iKernelRadius;
+        }
+
         unsafe public String ErrorString()
         {
             // PtrToStringAnsi copies the native text into a managed string, so the result stays

@@ -25,6 +25,20 @@ namespace ObmeRel {
 			                          (int) iResultFlags)));
 		}
 
+		/// <summary>Gives the image the calibration kept in the file.</summary>
+		public unsafe int LoadCalib (long oCamImage, string pcFileName)
+		{
+			iResultFlags = (CalibLoadStoreResults) Module1.vsLoadCalib ((void*) oCamImage, pcFileName);
+			return iResultFlags == CalibLoadStoreResults.OK ? 0 : -1;
+		}
+
+		/// <summary>Keeps the image's calibration in the file.</summary>
+		public unsafe int SaveCalib (long oCamImage, string pcFileName)
+		{
+			iResultFlags = (CalibLoadStoreResults) Module1.vsSaveCalib ((void*) oCamImage, pcFileName);
+			return iResultFlags == CalibLoadStoreResults.OK ? 0 : -1;
+		}
+
 		public enum CalibLoadStoreResults {
         	LOAD_CALIB_INVALID_FILE_TYPE     = 0x0004,
 	        LOAD_CALIB_INVALID_CAM_IMAGE     = 0x0002,

@@ -57,7 +57,9 @@ namespace ObmeRel
             ACQUIRE_WAIT_COMPLETE = 3,
             ACQUIRE_WAIT_START = 2,
             ACQUIRE_WAIT_TRIGGER = 1,
-            ACQUIRE_NOWAIT = 0
+            ACQUIRE_NOWAIT = 0,
+            // Other names the callers use for the values above.
+            WaitForever = ACQUIRE_WAIT_COMPLETE, VS_WAIT_INFINITE = ACQUIRE_WAIT_COMPLETE, WaitForNext = ACQUIRE_WAIT_COMPLETE, Buffer = ACQUIRE_WAIT_COMPLETE, vsAcqNoWait = ACQUIRE_WAIT_COMPLETE, WAIT = ACQUIRE_WAIT_COMPLETE, WaitContVideo = ACQUIRE_WAIT_COMPLETE, vsWaitForFrame = ACQUIRE_WAIT_COMPLETE, Full = ACQUIRE_WAIT_COMPLETE, TRUE = ACQUIRE_WAIT_COMPLETE, DIO_WAIT = ACQUIRE_WAIT_COMPLETE, AcquisitionAndCameraState = ACQUIRE_WAIT_COMPLETE, NO_WAIT_TILL_DONE = ACQUIRE_WAIT_COMPLETE, vsCamAcqWaitForExtTrig = ACQUIRE_WAIT_COMPLETE, vsWaitBusy = ACQUIRE_WAIT_COMPLETE, vsWaitClear = ACQUIRE_WAIT_COMPLETE, WAIT_MAX_TIME = ACQUIRE_WAIT_COMPLETE
         }
 
         /// <summary>
@@ -70,6 +72,130 @@ namespace ObmeRel
             ACQUIRE_PENDING = 2,
             ACQUIRE_LIVE = 1,
             ACQUIRE_IDLE = 0
+        }
+
+        /// <summary>
+        /// A new image of the environment; a source image gives it its camera and calibration. A
+        /// colour buffer also gets red, green and blue planes.
+        /// </summary>
+        public unsafe CamImage(Int64 oVisionEnv, Int64 oSrcCamImage, Int64 oReserved, int iWidth, int iHeight,
+                               ImageBufType eBufType, ImagePixelSize ePixelSize = ImagePixelSize.BUFFER_HOST_BYTE, int iCamNum = -1)
+        {
+            VsImage* im = Module1.vsCreateCamImage(oVisionEnv, oSrcCamImage, iWidth, iHeight, eBufType == ImageBufType.COLOR_BUFFER);
+            _oCamImage = im;
+            oCamImage = (Int64)im;
+            oRedImage = (Int64)im->pRed;
+            oGreenImage = (Int64)im->pGreen;
+            oBlueImage = (Int64)im->pBlue;
+            if (iCamNum >= 0)
+            {
+                im->info.sPhysCamNum = (short)iCamNum;
+            }
+        }
+
+        /// <summary>Grabs the camera's next image; 0 when it came, else the flags are in iResultFlags.</summary>
+        public unsafe int Acquire(Wait eWait)
+        {
+            iResultFlags = (ResultFlags)Module1.vsAcquire(_oCamImage);
+            return ((int)iResultFlags & 0xFFFF) == 0 ? 0 : -1;
+        }
+
+        /// <summary>yOn nonzero starts continuous acquisition into this image, zero stops it.</summary>
+        public unsafe int LiveAcquire(int yOn)
+        {
+            iResultFlags = (ResultFlags)Module1.vsLiveAcquire(_oCamImage, yOn != 0);
+            return ((int)iResultFlags & 0xFFFF) == 0 ? 0 : -1;
+        }
+
+        /// <summary>
+        /// VSRECT_TO_IMRECT gives the pixel rect that holds the tool rect; IMRECT_TO_VSRECT the tool
+        /// rect of a pixel rect, whose centre is that of its middle pixel.
+        /// </summary>
+        public int ConvertRect(ConvType eConvType, ref vbVsToolRect tToolRect, ref vbVsImRect tImRect)
+        {
+            if (eConvType == ConvType.IMRECT_TO_VSRECT)
+            {
+                tToolRect.dCenter = new double[2];
+                tToolRect.dCenter[0] = tImRect.iX + tImRect.iWidth / 2.0 - 0.5;
+                tToolRect.dCenter[1] = tImRect.iY + tImRect.iHeight / 2.0 - 0.5;
+                tToolRect.dWidth = tImRect.iWidth;
+                tToolRect.dHeight = tImRect.iHeight;
+                tToolRect.dAngle = 0;
+                return 0;
+            }
+            if (eConvType != ConvType.VSRECT_TO_IMRECT || tToolRect.dCenter == null)
+            {
+                return -1;
+            }
+            double a = tToolRect.dAngle * Math.PI / 180;
+            double w = Math.Abs(tToolRect.dWidth * Math.Cos(a)) + Math.Abs(tToolRect.dHeight * Math.Sin(a));
+            double h = Math.Abs(tToolRect.dWidth * Math.Sin(a)) + Math.Abs(tToolRect.dHeight * Math.Cos(a));
+            tImRect.iWidth = (int)Math.Round(w);
+            tImRect.iHeight = (int)Math.Round(h);
+            tImRect.iX = (int)Math.Round(tToolRect.dCenter[0] + 0.5 - w / 2);
+            tImRect.iY = (int)Math.Round(tToolRect.dCenter[1] + 0.5 - h / 2);
+            return 0;
+        }
+
+        public unsafe int MMToPixel(double[] dMM, double[] dPixel)
+        {
+            return Convert(dMM, dPixel, false, false);
+        }
+
+        public unsafe int PixelToMM(double[] dPixel, double[] dMM)
+        {
+            return Convert(dPixel, dMM, true, false);
+        }
+
+        /// <summary>The mm that the pixel sizes (x, y) cover.</summary>
+        public unsafe int MMPerPixel(double[] dPixels, double[] dMM)
+        {
+            return Convert(dPixels, dMM, true, true);
+        }
+
+        /// <summary>The pixels that the mm sizes (x, y) cover.</summary>
+        public unsafe int PixelPerMM(double[] dMM, double[] dPixels)
+        {
+            return Convert(dMM, dPixels, false, true);
+        }
+
+        unsafe int Convert(double[] dIn, double[] dOut, bool yToMM, bool yVector)
+        {
+            double* pIn = stackalloc double[2];
+            double* pOut = stackalloc double[2];
+            pIn[0] = dIn[0];
+            pIn[1] = dIn[1];
+            int iRetVal = yToMM ? Module1.vsPixelToMM(_oCamImage, pIn, pOut, yVector) : Module1.vsMMToPixel(_oCamImage, pIn, pOut, yVector);
+            dOut[0] = pOut[0];
+            dOut[1] = pOut[1];
+            return iRetVal;
+        }
+
+        public unsafe int ReadColorRect(Int64 oColorImage, vbVsToolRect tToolRect, int iDepth, ref byte[] xDstBuf)
+        {
+            return Module1.vsReadRect((void*)oColorImage, VsNRect.From(tToolRect), iDepth, xDstBuf);
+        }
+
+        public unsafe int WriteColorRect(Int64 oColorImage, vbVsToolRect tToolRect, byte[] xSrcBuf)
+        {
+            return Module1.vsWriteRect((void*)oColorImage, VsNRect.From(tToolRect), xSrcBuf);
+        }
+
+        /// <summary>Fills a rect (a vbVsToolRect or vbVsImRect) in the image with the foreground value.</summary>
+        public unsafe int DrawColorRectangle(Int64 oColorImage, ValueType ptToolRect, int iForegroundColor,
+                                             int iBackgroundColor, int yEraseBackground, int yBlend)
+        {
+            vbVsToolRect tRect = new vbVsToolRect();
+            if (ptToolRect is vbVsImRect)
+            {
+                vbVsImRect tImRect = (vbVsImRect)ptToolRect;
+                ConvertRect(ConvType.IMRECT_TO_VSRECT, ref tRect, ref tImRect);
+            }
+            else
+            {
+                tRect = (vbVsToolRect)ptToolRect;
+            }
+            return Module1.vsDrawRectangle((void*)oColorImage, VsNRect.From(tRect), iForegroundColor, iBackgroundColor, yEraseBackground != 0);
         }
 
         // Functions
@@ -87,11 +213,12 @@ namespace ObmeRel
         /// oObject must hold a native object pointer stored as Int64. It is cast back to a pointer
         /// without checks.
         /// </summary>
-        public unsafe void EraseToolGraphics(Int64 oObject)
+        public unsafe int EraseToolGraphics(Int64 oObject)
         {
             void* _oTemp;
             _oTemp = (void*)oObject;
             vsEraseToolGraphics(_oTemp);
+            return 0;
         }
 
         /// <summary>
@@ -271,6 +398,12 @@ namespace ObmeRel
                 iThresholds = new int[3];
             }
 
+            public unsafe int DoIt()
+            {
+                iResultFlags = (ResultFlags)Module1.vsAutoThreshold((void*)oCamImage, VsNRect.From(tToolRect), iNumThresholds, iMinArea, iThresholds);
+                return ((int)iResultFlags & 0xFFFF) == 0 ? 0 : -1;
+            }
+
             public unsafe string ErrorString()
             {
                 byte* _pcTemp;
@@ -281,10 +414,23 @@ namespace ObmeRel
             }
         }
 
+        public enum STATE
+        {
+            ON = -1,
+            OFF = 0
+        }
+
+        public enum vsProcess
+        {
+            vsDefault = 0
+        }
+
         public enum ConvType
         {
             IMRECT_TO_VSRECT = 2,
-            VSRECT_TO_IMRECT = 1
+            VSRECT_TO_IMRECT = 1,
+            // Other names the callers use for the values above.
+            ImageToCamera = IMRECT_TO_VSRECT, USER_TO_TOOL = IMRECT_TO_VSRECT, CamImageToTool = IMRECT_TO_VSRECT, VsToolToImage = IMRECT_TO_VSRECT, ImageToWorld = IMRECT_TO_VSRECT, IMAGE_TO_MM = IMRECT_TO_VSRECT, ImRectToToolRect = IMRECT_TO_VSRECT, iRectToRect = IMRECT_TO_VSRECT, PI_CONV_IR_TO_TR = IMRECT_TO_VSRECT, CPV_RECTTOVBRECT = IMRECT_TO_VSRECT, CT_CamImage = IMRECT_TO_VSRECT, CtToTool = IMRECT_TO_VSRECT, WorldToFoot = IMRECT_TO_VSRECT, vsItoR = IMRECT_TO_VSRECT, TOOL_TO_USER = VSRECT_TO_IMRECT, MM_TO_PIX = VSRECT_TO_IMRECT, ConvToScreen = VSRECT_TO_IMRECT, WorldToImage = VSRECT_TO_IMRECT, vsCtoI = VSRECT_TO_IMRECT, VScreen2Img = VSRECT_TO_IMRECT
         }
 
 
@@ -296,6 +442,128 @@ namespace ObmeRel
             private unsafe void* _oCamImage;
 
             public short sPhysCamNum;
+            public CamImageInfo(Int64 oCamImage)
+            {
+                unsafe
+                {
+                    _oCamImage = (void*)oCamImage;
+                }
+                dPixelToMM = new double[3, 3];
+                dMMToPixel = new double[3, 3];
+                tDisplayRect.dCenter = new double[2];
+            }
+
+            /// <summary>Reads the image's settings and calibration into the fields.</summary>
+            public unsafe int Inq()
+            {
+                if (!VsImages.IsImage(_oCamImage))
+                {
+                    return -1;
+                }
+                VsImage* im = (VsImage*)_oCamImage;
+                VsCamInfo* c = &im->info;
+                sPhysCamNum = c->sPhysCamNum;
+                dTimeout = c->dTimeout;
+                yColorImage = im->pColour != null ? 1 : 0;
+                yAsyncTriggered = c->yAsyncTriggered;
+                dExposureTime = c->dExposureTime;
+                dGain = c->dGain;
+                dOffset = c->dOffset;
+                dGainRed = c->dGainRed;
+                dGainGreen = c->dGainGreen;
+                dGainBlue = c->dGainBlue;
+                yBinX = c->yBinX;
+                yBinY = c->yBinY;
+                obBuf = (Int64)im->pPixels;
+                owBuf = 0;
+                iBufWidth = im->iWidth;
+                iBufSpan = im->iSpan;
+                iBufHeight = im->iHeight;
+                yOriginLL = c->yOriginLL;
+                dXPixelSize = c->dXPixelSize;
+                dYPixelSize = c->dYPixelSize;
+                for (int i = 0; i < 9; i++)
+                {
+                    dPixelToMM[i / 3, i % 3] = c->dPixelToMM[i];
+                    dMMToPixel[i / 3, i % 3] = c->dMMToPixel[i];
+                }
+                dRmsInMM = c->dRmsInMM;
+                dRmsInPixels = c->dRmsInPixels;
+                dMaxErrorMM = c->dMaxErrorMM;
+                dMaxErrorPixels = c->dMaxErrorPixels;
+                dTargetAngle = c->dTargetAngle;
+                dCoordXformOffsetX = c->dCoordXformOffsetX;
+                dCoordXformOffsetY = c->dCoordXformOffsetY;
+                dCoordXformAngle = c->dCoordXformAngle;
+                tDisplayRect.dCenter = new double[] { c->dDisplayX, c->dDisplayY };
+                tDisplayRect.dAngle = c->dDisplayAngle;
+                tDisplayRect.dWidth = c->dDisplayWidth;
+                tDisplayRect.dHeight = c->dDisplayHeight;
+                yDisplayPixelUnits = c->yDisplayPixelUnits;
+                yDisplayImageFitsWindow = c->yDisplayImageFitsWindow;
+                yEnableCaptureAOI = c->yEnableCaptureAOI;
+                tCaptureAOI.lXMin = c->lAOIXMin;
+                tCaptureAOI.lYMin = c->lAOIYMin;
+                tCaptureAOI.lXMax = c->lAOIXMax;
+                tCaptureAOI.lYMax = c->lAOIYMax;
+                iHWTriggerEdgePolarity = c->iHWTriggerEdgePolarity;
+                return 0;
+            }
+
+            /// <summary>Writes the fields back to the image: its camera, settings and calibration.</summary>
+            public unsafe int Set()
+            {
+                if (!VsImages.IsImage(_oCamImage))
+                {
+                    return -1;
+                }
+                VsCamInfo* c = &((VsImage*)_oCamImage)->info;
+                c->sPhysCamNum = sPhysCamNum;
+                c->dTimeout = dTimeout;
+                c->yAsyncTriggered = yAsyncTriggered;
+                c->dExposureTime = dExposureTime;
+                c->dGain = dGain;
+                c->dOffset = dOffset;
+                c->dGainRed = dGainRed;
+                c->dGainGreen = dGainGreen;
+                c->dGainBlue = dGainBlue;
+                c->yBinX = yBinX;
+                c->yBinY = yBinY;
+                c->yOriginLL = yOriginLL;
+                c->dXPixelSize = dXPixelSize;
+                c->dYPixelSize = dYPixelSize;
+                for (int i = 0; i < 9; i++)
+                {
+                    if (dPixelToMM != null) c->dPixelToMM[i] = dPixelToMM[i / 3, i % 3];
+                    if (dMMToPixel != null) c->dMMToPixel[i] = dMMToPixel[i / 3, i % 3];
+                }
+                c->dRmsInMM = dRmsInMM;
+                c->dRmsInPixels = dRmsInPixels;
+                c->dMaxErrorMM = dMaxErrorMM;
+                c->dMaxErrorPixels = dMaxErrorPixels;
+                c->dTargetAngle = dTargetAngle;
+                c->dCoordXformOffsetX = dCoordXformOffsetX;
+                c->dCoordXformOffsetY = dCoordXformOffsetY;
+                c->dCoordXformAngle = dCoordXformAngle;
+                if (tDisplayRect.dCenter != null)
+                {
+                    c->dDisplayX = tDisplayRect.dCenter[0];
+                    c->dDisplayY = tDisplayRect.dCenter[1];
+                }
+                c->dDisplayAngle = tDisplayRect.dAngle;
+                c->dDisplayWidth = tDisplayRect.dWidth;
+                c->dDisplayHeight = tDisplayRect.dHeight;
+                c->yDisplayPixelUnits = yDisplayPixelUnits;
+                c->yDisplayImageFitsWindow = yDisplayImageFitsWindow;
+                c->yEnableCaptureAOI = yEnableCaptureAOI;
+                c->lAOIXMin = tCaptureAOI.lXMin;
+                c->lAOIYMin = tCaptureAOI.lYMin;
+                c->lAOIXMax = tCaptureAOI.lXMax;
+                c->lAOIYMax = tCaptureAOI.lYMax;
+                c->iHWTriggerEdgePolarity = iHWTriggerEdgePolarity;
+                return 0;
+            }
+
             public double dTimeout;
             public int yColorImage;
             public int yAsyncTriggered;
@@ -341,6 +609,8 @@ namespace ObmeRel
         {
             BUFFER_HOST_WORD = 0x020000,
             BUFFER_HOST_BYTE = 0x010000,
+            // Other names the callers use for the values above.
+            BYTE_NORMAL = BUFFER_HOST_BYTE, IMG_CUSTOM_FLAT = BUFFER_HOST_BYTE, ImgPixDefault = BUFFER_HOST_BYTE, VsPixel8 = BUFFER_HOST_BYTE, _16 = BUFFER_HOST_WORD, vcImageSixteenBit = BUFFER_HOST_WORD
         }
 
 
@@ -348,7 +618,9 @@ namespace ObmeRel
         {
             COLOR_BUFFER = 3,
             DOUBLE_BUFFER = 2,
-            SINGLE_BUFFER = 1
+            SINGLE_BUFFER = 1,
+            // Other names the callers use for the values above.
+            CREATE_32 = COLOR_BUFFER, IMG_YUV24_PACKED = COLOR_BUFFER, COLOR24 = COLOR_BUFFER, ImgBufColorRGB24 = COLOR_BUFFER, CREATE_8 = SINGLE_BUFFER, IMG_8_BITS = SINGLE_BUFFER, MONO8 = SINGLE_BUFFER, ImgBufMONOCHROME8 = SINGLE_BUFFER, VsFrameBuffer = SINGLE_BUFFER, vcImageBuffer = SINGLE_BUFFER
         }
     }
 }

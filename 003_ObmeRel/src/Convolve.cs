@@ -13,6 +13,12 @@ namespace ObmeRel
     public class Convolve : IDisposable
     {
         // filter types
+        public enum PdkVision1Operate
+        {
+            Camera = 0,
+            Iterations = 3
+        }
+
         public enum FilterType : int
         {
             CONV_FILTER_LOWPASS_V = 12,
@@ -32,6 +38,8 @@ namespace ObmeRel
             CONV_FILTER_SHARP = 2,
             CONV_FILTER_IDENTITY = 1,
             CONV_FILTER_NONE = 0,
+            // Other names the callers use for the values above.
+            vbFilterLowpass = CONV_FILTER_LOWPASS, vbFilterLowPassH = CONV_FILTER_LOWPASS_H, vbFilterLowPassV = CONV_FILTER_LOWPASS_V, vbFilterSharp = CONV_FILTER_SHARP, vbFilterLaplacian = CONV_FILTER_LAPLACIAN, vbFilterGaussian = CONV_FILTER_GAUSSIAN, vbFilterLaplacGaussian = CONV_FILTER_LAPLACIAN_GAUSSIAN, vbFilterEdgeH = CONV_FILTER_EDGE_H, vbFilterEdgeV = CONV_FILTER_EDGE_V, vbFilterEdgeDL = CONV_FILTER_EDGE_DL, vbFilterEdgeDR = CONV_FILTER_EDGE_DR
         }
 
         // result flags
@@ -85,6 +93,48 @@ namespace ObmeRel
         public DisplayMode eOutDisplayMode;
 
         public ResultFlags iResultFlags;
+
+        public unsafe Convolve(long oInCamImage, int iInMSB, vbVsToolRect vbToolRect, long oOutCamImage)
+        {
+            ptConvolve = (VsStConvolve*)Module1.malloc((ulong)sizeof(VsStConvolve));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptConvolve->h, VsTools.Convolve, _oInCamImage, _oOutCamImage, &ptConvolve->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            this.iInMSB = iInMSB;
+            iOutMSB = 7;
+            yPreDefinedKernel = 1;
+            vbFilterType = FilterType.CONV_FILTER_LOWPASS;
+            iKernelRadius = 1;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsConvolve(ptConvolve);
+            iResultFlags = (ResultFlags)ptConvolve->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptConvolve->a.tToolRect = VsNRect.From(tToolRect);
+            ptConvolve->a.dOutX = dOutCenter[0];
+            ptConvolve->a.dOutY = dOutCenter[1];
+            ptConvolve->a.iInMSB = iInMSB;
+            ptConvolve->a.iOutMSB = iOutMSB;
+            ptConvolve->a.iOutBitPlane = 7;
+            ptConvolve->a.yProtectBits = 0;
+            ptConvolve->a.eInDisplayMode = (int)eInDisplayMode;
+            ptConvolve->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptConvolve->yPreDefinedKernel = yPreDefinedKernel;
+            ptConvolve->eFilterType = (int)vbFilterType;
+            ptConvolve->iKernelRadius = iKernelRadius;
+            ptConvolve->iKernelIndex = iKernelIndex;
+            ptConvolve->yAbsoluteValue = yAbsoluteValue;
+            ptConvolve->iOutShift = iOutShift;
+        }
 
         unsafe public String ErrorString()
         {

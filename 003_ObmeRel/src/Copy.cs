@@ -66,6 +66,49 @@ namespace ObmeRel
 
         public ResultFlags iResultFlags;
 
+        public unsafe Copy(long oInCamImage, int iInMSB, vbVsToolRect vbToolRect, int yWorldSpace, long oOutCamImage)
+        {
+            ptCopy = (_VsStCopy*)Module1.malloc((ulong)sizeof(_VsStCopy));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptCopy->h, VsTools.Copy, _oInCamImage, _oOutCamImage, &ptCopy->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            this.iInMSB = iInMSB;
+            iOutMSB = 7;
+            iBitDepth = 8;
+            dXZoom = dYZoom = 1;
+            this.yWorldSpace = yWorldSpace;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsCopy(ptCopy);
+            iResultFlags = (ResultFlags)ptCopy->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptCopy->a.tToolRect = VsNRect.From(tToolRect);
+            ptCopy->a.dOutX = dOutCenter[0];
+            ptCopy->a.dOutY = dOutCenter[1];
+            ptCopy->a.iInMSB = iInMSB;
+            ptCopy->a.iOutMSB = iOutMSB;
+            ptCopy->a.iOutBitPlane = 7;
+            ptCopy->a.yProtectBits = yProtection;
+            ptCopy->a.eInDisplayMode = (int)eInDisplayMode;
+            ptCopy->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptCopy->yWorldSpace = yWorldSpace;
+            ptCopy->iBitDepth = iBitDepth;
+            ptCopy->dXZoom = dXZoom;
+            ptCopy->dYZoom = dYZoom;
+            ptCopy->yPyramid = yPyramid;
+            ptCopy->yMirrorH = yMirrorH;
+            ptCopy->yMirrorV = yMirrorV;
+        }
+
         unsafe public String ErrorString()
         {
             return (Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptCopy))));

@@ -17,7 +17,9 @@ namespace ObmeRel
         public enum Mode
         {
             PIXCNTR_GRAYSCALE_STATS = 0x01,
-            PIXCNTR_BINARY_STATS = 0
+            PIXCNTR_BINARY_STATS = 0,
+            // Other names the callers use for the values above.
+            MODE_BINARY = PIXCNTR_BINARY_STATS, VsPixGray = PIXCNTR_GRAYSCALE_STATS, Sampled = PIXCNTR_GRAYSCALE_STATS, Measure = PIXCNTR_GRAYSCALE_STATS, LookUpTable = PIXCNTR_GRAYSCALE_STATS
         }
         public Mode eMode;
         public int yCountWhitePixels;
@@ -51,9 +53,63 @@ namespace ObmeRel
             PIXCNTR_RECT_OUT_BOUND = 0x10,
             PIXCNTR_INVALID_MODE = 0x08,
             PIXCNTR_INVALID_BITPLANE = 0x04,
-            PIXCNTR_INVALID_CAM_IMAGE = 0x01
+            PIXCNTR_INVALID_CAM_IMAGE = 0x01,
+            // Other names the callers use for the values above.
+            none = OK
         }
         public ResultFlags iResultFlags;
+        public unsafe CountPixels(long oCamImage, Mode eMode, int iBitPlane, vbVsToolRect tToolRect, int yCountWhitePixels)
+        {
+            ptPixCntr = (VsStPixelCounter*)Module1.malloc((ulong)sizeof(VsStPixelCounter));
+            _oCamImage = (void*)oCamImage;
+            dCentroid = new double[2];
+            this.tToolRect.dCenter = new double[2];
+            int iRetVal = Module1.vsCreatePixelCounter(_oCamImage, ptPixCntr);
+            InitInputs();
+            this.eMode = eMode;
+            this.iBitPlane = iBitPlane;
+            this.tToolRect = tToolRect;
+            this.yCountWhitePixels = yCountWhitePixels;
+            if (iRetVal != 0)
+            {
+                iResultFlags = (ResultFlags)(-1);
+            }
+        }
+
+        unsafe void InitInputs()
+        {
+            eMode = (Mode)ptPixCntr->eMode;
+            yCountWhitePixels = ptPixCntr->yCountWhitePixels;
+            iBitPlane = ptPixCntr->iBitPlane;
+            eDisplayMode = (DisplayMode)ptPixCntr->eDisplayMode;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptPixCntr->eMode = (int)eMode;
+            ptPixCntr->yCountWhitePixels = yCountWhitePixels;
+            ptPixCntr->iBitPlane = iBitPlane;
+            ptPixCntr->tToolRect = VsNRect.From(tToolRect);
+            ptPixCntr->eDisplayMode = (int)eDisplayMode;
+        }
+
+        unsafe void CopyOutputs(int yValid)
+        {
+            iResultFlags = (ResultFlags)ptPixCntr->h.iResultFlags;
+            if (yValid == 0) return;
+            VsStPixelStats s = ptPixCntr->tStats;
+            iPixelCount = s.iPixelCount;
+            dArea = ptPixCntr->dArea;
+            dPixelSum = s.dPixelSum;
+            dPixelSumSqr = s.dPixelSumSqr;
+            iMinPixelVal = s.iMinPixelVal;
+            iMaxPixelVal = s.iMaxPixelVal;
+            dMean = s.dMean;
+            dStdDev = s.dStdDev;
+            dCentroid[0] = s.dCentroidX;
+            dCentroid[1] = s.dCentroidY;
+        }
+
         public unsafe int DoIt()
         {
             // Managed fields are copied into the native struct first, so edits made since the last

@@ -18,7 +18,9 @@ namespace ObmeRel
         {
             PIXCNT_ROT_EDGE_COUNT = 0x02,
             PIXCNT_ROT_GRAYSCALE_STATS = 0x01,
-            PIXCNT_ROT_BINARY_STATS = 0
+            PIXCNT_ROT_BINARY_STATS = 0,
+            // Other names the callers use for the values above.
+            BINARY = PIXCNT_ROT_BINARY_STATS, BINARY_STATS = PIXCNT_ROT_BINARY_STATS, MODE_BINARY_STATS = PIXCNT_ROT_BINARY_STATS, GRAY = PIXCNT_ROT_GRAYSCALE_STATS, GRAY_STATS = PIXCNT_ROT_GRAYSCALE_STATS, MODE_GRAY_STATS = PIXCNT_ROT_GRAYSCALE_STATS, EDGE = PIXCNT_ROT_EDGE_COUNT, MODE_EDGE_LEVEL = PIXCNT_ROT_EDGE_COUNT
         }
         public Mode eMode;
         public int yCircular;
@@ -34,7 +36,9 @@ namespace ObmeRel
             PIXCNT_ROT_DISPLAY_EDGE_IMAGE = 0x03,
             PIXCNT_ROT_DISPLAY_TRANSFORMED = 0x02,
             PIXCNT_ROT_DISPLAY_MASK = 0x01,
-            PIXCNT_ROT_DISPLAY_NONE = 0
+            PIXCNT_ROT_DISPLAY_NONE = 0,
+            // Other names the callers use for the values above.
+            Normal = PIXCNT_ROT_DISPLAY_NONE
         }
         public ShowOptions iShowStage;
         public int iMaskPixelCount;
@@ -88,6 +92,47 @@ namespace ObmeRel
                 // flag test reads true.
                 iResultFlags = (ResultFlags)(-1);
             }
+        }
+
+        unsafe void InitInputs()
+        {
+            eMode = (Mode)ptPixCntRot->eMode;
+            yCircular = ptPixCntRot->yCircular;
+            iEdgeThreshold = ptPixCntRot->iEdgeThreshold;
+            yCountWhitePixels = ptPixCntRot->yCountWhitePixels;
+            yComputeMinPixelExactly = ptPixCntRot->yComputeMinPixelExactly;
+            eDisplayMode = (DisplayMode)ptPixCntRot->eDisplayMode;
+            iShowStage = (ShowOptions)ptPixCntRot->iShowStage;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptPixCntRot->eMode = (int)eMode;
+            ptPixCntRot->yCircular = yCircular;
+            ptPixCntRot->iEdgeThreshold = iEdgeThreshold;
+            ptPixCntRot->yCountWhitePixels = yCountWhitePixels;
+            ptPixCntRot->yComputeMinPixelExactly = yComputeMinPixelExactly;
+            ptPixCntRot->tToolRect = VsNRect.From(tToolRect);
+            ptPixCntRot->eDisplayMode = (int)eDisplayMode;
+            ptPixCntRot->iShowStage = (int)iShowStage;
+        }
+
+        unsafe void CopyOutputs(int yValid)
+        {
+            iResultFlags = (ResultFlags)ptPixCntRot->h.iResultFlags;
+            if (yValid == 0) return;
+            VsStPixelStats s = ptPixCntRot->tStats;
+            iMaskPixelCount = ptPixCntRot->iMaskPixelCount;
+            iBinaryCount = ptPixCntRot->iBinaryCount;
+            iEdgeCount = ptPixCntRot->iEdgeCount;
+            dCentroid[0] = s.dCentroidX;
+            dCentroid[1] = s.dCentroidY;
+            dPixelSum = s.dPixelSum;
+            dPixelSumSqr = s.dPixelSumSqr;
+            iMinPixelVal = s.iMinPixelVal;
+            iMaxPixelVal = s.iMaxPixelVal;
+            dMean = s.dMean;
+            dStdDev = s.dStdDev;
         }
 
         public unsafe int DoIt()

@@ -22,8 +22,11 @@ namespace ObmeRel
         public enum Method
         {
             EFILTER_CROSS_GRADIENT = 0x01,
-            EFILTER_SOBEL = 0
+            EFILTER_SOBEL = 0,
+            // Other names the callers use for the values above.
+            FILTER_SOBEL = EFILTER_SOBEL, METHOD_SOBEL_ABS_SUM = EFILTER_SOBEL, Canny = EFILTER_SOBEL, BACK_DIFF = EFILTER_CROSS_GRADIENT, CPV_EDGEFILTER_MEANABSDEV = EFILTER_CROSS_GRADIENT
         }
+        public Method eMethod;
         public int yThreshold;
         public int iThreshold;
         public int iOutShift;
@@ -57,6 +60,48 @@ namespace ObmeRel
             EFILTER_INVALID_CAM_IMAGE = 0x01
         }
         public ResultFlags iResultFlags;
+        public unsafe EdgeFilter(long oInCamImage, int iInMSB, vbVsToolRect vbToolRect, Method eMethod, int iThreshold, long oOutCamImage, int iOutBitPlane, int yProtectBits)
+        {
+            ptEdgeFilter = (VsStEdgeFilter*)Module1.malloc((ulong)sizeof(VsStEdgeFilter));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptEdgeFilter->h, VsTools.EdgeFilter, _oInCamImage, _oOutCamImage, &ptEdgeFilter->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            this.iInMSB = iInMSB;
+            this.eMethod = eMethod;
+            this.iThreshold = iThreshold;
+            yThreshold = iThreshold > 0 ? 1 : 0;
+            this.iOutBitPlane = iOutBitPlane;
+            this.yProtectBits = yProtectBits;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsEdgeFilter(ptEdgeFilter);
+            iResultFlags = (ResultFlags)ptEdgeFilter->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptEdgeFilter->a.tToolRect = VsNRect.From(tToolRect);
+            ptEdgeFilter->a.dOutX = dOutCenter[0];
+            ptEdgeFilter->a.dOutY = dOutCenter[1];
+            ptEdgeFilter->a.iInMSB = iInMSB;
+            ptEdgeFilter->a.iOutMSB = iOutBitPlane;
+            ptEdgeFilter->a.iOutBitPlane = iOutBitPlane;
+            ptEdgeFilter->a.yProtectBits = yProtectBits;
+            ptEdgeFilter->a.eInDisplayMode = (int)eInDisplayMode;
+            ptEdgeFilter->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptEdgeFilter->iInShift = iInShift;
+            ptEdgeFilter->eMethod = (int)eMethod;
+            ptEdgeFilter->yThreshold = yThreshold;
+            ptEdgeFilter->iThreshold = iThreshold;
+            ptEdgeFilter->iOutShift = iOutShift;
+        }
+
         public unsafe string ErrorString()
         {
             // PtrToStringAnsi copies the native text into a managed string and returns null when

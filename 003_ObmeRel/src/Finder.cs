@@ -53,7 +53,9 @@ namespace ObmeRel
             FINDER_INVALID_CAM_IMAGE = 0x08,
             FINDER_INVALID_ACQUISITION = 0x04,
             FINDER_DIFF_TEMPLATE_TYPES = 0x02,
-            FINDER_ALLOC_FAILED = 0x01
+            FINDER_ALLOC_FAILED = 0x01,
+            // Other names the callers use for the values above.
+            NoError = OK, ERR_MASK = 0xFFFF, CHILDBOUNDARYDETECTED = FINDER_TEMPLATE_OUTSIDE_ROI
         }
         public ResultFlags iResultFlags;
         public unsafe Finder(long oCamImage, vbVsToolRect vbToolRect, int iNumTemplates, ref FTemplate[] ptFTemplates, double dTimeOut)

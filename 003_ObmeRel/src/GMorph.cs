@@ -50,6 +50,41 @@ namespace ObmeRel
         public DisplayMode eInDisplayMode;
         public DisplayMode eOutDisplayMode;
         public ResultFlags iResultFlags;
+        public unsafe GMorph(long oInCamImage, vbVsToolRect vbToolRect, Operation eOperation, long oOutCamImage)
+        {
+            ptGMorph = (VsStGMorph*)Module1.malloc((ulong)sizeof(VsStGMorph));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptGMorph->h, VsTools.GMorph, _oInCamImage, _oOutCamImage, &ptGMorph->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            iInMSB = iOutMSB = 7;
+            this.eOperation = eOperation;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsGMorph(ptGMorph);
+            iResultFlags = (ResultFlags)ptGMorph->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptGMorph->a.tToolRect = VsNRect.From(tToolRect);
+            ptGMorph->a.dOutX = dOutCenter[0];
+            ptGMorph->a.dOutY = dOutCenter[1];
+            ptGMorph->a.iInMSB = iInMSB;
+            ptGMorph->a.iOutMSB = iOutMSB;
+            ptGMorph->a.iOutBitPlane = 7;
+            ptGMorph->a.yProtectBits = 0;
+            ptGMorph->a.eInDisplayMode = (int)eInDisplayMode;
+            ptGMorph->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptGMorph->iInShift = iInShift;
+            ptGMorph->eOperation = (int)eOperation;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi((IntPtr)Module1.vsErrorString(ptGMorph));

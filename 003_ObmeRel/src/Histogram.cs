@@ -56,6 +56,56 @@ namespace ObmeRel
         /// Pushes the public fields into the native structure, runs the histogram, then pulls
         /// results back. The native return code is passed through unchanged.
         /// </summary>
+        public unsafe Histogram(long oCamImage, int iMaxInMSB, vbVsToolRect tToolRect)
+        {
+            ptHistogram = (VsStHistogram*)Module1.malloc((ulong)sizeof(VsStHistogram));
+            _oCamImage = (void*)oCamImage;
+            this.tDrawRect.dCenter = new double[2];
+            int iRetVal = Module1.vsCreateHistogram(_oCamImage, ptHistogram);
+            InitInputs();
+            this.iMaxInMSB = iMaxInMSB;
+            this.iInMSB = iMaxInMSB;
+            this.tToolRect = tToolRect;
+            if (iRetVal != 0)
+            {
+                iResultFlags = (ResultFlags)(-1);
+            }
+        }
+
+        unsafe void InitInputs()
+        {
+            iMaxInMSB = ptHistogram->iMaxInMSB;
+            iInMSB = ptHistogram->iInMSB;
+            iBitDepth = ptHistogram->iBitDepth;
+            eROIType = (ROIType)ptHistogram->eROIType;
+            eDisplayMode = (DisplayMode)ptHistogram->eDisplayMode;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptHistogram->iMaxInMSB = iMaxInMSB;
+            ptHistogram->iInMSB = iInMSB;
+            ptHistogram->iBitDepth = iBitDepth;
+            ptHistogram->tToolRect = VsNRect.From(tToolRect);
+            ptHistogram->eROIType = (int)eROIType;
+            ptHistogram->eDisplayMode = (int)eDisplayMode;
+            ptHistogram->yDrawRectangle = yDrawRectangle;
+            ptHistogram->yDrawData = yDrawData;
+            ptHistogram->tDrawRect = VsNRect.From(tDrawRect);
+            ptHistogram->yDrawInDrawRect = yDrawInDrawRect;
+        }
+
+        unsafe void CopyOutputs(int success)
+        {
+            iResultFlags = (ResultFlags)ptHistogram->h.iResultFlags;
+            if (success == 0) return;
+            for (int i = 0; i < plData.Length && i < 256; i++)
+            {
+                plData[i] = ptHistogram->plData[i];
+            }
+            lHistSum = ptHistogram->lHistSum;
+        }
+
         public unsafe int DoIt()
         {
             this.CopyInputs();

@@ -42,7 +42,9 @@ namespace ObmeRel
         {
             DRAW_ALL_EDGE_POINTS = 0x02,
             DRAW_USED_EDGE_POINTS = 0x01,
-            DRAW_NO_EDGE_POINTS = 0
+            DRAW_NO_EDGE_POINTS = 0,
+            // Other names the callers use for the values above.
+            DrawEdgePointsOn = DRAW_USED_EDGE_POINTS
         }
         public DrawEdgePoints eDrawEdgePoints;
         public double dSigmaFilter;

@@ -49,7 +49,38 @@ namespace ObmeRel
             FFORMAT_CCF = 3,
             FFORMAT_BMP = 2,
             FFORMAT_RAW = 1,
-            FFORMAT_GIF = 0
+            FFORMAT_GIF = 0,
+            // Other names the callers use for the values above.
+            BMP = FFORMAT_BMP, BITMAP = FFORMAT_BMP, PV_BMP = FFORMAT_BMP, eBMP = FFORMAT_BMP, PNG = FFORMAT_PNG, PV_PNG = FFORMAT_PNG, ePNG = FFORMAT_PNG, JPG = FFORMAT_JPG, Jpeg = FFORMAT_JPG, PV_JPEG = FFORMAT_JPG, eJPEG = FFORMAT_JPG, PV_GIF = FFORMAT_GIF
+        }
+
+        public enum RETURNCODES
+        {
+            SUCCESS = 0,
+            FAILED = -1
+        }
+
+        /// <summary>Reads the file pcFileName into the image; its size and bits per pixel are kept here.</summary>
+        public unsafe int LoadImageData(Int64 oCamImage)
+        {
+            int iWidth, iHeight, iBits, iType;
+            iResultFlags = (FileIOResults)Module1.vsLoadImage((void*)oCamImage, pcFileName, out iWidth, out iHeight, out iBits, out iType);
+            if (iResultFlags != 0)
+            {
+                return (int)RETURNCODES.FAILED;
+            }
+            this.iWidth = iWidth;
+            this.iHeight = iHeight;
+            cBitsPerPixel = (SByte)Math.Min(iBits, 127);
+            eFileType = (FileType)iType;
+            return (int)RETURNCODES.SUCCESS;
+        }
+
+        /// <summary>Writes the image to pcFileName in the format eFileType (JPG at the given quality).</summary>
+        public unsafe int SaveImageData(Int64 oCamImage)
+        {
+            iResultFlags = (FileIOResults)Module1.vsSaveImage((void*)oCamImage, pcFileName, (int)eFileType, quality);
+            return iResultFlags == 0 ? (int)RETURNCODES.SUCCESS : (int)RETURNCODES.FAILED;
         }
 
         /// <summary>

@@ -48,6 +48,54 @@ namespace ObmeRel
         /// Copies inputs in, runs the projection, and copies outputs back. CopyOutputs gets 1 only
         /// when the native call returned 0.
         /// </summary>
+        public unsafe Projection(long oCamImage)
+        {
+            ptProjection = (VsStProjection*)Module1.malloc((ulong)sizeof(VsStProjection));
+            _oCamImage = (void*)oCamImage;
+            tToolRect.dCenter = new double[2];
+            int iRetVal = Module1.vsCreateProjection(_oCamImage, ptProjection);
+            InitInputs();
+            if (iRetVal != 0)
+            {
+                iResultFlags = (ResultFlags)(-1);
+            }
+        }
+
+        unsafe void InitInputs()
+        {
+            iShift = ptProjection->iShift;
+            eDisplayMode = (DisplayMode)ptProjection->eDisplayMode;
+            yDrawData = ptProjection->yDrawData;
+            yDrawRectangle = ptProjection->yDrawRectangle;
+            yPositiveImage = ptProjection->yPositiveImage;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptProjection->tToolRect = VsNRect.From(tToolRect);
+            ptProjection->iShift = iShift;
+            ptProjection->eDisplayMode = (int)eDisplayMode;
+            ptProjection->yDrawData = yDrawData;
+            ptProjection->yDrawRectangle = yDrawRectangle;
+            ptProjection->yPositiveImage = yPositiveImage;
+        }
+
+        unsafe void CopyOutputs(int success)
+        {
+            iResultFlags = (ResultFlags)ptProjection->h.iResultFlags;
+            if (success == 0) return;
+            iNumXData = ptProjection->iNumXData;
+            iNumYData = ptProjection->iNumYData;
+            pwXProjData = new ushort[iNumXData];
+            pwYProjData = new ushort[iNumYData];
+            for (int i = 0; i < iNumXData; i++) pwXProjData[i] = ptProjection->pwXProjData[i];
+            for (int i = 0; i < iNumYData; i++) pwYProjData[i] = ptProjection->pwYProjData[i];
+            wXLevel = ptProjection->wXLevel;
+            wYLevel = ptProjection->wYLevel;
+            dXProjMean = ptProjection->dXProjMean;
+            dYProjMean = ptProjection->dYProjMean;
+        }
+
         public unsafe int DoIt()
         {
             this.CopyInputs();

@@ -1,10 +1,11 @@
 namespace ObmeRel
 {
+    using System;
     public class RobotVisionCalib
     {
         private int _iNumPts;
 
-        public int _oCamImage;
+        public long _oCamImage;
 
         public double[,] dImagePts;
         public double[,] dRobotPts;
@@ -21,6 +22,96 @@ namespace ObmeRel
 
         public double[,] VisionToRobotTrans;
         public double[,] RobotToVisionTrans;
+
+        public RobotVisionCalib(long oCamImage, int iNumPts)
+        {
+            _oCamImage = oCamImage;
+            _iNumPts = iNumPts;
+            dImagePts = new double[iNumPts, 2];
+            dRobotPts = new double[iNumPts, 3];
+            dAngle0Vector = new double[2];
+            dAngle90Vector = new double[2];
+            dGoodAngle0Vector = new double[2];
+            dGoodAngle90Vector = new double[2];
+            VisionToRobotTrans = new double[3, 4];
+            RobotToVisionTrans = new double[2, 4];
+        }
+
+        /// <summary>
+        /// Fits the vision-to-robot transform (image mm x, y to robot x, y, z) and its inverse
+        /// (robot x, y to image) by least squares over the point pairs; RMS and MaxError are the
+        /// fit's errors in robot units. 0 when the points allow a fit.
+        /// </summary>
+        public int DoIt()
+        {
+            double[,] img = new double[_iNumPts, 2], rob = new double[_iNumPts, 2], robZ = new double[_iNumPts, 2];
+            for (int i = 0; i < _iNumPts; i++)
+            {
+                img[i, 0] = dImagePts[i, 0];
+                img[i, 1] = dImagePts[i, 1];
+                rob[i, 0] = dRobotPts[i, 0];
+                rob[i, 1] = dRobotPts[i, 1];
+                robZ[i, 0] = dRobotPts[i, 2];
+            }
+            double[] ax, ay, az, bx, by, unused;
+            if (_iNumPts < 3 || !Module1.Fit(img, rob, _iNumPts, out ax, out ay) || !Module1.Fit(rob, img, _iNumPts, out bx, out by)
+                || !Module1.Fit(img, robZ, _iNumPts, out az, out unused))
+            {
+                return -1;
+            }
+            double[][] rows = { ax, ay, az };
+            for (int r = 0; r < 3; r++)
+            {
+                VisionToRobotTrans[r, 0] = rows[r][0];
+                VisionToRobotTrans[r, 1] = rows[r][1];
+                VisionToRobotTrans[r, 2] = 0;
+                VisionToRobotTrans[r, 3] = rows[r][2];
+            }
+            double[][] back = { bx, by };
+            for (int r = 0; r < 2; r++)
+            {
+                RobotToVisionTrans[r, 0] = back[r][0];
+                RobotToVisionTrans[r, 1] = back[r][1];
+                RobotToVisionTrans[r, 2] = 0;
+                RobotToVisionTrans[r, 3] = back[r][2];
+            }
+            double sum = 0, max = 0;
+            double[] p = new double[3];
+            for (int i = 0; i < _iNumPts; i++)
+            {
+                TransPt(VisionToRobotTrans, new double[] { dImagePts[i, 0], dImagePts[i, 1], 0 }, ref p);
+                double e = Math.Sqrt(Math.Pow(p[0] - dRobotPts[i, 0], 2) + Math.Pow(p[1] - dRobotPts[i, 1], 2));
+                sum += e * e;
+                max = Math.Max(max, e);
+            }
+            RMS = Math.Sqrt(sum / _iNumPts);
+            MaxError = max;
+            dAngle0Vector[0] = VisionToRobotTrans[0, 0];
+            dAngle0Vector[1] = VisionToRobotTrans[1, 0];
+            dAngle90Vector[0] = VisionToRobotTrans[0, 1];
+            dAngle90Vector[1] = VisionToRobotTrans[1, 1];
+            return 0;
+        }
+
+        /// <summary>
+        /// A location (x, y, z and yaw, pitch, roll in degrees) through the transform: the point as
+        /// TransPt maps it, the yaw turned by the transform's rotation.
+        /// </summary>
+        public int TransLoc(double[,] dTrans, double[] dInXyz, double[] dInTheta, double[] dOutXyz, double[] dOutTheta)
+        {
+            int iRetVal = TransPt(dTrans, dInXyz, ref dOutXyz);
+            if (iRetVal != 0)
+            {
+                return iRetVal;
+            }
+            double dTurn = Math.Atan2(dTrans[1, 0], dTrans[0, 0]) * 180 / Math.PI;
+            for (int i = 0; i < 3 && i < dInTheta.Length && i < dOutTheta.Length; i++)
+            {
+                dOutTheta[i] = dInTheta[i];
+            }
+            dOutTheta[0] = dInTheta[0] + dTurn;
+            return 0;
+        }
 
         /// <summary>
         /// Uses rows 0 and 1 and all four columns. The input needs x, y and z, and the output z is

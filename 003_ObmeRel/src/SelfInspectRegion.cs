@@ -17,7 +17,9 @@ namespace ObmeRel
             SELF_INSPECT_DISPLAY_ERODED_IMAGE,
             SELF_INSPECT_DISPLAY_EDGE_IMAGE,
             SELF_INSPECT_DISPLAY_THRESHOLDED_IMAGE,
-            SELF_INSPECT_DISPLAY_ANDED_IMAGE
+            SELF_INSPECT_DISPLAY_ANDED_IMAGE,
+            // Other names the callers use for the values above.
+            ANDED_IMAGE_WITH_BLOB = SELF_INSPECT_DISPLAY_ANDED_IMAGE, NOT_SET = SELF_INSPECT_DISPLAY_NONE
         }
         /// <summary>
         /// Unlike the other tools, every flag here sits in the low 16 bits; none marks a warning.

@@ -33,6 +33,35 @@ namespace ObmeRel
 		/// </summary>
 		public ResultFlags iResultFlags;
 
+		public TargetCalibrate (long oCamImage)
+		{
+			_oCamImage = oCamImage;
+			iThreshold = -1;
+			yDarkSquares = 1;
+			iMinBlobArea = 20;
+			dSquareSize = 1;
+			dSquareSpacing = 2;
+			dFilterDistFraction = 0.25;
+			tToolRect.dCenter = new double[2];
+		}
+
+		/// <summary>
+		/// Finds the target's squares in the tool rect and calibrates the image from them: the
+		/// square centres lie on a grid of dSquareSpacing mm.
+		/// </summary>
+		public unsafe int SquaresCalibrate ()
+		{
+			int iUsed, iFound;
+			double dRms, dMax;
+			iResultFlags = (ResultFlags) Module1.vsSquaresCalibrate ((void*) _oCamImage, VsNRect.From (tToolRect), iThreshold,
+				yDarkSquares != 0, iMinBlobArea, dSquareSpacing, yDrawGraphics != 0, out iFound, out iUsed, out dRms, out dMax);
+			NumCornersFound = iFound;
+			NumCornersUsed = iUsed;
+			RMS = dRms;
+			MaxError = dMax;
+			return iResultFlags == ResultFlags.OK ? 0 : -1;
+		}
+
 		/// <summary>
 		/// Passes the raw flag value to the native lookup and converts the returned ANSI C string;
 		/// the text depends on the native table for this tool.

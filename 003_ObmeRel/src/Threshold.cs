@@ -44,6 +44,46 @@ namespace ObmeRel
         public DisplayMode eInDisplayMode;
         public DisplayMode eOutDisplayMode;
         public ResultFlags iResultFlags;
+        public unsafe Threshold(long oInCamImage, int iInMSB, int lBlackToWhite, int lWhiteToBlack, vbVsToolRect vbToolRect, long oOutCamImage, int iOutBitPlane, int yProtectBits)
+        {
+            ptThreshold = (VsStThreshold*)Module1.malloc((ulong)sizeof(VsStThreshold));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptThreshold->h, VsTools.Threshold, _oInCamImage, _oOutCamImage, &ptThreshold->a);
+            tToolRect = vbToolRect;
+            dOutCenter = new double[] { vbToolRect.dCenter[0], vbToolRect.dCenter[1] };
+            iMaxInMSB = 7;
+            iMaxOutBitPlane = 7;
+            this.iInMSB = iInMSB;
+            this.lBlackToWhite = lBlackToWhite;
+            this.lWhiteToBlack = lWhiteToBlack;
+            this.iOutBitPlane = iOutBitPlane;
+            this.yProtectBits = yProtectBits;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsThreshold(ptThreshold);
+            iResultFlags = (ResultFlags)ptThreshold->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptThreshold->a.tToolRect = VsNRect.From(tToolRect);
+            ptThreshold->a.dOutX = dOutCenter[0];
+            ptThreshold->a.dOutY = dOutCenter[1];
+            ptThreshold->a.iInMSB = iInMSB;
+            ptThreshold->a.iOutMSB = iOutBitPlane;
+            ptThreshold->a.iOutBitPlane = iOutBitPlane;
+            ptThreshold->a.yProtectBits = yProtectBits;
+            ptThreshold->a.eInDisplayMode = (int)eInDisplayMode;
+            ptThreshold->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptThreshold->lBlackToWhite = lBlackToWhite;
+            ptThreshold->lWhiteToBlack = lWhiteToBlack;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi((IntPtr)Module1.vsErrorString(ptThreshold));

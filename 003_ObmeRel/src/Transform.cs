@@ -41,6 +41,45 @@ namespace ObmeRel
         public DisplayMode eInDisplayMode;
         public DisplayMode eOutDisplayMode;
         public ResultFlags iResultFlags;
+        public unsafe Transform(long oInCamImage, vbVsToolRect vbToolRect, long oOutCamImage)
+        {
+            ptTransform = (VsStTransform*)Module1.malloc((ulong)sizeof(VsStTransform));
+            _oInCamImage = (void*)oInCamImage;
+            _oOutCamImage = (void*)oOutCamImage;
+            Module1.vsCreateImageTool(&ptTransform->h, VsTools.Transform, _oInCamImage, _oOutCamImage, &ptTransform->a);
+            tToolRect = vbToolRect;
+            tOutClipToolRect = vbToolRect;
+            dTrans[0, 0] = dTrans[1, 1] = dTrans[2, 2] = 1;
+        }
+
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsTransform(ptTransform);
+            iResultFlags = (ResultFlags)ptTransform->h.iResultFlags;
+            return iRetVal;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptTransform->a.tToolRect = VsNRect.From(tToolRect);
+            ptTransform->a.dOutX = tToolRect.dCenter[0];
+            ptTransform->a.dOutY = tToolRect.dCenter[1];
+            ptTransform->a.iInMSB = 7;
+            ptTransform->a.iOutMSB = 7;
+            ptTransform->a.iOutBitPlane = 7;
+            ptTransform->a.yProtectBits = 0;
+            ptTransform->a.eInDisplayMode = (int)eInDisplayMode;
+            ptTransform->a.eOutDisplayMode = (int)eOutDisplayMode;
+            ptTransform->tOutClipRect = VsNRect.From(tOutClipToolRect);
+            for (int i = 0; i < 9; i++)
+            {
+                ptTransform->dTrans[i] = dTrans[i / 3, i % 3];
+            }
+            ptTransform->yBilinear = yBilinear;
+            ptTransform->yWorldSpace = yWorldSpace;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi((IntPtr)Module1.vsErrorString(ptTransform));

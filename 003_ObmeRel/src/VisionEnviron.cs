@@ -60,6 +60,55 @@ namespace ObmeRel
         }
 
         /// <summary>
+        /// Opens the camera environment of the hardware; sUserConfig lists the cameras to use.
+        /// </summary>
+        public unsafe VisionEnviron(AcquireHardware eAcquireHardware, string sUserConfig)
+        {
+            oVisionEnv = Module1.vsCreateEnvironment((int)eAcquireHardware, sUserConfig);
+            _oVisionEnv = (void*)oVisionEnv;
+        }
+
+        public unsafe void ReleaseEnvironment()
+        {
+            if (oVisionEnv != 0)
+            {
+                Module1.vsReleaseEnvironment(oVisionEnv);
+            }
+            oVisionEnv = 0;
+            _oVisionEnv = null;
+        }
+
+        /// <summary>Shows the image in the window (a control's handle) from now on; 0 when connected.</summary>
+        public unsafe int ConnectDisplay(Int64 hWnd, Int64 oCamImage, int iWidth, int iHeight)
+        {
+            m_ptDisplayWnd = VsDisplay.Connect(hWnd, (void*)oCamImage);
+            iResultFlags = m_ptDisplayWnd == null ? ResultFlags.ACQUIRE_INVALID_VISION_OBJECT : ResultFlags.OK;
+            return m_ptDisplayWnd == null ? -1 : 0;
+        }
+
+        /// <summary>Shows the image in the connected window, with the graphics the tools drew on it.</summary>
+        public unsafe int Display(Int64 oCamImage, int iWindow, int yRedraw)
+        {
+            if (!VsImages.IsImage((void*)oCamImage))
+            {
+                iResultFlags = ResultFlags.ACQUIRE_INVALID_CAM_IMAGE;
+                return -1;
+            }
+            VsDisplay.Show((void*)oCamImage);
+            return 0;
+        }
+
+        public static void minitialize()
+        {
+        }
+
+        /// <summary>Ends the library's work: live acquisition stops and the display is released.</summary>
+        public static unsafe void mterminate()
+        {
+            VsDisplay.Disconnect();
+        }
+
+        /// <summary>
         /// vsRedoDisplay takes the base window type, so the derived display window pointer is cast
         /// to it.
         /// </summary>
@@ -109,6 +158,19 @@ namespace ObmeRel
         /// EnvironInfo declares a second enum with the same values. The two are distinct types, so
         /// moving a value between them needs a cast.
         /// </summary>
+        public enum STATE
+        {
+            ON = -1,
+            OFF = 0
+        }
+
+        /// <summary>Index of a camera property in VsDirectShowCameras.tProperties.</summary>
+        public enum DsPropertyList
+        {
+            Brightness = 0, Contrast = 1, Hue = 2, Saturation = 3, Sharpness = 4, Gamma = 5, ColorEnable = 6,
+            WhiteBalance = 7, BacklightCompensation = 8, Gain = 9, Exposure = 10, PixelClock = 11
+        }
+
         public enum AcquireHardware
         {
             ACQUIRE_NONE = 3100,
@@ -116,7 +178,9 @@ namespace ObmeRel
             ACQUIRE_DIRECT_SHOW = 3008,
             ACQUIRE_GENIE = 3007,
             ACQUIRE_TAG = 3006,
-            ACQUIRE_IPORT = 3005
+            ACQUIRE_IPORT = 3005,
+            // Other names the callers use for the values above.
+            ACQUIRE_NO_SELECTION = -1, NoSelected = -1, DirectShow = ACQUIRE_DIRECT_SHOW, ITEC_PULSESTICK = ACQUIRE_DIRECT_SHOW, ACQ_HARDWARE_DS = ACQUIRE_DIRECT_SHOW, AVT = ACQUIRE_DIRECT_SHOW, DIRECT_SHOW = ACQUIRE_DIRECT_SHOW, USBWebCamera = ACQUIRE_DIRECT_SHOW, IDS_uEye = ACQUIRE_UEYE, QV_PULSESTEAK_500 = ACQUIRE_UEYE, UEYE = ACQUIRE_UEYE, ACQ_HARDWARE_UEYE = ACQUIRE_UEYE, UEYE_USB = ACQUIRE_UEYE, UeyeWebCamera = ACQUIRE_UEYE, Dalsa_Genie = ACQUIRE_GENIE, AVT_GIGE = ACQUIRE_GENIE, ACQUIRE_GENIE_DALSA = ACQUIRE_GENIE, ACQ_HARDWARE_TVG = ACQUIRE_GENIE, DALSA8X = ACQUIRE_GENIE, COHU = ACQUIRE_GENIE, cnGenie = ACQUIRE_GENIE, FrameGrabberDalsa = ACQUIRE_GENIE, ESP300Plus = ACQUIRE_IPORT, cnIport = ACQUIRE_IPORT, iPORT = ACQUIRE_IPORT, VnIWlrdrwd = ACQUIRE_IPORT, TimeDelay = ACQUIRE_TAG, DALSA4X = ACQUIRE_TAG, VnMWlrdrwd = ACQUIRE_TAG, VnPWlrdrwd = ACQUIRE_TAG, DO_NOTHING = ACQUIRE_NONE, NONE = ACQUIRE_NONE, cnNone = ACQUIRE_NONE, NoHardware = ACQUIRE_NONE, Demo = ACQUIRE_NONE, ACQUIRE_DEMO = ACQUIRE_NONE, FullBuffer = ACQUIRE_NONE, VnPWpp1e = ACQUIRE_NONE
         }
         /// <summary>
         /// Field holder for environment settings. The version numbers are static and shared by
@@ -129,6 +193,27 @@ namespace ObmeRel
             public static int iVersionMajor = 3;
             public static int iVersionMinor = 2;
             public static int iVersionTick = 0;
+
+            public EnvironInfo(Int64 oVisionEnv)
+            {
+                unsafe
+                {
+                    _oVisionEnv = (void*)oVisionEnv;
+                }
+                iDefaultImageSize = new int[2];
+            }
+
+            /// <summary>Reads the environment: its hardware and the cameras it found.</summary>
+            public unsafe int Inq()
+            {
+                return Module1.vsInqEnvironment((Int64)_oVisionEnv, this);
+            }
+
+            /// <summary>Writes the cameras' settings (enabled, properties, resolution) back to the environment.</summary>
+            public unsafe int Set()
+            {
+                return Module1.vsSetEnvironment((Int64)_oVisionEnv, this);
+            }
 
             public static string pcVersionString()
             {

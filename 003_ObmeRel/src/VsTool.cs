@@ -1,7 +1,7 @@
 namespace ObmeRel
 {
     // VsTool Rect Structure
-    public struct VsToolRect
+    public struct vbVsToolRect
     {
         /// <summary>
         /// A struct copy still shares this array, so writing to dCenter through one copy changes
@@ -11,10 +11,16 @@ namespace ObmeRel
         public double dAngle;
         public double dWidth;
         public double dHeight;
+
+        public enum RectComponent
+        {
+            eXPosition = 0,
+            eYPosition = 1
+        }
     }
 
     // VsTool St Rect Structure
-    public struct VsStRect
+    public struct vbVsStRect
     {
         public int lXMin;
         public int lYMin;
@@ -23,10 +29,10 @@ namespace ObmeRel
     }
 
     // VsTool Image Rect Structure
-    public class vsImRect
+    public struct vbVsImRect
     {
         /// <summary>
-        /// vsImRect is a class, so assignment shares one instance, unlike the two structs here.
+        /// A value type, as the other two rects: callers declare it without New and write into it.
         /// </summary>
         public int iX;
         public int iY;

@@ -1,0 +1,128 @@
+// Stand-in for the vision library's native core, which can't be had here (see NativeImage.cs).
+// What all tool structures share: which tool a structure is, the enum of its result flags, the
+// state a tool keeps between calls, and the pixels of a rotated rect.
+using System;
+using System.Collections.Generic;
+using System.Runtime.InteropServices;
+
+namespace ObmeRel
+{
+    /// <summary>A tool rect: centre, angle in degrees (clockwise on screen), width and height, in pixels.</summary>
+    [StructLayout(LayoutKind.Sequential)]
+    internal struct VsNRect
+    {
+        public double dX, dY, dAngle, dWidth, dHeight;
+
+        public static VsNRect From(vbVsToolRect r)
+        {
+            var n = new VsNRect { dAngle = r.dAngle, dWidth = r.dWidth, dHeight = r.dHeight };
+            if (r.dCenter != null) { n.dX = r.dCenter[0]; n.dY = r.dCenter[1]; }
+            return n;
+        }
+
+        public void To(ref vbVsToolRect r)
+        {
+            if (r.dCenter == null) r.dCenter = new double[2];
+            r.dCenter[0] = dX; r.dCenter[1] = dY; r.dAngle = dAngle; r.dWidth = dWidth; r.dHeight = dHeight;
+        }
+
+        /// <summary>The image point at (u, v) in the rect's own frame, whose origin is its centre.</summary>
+        public void ToImage(double u, double v, out double x, out double y)
+        {
+            double a = dAngle * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
+            x = dX + u * c - v * s;
+            y = dY + u * s + v * c;
+        }
+
+        public void ToRect(double x, double y, out double u, out double v)
+        {
+            double a = dAngle * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
+            u = (x - dX) * c + (y - dY) * s;
+            v = -(x - dX) * s + (y - dY) * c;
+        }
+    }
+
+    internal static unsafe class VsTools
+    {
+        public const int PixelCounter = 1, PixCntRot = 2, Histogram = 3, Projection = 4, Threshold = 5, Copy = 6,
+            Convolve = 7, GMorph = 8, BMorph = 9, Arithmetic = 10, Transform = 11, Boxcar = 12, AutoGainOffset = 13,
+            EdgeFilter = 14, EdgeLocator = 15, LineFitter = 16, ArcFitter = 17, Connectivity = 18, ClearGrip = 19,
+            SelfInspect = 20, FTemplate = 21, Finder = 22, CTemplate1D = 23, CTemplate2D = 24, Correlate = 25;
+
+        static readonly Dictionary<int, Type> flags = new Dictionary<int, Type>
+        {
+            { PixelCounter, typeof(ObmeRel.CountPixels.ResultFlags) }, { PixCntRot, typeof(CountRotPixels.ResultFlags) },
+            { Histogram, typeof(ObmeRel.Histogram.ResultFlags) }, { Projection, typeof(ObmeRel.Projection.ResultFlags) },
+            { Threshold, typeof(ObmeRel.Threshold.ResultFlags) }, { Copy, typeof(ObmeRel.Copy.ResultFlags) },
+            { Convolve, typeof(ObmeRel.Convolve.ResultFlags) }, { GMorph, typeof(ObmeRel.GMorph.ResultFlags) },
+            { BMorph, typeof(ObmeRel.BMorph.ResultFlags) }, { Arithmetic, typeof(ObmeRel.Arithmetic.ResultFlags) },
+            { Transform, typeof(ObmeRel.Transform.ResultFlags) }, { Boxcar, typeof(ObmeRel.Boxcar.ResultFlags) },
+            { AutoGainOffset, typeof(ObmeRel.AutoGainOffset.ResultFlags) }, { EdgeFilter, typeof(ObmeRel.EdgeFilter.ResultFlags) },
+            { EdgeLocator, typeof(ObmeRel.EdgeLocator.ResultFlags) }, { LineFitter, typeof(ObmeRel.LineFitter.ResultFlags) },
+            { ArcFitter, typeof(ObmeRel.ArcFitter.ResultFlags) }, { Connectivity, typeof(ObmeRel.Connectivity.ResultFlags) },
+            { ClearGrip, typeof(ObmeRel.ClearGrip.ResultFlags) }, { SelfInspect, typeof(SelfInspectRegion.ResultFlags) },
+            { FTemplate, typeof(ObmeRel.FTemplate.ResultFlags) }, { Finder, typeof(ObmeRel.Finder.ResultFlags) },
+            { CTemplate1D, typeof(ObmeRel.CTemplate1D.ResultFlags) }, { CTemplate2D, typeof(ObmeRel.CTemplate2D.ResultFlags) },
+            { Correlate, typeof(Correlate2D.ResultFlags) },
+        };
+
+        public static Type FlagsType(int tool)
+        {
+            Type t;
+            return flags.TryGetValue(tool, out t) ? t : null;
+        }
+
+        // The managed state a tool keeps between calls (blobs, templates, edge lists), by structure.
+        static readonly Dictionary<IntPtr, object> states = new Dictionary<IntPtr, object>();
+
+        public static T State<T>(void* tool) where T : class, new()
+        {
+            lock (states)
+            {
+                object o;
+                if (!states.TryGetValue((IntPtr)tool, out o) || !(o is T)) states[(IntPtr)tool] = o = new T();
+                return (T)o;
+            }
+        }
+
+        public static void Release(VsStHeader* tool)
+        {
+            lock (states) states.Remove((IntPtr)tool);
+        }
+
+        /// <summary>Starts a tool structure: its kind and image, and no flags.</summary>
+        public static void Init(VsStHeader* h, int tool, void* image, void* outImage)
+        {
+            h->iTool = tool;
+            h->iResultFlags = 0;
+            h->pImage = image;
+            h->pOutImage = outImage;
+        }
+
+        /// <summary>
+        /// Calls visit(x, y) for each pixel of the image inside the rect. Returns 0 when the rect lies
+        /// in the image, 1 when it was clipped, 2 when no pixel of it is in the image.
+        /// </summary>
+        public static int ForEachPixel(VsImage* im, VsNRect r, Action<int, int> visit)
+        {
+            var corners = VsGraphics.Corners(r.dX, r.dY, r.dWidth, r.dHeight, r.dAngle);
+            double x0 = double.MaxValue, y0 = double.MaxValue, x1 = double.MinValue, y1 = double.MinValue;
+            foreach (var p in corners)
+            {
+                x0 = Math.Min(x0, p.X); y0 = Math.Min(y0, p.Y); x1 = Math.Max(x1, p.X); y1 = Math.Max(y1, p.Y);
+            }
+            bool clipped = false, any = false;
+            for (int y = (int)Math.Floor(y0); y <= (int)Math.Ceiling(y1); y++)
+                for (int x = (int)Math.Floor(x0); x <= (int)Math.Ceiling(x1); x++)
+                {
+                    double u, v;
+                    r.ToRect(x, y, out u, out v);
+                    if (Math.Abs(u) > r.dWidth / 2 || Math.Abs(v) > r.dHeight / 2) continue;
+                    if (!VsImages.Inside(im, x, y)) { clipped = true; continue; }
+                    any = true;
+                    visit(x, y);
+                }
+            return !any ? 2 : clipped ? 1 : 0;
+        }
+    }
+}
