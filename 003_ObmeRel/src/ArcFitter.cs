@@ -123,6 +123,55 @@ namespace ObmeRel
             return iRetVal;
         }
 
+        unsafe void InitInputs()
+        {
+            dSearchMaxAngle = ptFitArc->dSearchMaxAngle;
+            sFindWhat = (FindWhat)ptFitArc->sFindWhat;
+            sGradDiffWidth = (short)ptFitArc->sGradDiffWidth;
+            sThresh = (short)ptFitArc->sThresh;
+            sBitPlane = 7;
+            sMaxEdgePoints = (short)ptFitArc->sMaxEdgePoints;
+            sMaxIterations = (short)ptFitArc->sMaxIterations;
+            dSigmaFilter = ptFitArc->dSigmaFilter;
+            dMinFilterDist = ptFitArc->dMinFilterDist;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptFitArc->dNominalX = dNominalCenter[0];
+            ptFitArc->dNominalY = dNominalCenter[1];
+            ptFitArc->dNominalRadius = dNominalRadius;
+            ptFitArc->dSearchRadiusRange = dSearchRadiusRange;
+            ptFitArc->dSearchMinAngle = dSearchMinAngle;
+            ptFitArc->dSearchMaxAngle = dSearchMaxAngle;
+            ptFitArc->sFindWhat = (int)sFindWhat;
+            ptFitArc->sUseWhichEdges = (int)sUseWhichEdges;
+            ptFitArc->lDesiredAlg = (int)lDesiredAlg;
+            ptFitArc->eDrawEdgePoints = (int)eDrawEdgePoints;
+            ptFitArc->sGradDiffWidth = sGradDiffWidth;
+            ptFitArc->sThresh = sThresh;
+            ptFitArc->yBrightCircle = yBrightCircle;
+            ptFitArc->sMaxEdgePoints = sMaxEdgePoints;
+            ptFitArc->eDisplayMode = (int)eDisplayMode;
+            ptFitArc->yDrawOnly = yDrawOnly;
+            ptFitArc->yDrawFittedArc = yDrawFittedArc;
+            ptFitArc->sMaxIterations = sMaxIterations;
+            ptFitArc->dSigmaFilter = dSigmaFilter;
+            ptFitArc->dMinFilterDist = dMinFilterDist;
+        }
+
+        unsafe void CopyOutputs(int yValid)
+        {
+            iResultFlags = (ResultFlags)ptFitArc->h.iResultFlags;
+            sNumEdgesFound = (short)ptFitArc->sNumEdgesFound;
+            sNumEdgesUsed = (short)ptFitArc->sNumEdgesUsed;
+            if (yValid == 0) return;
+            dFoundCenter[0] = ptFitArc->dFoundX;
+            dFoundCenter[1] = ptFitArc->dFoundY;
+            dFoundRadius = ptFitArc->dFoundRadius;
+            dRMS = ptFitArc->dRMS;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptFitArc)));

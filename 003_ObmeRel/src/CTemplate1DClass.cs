@@ -49,6 +49,29 @@ namespace ObmeRel
         public int[] iTemplateSizeInPixels = new int[2];
         public ResultFlags iResultFlags;
 
+        unsafe public CTemplate1D()
+        {
+            pt1DTemplate = (VsStCTemplate*)Module1.malloc((ulong)sizeof(VsStCTemplate));
+            pt1DTemplate->yIs1D = 1;
+            tToolRect.dCenter = new double[2];
+        }
+
+        unsafe void InitInputs()
+        {
+            tToolRect.dCenter = new double[2];
+            pt1DTemplate->tToolRect.To(ref tToolRect);
+            iDepth = pt1DTemplate->iDepth;
+            iTemplateSizeInPixels[0] = pt1DTemplate->iSizeX;
+            iTemplateSizeInPixels[1] = pt1DTemplate->iSizeY;
+        }
+
+        unsafe void CopyInputs()
+        {
+            pt1DTemplate->tToolRect = VsNRect.From(tToolRect);
+            pt1DTemplate->iDepth = iDepth;
+            pt1DTemplate->yIs1D = 1;
+        }
+
         unsafe public int SaveTemplate(String pcFileName)
         {
             // The name is converted to ANSI in unmanaged memory, so characters outside the system

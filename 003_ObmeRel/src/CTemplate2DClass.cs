@@ -49,6 +49,34 @@ namespace ObmeRel
 
         public ResultFlags iResultFlags;
 
+        unsafe public CTemplate2D()
+        {
+            pt2DTemplate = (VsStCTemplate*)Module1.malloc((ulong)sizeof(VsStCTemplate));
+            pt2DTemplate->yIs1D = 0;
+            tToolRect.dCenter = new double[2];
+        }
+
+        unsafe void InitInputs()
+        {
+            tToolRect.dCenter = new double[2];
+            pt2DTemplate->tToolRect.To(ref tToolRect);
+            iDepth = pt2DTemplate->iDepth;
+            tPixelRect.dCenter = new double[2];
+            pt2DTemplate->tPixelRect.To(ref tPixelRect);
+            dUserCenter[0] = pt2DTemplate->dUserX;
+            dUserCenter[1] = pt2DTemplate->dUserY;
+            iBuiltDepth = pt2DTemplate->iBuiltDepth;
+        }
+
+        unsafe void CopyInputs()
+        {
+            pt2DTemplate->tToolRect = VsNRect.From(tToolRect);
+            pt2DTemplate->iDepth = iDepth;
+            pt2DTemplate->yIs1D = 0;
+            pt2DTemplate->dUserX = dUserCenter[0];
+            pt2DTemplate->dUserY = dUserCenter[1];
+        }
+
         unsafe public int SaveTemplate(String pcFileName)
         {
             // The file name is marshalled as ANSI into unmanaged memory. Inputs are copied before

@@ -60,6 +60,41 @@ namespace ObmeRel
         /// Runs one clear-grip check. Inputs are pushed into the native structure first, so a field
         /// changed after DoIt returns has no effect until the next call.
         /// </summary>
+        /// <summary>The check for the gripper whose footprint is the mask's white pixels, made for position (x, y).</summary>
+        unsafe public ClearGrip(long oCamImage, byte[] pbMask, float fX, float fY)
+        {
+            ptClearGrip = (VsStClearGrip*)Module1.malloc((ulong)sizeof(VsStClearGrip));
+            _oCamImage = (void*)oCamImage;
+            int iRetVal = Module1.vsCreateClearGrip(_oCamImage, pbMask, fX, fY, ptClearGrip);
+            dCenterX = ptClearGrip->dCenterX;
+            dCenterY = ptClearGrip->dCenterY;
+            iEdgeThreshold = ptClearGrip->iEdgeThreshold;
+            if (iRetVal != 0)
+            {
+                iResultFlags = ResultFlags.CLEARGRIP_INVALID_CAM_IMAGE;
+            }
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptClearGrip->dAngle = dAngle;
+            ptClearGrip->dCenterX = dCenterX;
+            ptClearGrip->dCenterY = dCenterY;
+            ptClearGrip->iEdgeThreshold = iEdgeThreshold;
+            ptClearGrip->eDisplayMode = (int)eDisplayMode;
+            ptClearGrip->yShowBox = yShowBox;
+            ptClearGrip->iFootPrintShow = iFootPrintShow;
+            ptClearGrip->iShowStage = (int)iShowStage;
+        }
+
+        unsafe void CopyOutputs(int yUpdateMarkings)
+        {
+            iResultFlags = (ResultFlags)ptClearGrip->h.iResultFlags;
+            if (yUpdateMarkings == 0) return;
+            iArea = ptClearGrip->iArea;
+            iEdgeCount = ptClearGrip->iEdgeCount;
+        }
+
         unsafe public int DoIt()
         {
             CopyInputs();

@@ -191,6 +191,58 @@ namespace ObmeRel
             return Module1.vsGetConnectivityLongFeature(ptConnEnv, (int)eFeature);
         }
 
+        /// <summary>
+        /// The blob tool on the image's rect. iDisplay is the display mode (1 draws no graphics);
+        /// the table sizes bound what a run may find.
+        /// </summary>
+        public unsafe Connectivity(long oCamImage, vbVsToolRect tToolRect, int iDisplay, int iMaxBlobs, int iBlobTableSize, int iMaxRuns)
+        {
+            ptConnEnv = (VsStConnectivityEnviron*)Module1.malloc((ulong)sizeof(VsStConnectivityEnviron));
+            _oCamImage = (void*)oCamImage;
+            Module1.vsCreateConnectivity(_oCamImage, ptConnEnv);
+            ptConnEnv->iMaxBlobs = iMaxBlobs;
+            this.tToolRect = tToolRect;
+            eDisplayMode = (DisplayMode)(iDisplay == 1 ? 0 : iDisplay);
+            sBitPlane = (short)ptConnEnv->sBitPlane;
+            lBlackToWhite = ptConnEnv->lBlackToWhite;
+            lWhiteToBlack = ptConnEnv->lWhiteToBlack;
+            lMaxArea = ptConnEnv->lMaxArea;
+        }
+
+        /// <summary>Finds the blobs in the rect; FindConnectivityBlob then walks them.</summary>
+        public unsafe int DoIt()
+        {
+            ptConnEnv->tToolRect = VsNRect.From(tToolRect);
+            ptConnEnv->yThreshold = yThreshold;
+            ptConnEnv->yGrayscaleInput = yGrayscaleInput;
+            ptConnEnv->sBackground = sBackground;
+            ptConnEnv->sBitPlane = sBitPlane;
+            ptConnEnv->lWhiteToBlack = lWhiteToBlack;
+            ptConnEnv->lBlackToWhite = lBlackToWhite;
+            ptConnEnv->lMinArea = lMinArea;
+            ptConnEnv->lMaxArea = lMaxArea;
+            ptConnEnv->lMinHoleArea = lMinHoleArea;
+            ptConnEnv->eDisplayMode = (int)eDisplayMode;
+            int iRetVal = Module1.vsConnectivity(ptConnEnv);
+            iResultFlags = (ResultFlags)ptConnEnv->h.iResultFlags;
+            yBlobDiscarded = ptConnEnv->yBlobDiscarded;
+            iNumTopLevelBlobs = ptConnEnv->iNumTopLevelBlobs;
+            iNumTotalBlobs = ptConnEnv->iNumTotalBlobs;
+            return iRetVal;
+        }
+
+        /// <summary>The current blob's border as chain moves from startPt; the number of moves.</summary>
+        unsafe public int GetConnectivityBorderChain(ChainDirections[] eChain, double[] dStartPt)
+        {
+            int[] iChain = new int[eChain.Length];
+            int iCount = Module1.vsGetConnectivityBorderChain(ptConnEnv, iChain, dStartPt);
+            for (int i = 0; i < eChain.Length; i++)
+            {
+                eChain[i] = (ChainDirections)iChain[i];
+            }
+            return iCount;
+        }
+
         unsafe public String ErrorString()
         {
             return (Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptConnEnv))));

@@ -118,6 +118,56 @@ namespace ObmeRel
             this.CopyOutputs();
             return num;
         }
+        unsafe void InitInputs()
+        {
+            lDesiredAlg = (DesiredAlg)ptLocEdge->lDesiredAlg;
+            sThresh = ptLocEdge->sThresh;
+            sBitPlane = ptLocEdge->sBitPlane;
+            lDesiredGrads = (DesiredGrads)ptLocEdge->lDesiredGrads;
+            sDesiredEdgeNum = ptLocEdge->sDesiredEdgeNum;
+            sGradDiffWidth = ptLocEdge->sGradDiffWidth;
+            sWideRead = ptLocEdge->sWideRead;
+            eDisplayMode = (DisplayMode)ptLocEdge->eDisplayMode;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptLocEdge->dStartX = dStart[0];
+            ptLocEdge->dStartY = dStart[1];
+            ptLocEdge->dLength = dLength;
+            ptLocEdge->dAngle = dAngle;
+            ptLocEdge->lDesiredAlg = (int)lDesiredAlg;
+            ptLocEdge->sThresh = sThresh;
+            ptLocEdge->sBitPlane = sBitPlane;
+            ptLocEdge->lDesiredGrads = (int)lDesiredGrads;
+            ptLocEdge->sDesiredEdgeNum = sDesiredEdgeNum;
+            ptLocEdge->sGradDiffWidth = sGradDiffWidth;
+            ptLocEdge->sWideRead = sWideRead;
+            ptLocEdge->yPerspectiveAngle = yPerspectiveAngle;
+            ptLocEdge->yStraightenNeighborhoods = yStraightenNeighborhoods;
+            ptLocEdge->eDisplayMode = (int)eDisplayMode;
+            ptLocEdge->yDrawOnly = yDrawOnly;
+        }
+
+        unsafe void CopyOutputs()
+        {
+            iResultFlags = (ResultFlags)ptLocEdge->h.iResultFlags;
+            iNumPixVals = ptLocEdge->iNumPixVals;
+            iNumEdges = ptLocEdge->iNumEdges;
+            for (int i = 0; i < iNumPixVals && i < psPixVals.Length; i++)
+            {
+                psPixVals[i] = ptLocEdge->psPixVals[i];
+            }
+            for (int i = 0; i < iNumEdges && i < pfEdgeLocs.Length; i++)
+            {
+                pfEdgeLocs[i] = ptLocEdge->pfEdgeLocs[i];
+                pdEdgeCoords[2 * i] = ptLocEdge->pdEdgeCoords[2 * i];
+                pdEdgeCoords[2 * i + 1] = ptLocEdge->pdEdgeCoords[2 * i + 1];
+                psEdgeMags[i] = ptLocEdge->psEdgeMags[i];
+            }
+            dActualAngle = ptLocEdge->dActualAngle;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi((IntPtr)Module1.vsErrorString(ptLocEdge));

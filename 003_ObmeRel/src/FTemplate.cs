@@ -119,6 +119,139 @@ namespace ObmeRel
             Marshal.FreeHGlobal(new IntPtr(pcFileName_2p));
         }
 
+        /// <summary>Trains a template from the image's pixels in the rect, for the angle and scale ranges.</summary>
+        public unsafe FTemplate(long oCamImage, vbVsToolRect vbToolRect, int iDepth, double dMinAngle, double dMaxAngle, double[] dMinScale, double[] dMaxScale)
+        {
+            _oCamImage = (void*)oCamImage;
+            ptFTemplate_priv = (VsStFTemplate*)Module1.malloc((ulong)sizeof(VsStFTemplate));
+            iNPoints = new int[3];
+            dPixelToMM = new double[3, 3];
+            tPixelRect.dCenter = new double[2];
+            Module1.vsInitFTemplate(_oCamImage, ptFTemplate_priv);
+            InitInputs_priv();
+            tToolRect = vbToolRect;
+            this.iDepth = iDepth;
+            this.dMinAngle = dMinAngle;
+            this.dMaxAngle = dMaxAngle;
+            this.dMinScale = new double[] { dMinScale[0], dMinScale[1] };
+            this.dMaxScale = new double[] { dMaxScale[0], dMaxScale[1] };
+            CopyInputs_priv();
+            int iRetVal = Module1.vsTrainFTemplate(_oCamImage, ptFTemplate_priv);
+            CopyOutputs_priv(iRetVal == 0 ? 1 : 0);
+        }
+
+        /// <summary>The settings as the template holds them.</summary>
+        unsafe void InitInputs_priv()
+        {
+            VsStFTemplate* t = ptFTemplate_priv;
+            tToolRect.dCenter = new double[2];
+            t->tToolRect.To(ref tToolRect);
+            iDepth = t->iDepth;
+            iPyramidType = (PyramidType)t->iPyramidType;
+            dMinAngle = t->dMinAngle;
+            dMaxAngle = t->dMaxAngle;
+            dMinScale = new double[] { t->dMinScaleX, t->dMinScaleY };
+            dMaxScale = new double[] { t->dMaxScaleX, t->dMaxScaleY };
+            yUniformScaling = t->yUniformScaling;
+            iSpeed = t->iSpeed;
+            iTemplateType = (TemplateType)t->iTemplateType;
+            yMultiLayerBuildup = t->yMultiLayerBuildup;
+            dLoResMinScore = t->dLoResMinScore;
+            dHiResMinScore = t->dHiResMinScore;
+            iAccuracy = t->iAccuracy;
+            iIgnoreValuesAbove = t->iIgnoreValuesAbove;
+            iIgnoreValuesBelow = t->iIgnoreValuesBelow;
+            iCorrelationType = (CorrelationType)t->iCorrelationType;
+            dGainFactor = t->dGainFactor;
+            iOffsetValue = t->iOffsetValue;
+            yAllowNegatives = t->yAllowNegatives;
+            iMinimumPyramidDepth = t->iMinimumPyramidDepth;
+            iMaxResultPoints = t->iMaxResultPoints;
+            yComputeTrueNgcScore = t->yComputeTrueNgcScore;
+        }
+
+        /// <summary>The settings, and an edited mask of the template's size, to the template.</summary>
+        internal unsafe void CopyInputs_priv()
+        {
+            VsStFTemplate* t = ptFTemplate_priv;
+            t->tToolRect = VsNRect.From(tToolRect);
+            t->iDepth = iDepth;
+            t->iPyramidType = (int)iPyramidType;
+            t->dMinAngle = dMinAngle;
+            t->dMaxAngle = dMaxAngle;
+            t->dMinScaleX = dMinScale[0];
+            t->dMinScaleY = dMinScale[1];
+            t->dMaxScaleX = dMaxScale[0];
+            t->dMaxScaleY = dMaxScale[1];
+            t->yUniformScaling = yUniformScaling;
+            t->iSpeed = iSpeed;
+            t->iTemplateType = (int)iTemplateType;
+            t->yMultiLayerBuildup = yMultiLayerBuildup;
+            t->dLoResMinScore = dLoResMinScore;
+            t->dHiResMinScore = dHiResMinScore;
+            t->iAccuracy = iAccuracy;
+            t->iIgnoreValuesAbove = iIgnoreValuesAbove;
+            t->iIgnoreValuesBelow = iIgnoreValuesBelow;
+            t->iCorrelationType = (int)iCorrelationType;
+            t->dGainFactor = dGainFactor;
+            t->iOffsetValue = iOffsetValue;
+            t->yAllowNegatives = yAllowNegatives;
+            t->iMinimumPyramidDepth = iMinimumPyramidDepth;
+            t->iMaxResultPoints = iMaxResultPoints;
+            t->yComputeTrueNgcScore = yComputeTrueNgcScore;
+            if (pbMask != null && t->pbMask != null && pbMask.GetLength(0) >= t->iHeight && pbMask.GetLength(1) >= t->iWidth)
+            {
+                for (int j = 0; j < t->iHeight; j++)
+                    for (int i = 0; i < t->iWidth; i++)
+                        t->pbMask[j * t->iWidth + i] = pbMask[j, i];
+            }
+        }
+
+        /// <summary>The template's flags, pixels, mask, calibration and matches.</summary>
+        internal unsafe void CopyOutputs_priv(int yValid)
+        {
+            VsStFTemplate* t = ptFTemplate_priv;
+            iResultFlags = (ResultFlags)t->h.iResultFlags;
+            if (t->yTrained == 0)
+            {
+                iResultFlags |= ResultFlags.FTEMPLATE_NOT_TRAINED;
+            }
+            if (yValid == 0) return;
+            tPixelRect.dCenter = new double[2];
+            t->tPixelRect.To(ref tPixelRect);
+            pbTemplate = new byte[t->iHeight, t->iWidth];
+            pbMask = new byte[t->iHeight, t->iWidth];
+            for (int j = 0; j < t->iHeight; j++)
+                for (int i = 0; i < t->iWidth; i++)
+                {
+                    pbTemplate[j, i] = t->pbPixels[j * t->iWidth + i];
+                    pbMask[j, i] = t->pbMask[j * t->iWidth + i];
+                }
+            for (int i = 0; i < 9; i++)
+            {
+                dPixelToMM[i / 3, i % 3] = t->dPixelToMM[i];
+            }
+            dTargetAngle = t->dTargetAngle;
+            yCalibrated = t->yCalibrated;
+            yOriginLL = t->yOriginLL;
+            iNumResultPoints = t->iNumResultPoints;
+            AllocResultPoints();
+            for (int i = 0; i < iNumResultPoints; i++)
+            {
+                ptFPoint[i].dLoc[0] = t->dResults[5 * i];
+                ptFPoint[i].dLoc[1] = t->dResults[5 * i + 1];
+                ptFPoint[i].dOrientation = t->dResults[5 * i + 2];
+                ptFPoint[i].dScale[0] = ptFPoint[i].dScale[1] = t->dResults[5 * i + 3];
+                ptFPoint[i].dScore = t->dResults[5 * i + 4];
+            }
+        }
+
+        /// <summary>Draws the template into the image over its rect.</summary>
+        public unsafe int ShowFTemplate(void* oCamImage)
+        {
+            return Module1.vsShowFTemplate(oCamImage, ptFTemplate_priv);
+        }
+
         public unsafe int SaveFTemplate(string pcFileName)
         {
             var pcFileName_2p = (sbyte*)Marshal.StringToHGlobalAnsi(pcFileName);

@@ -76,6 +76,83 @@ namespace ObmeRel
             Plan(oCamImage, vbToolRect, iNumTemplates, ref ptFTemplates, (double)(20));
         }
 
+        public unsafe Finder()
+        {
+            ptFinder = (VsStFinder*)Module1.malloc((ulong)sizeof(VsStFinder));
+            tToolRect.dCenter = new double[2];
+            Module1.vsInitFinder(null, ptFinder);
+            dTimeout = ptFinder->dTimeout;
+        }
+
+        /// <summary>
+        /// Sets the image, the search rect and the templates to search for (iNumTemplates of them,
+        /// all when 0); 0 when each template is trained.
+        /// </summary>
+        public unsafe int Plan(long oCamImage, vbVsToolRect vbToolRect, int iNumTemplates, ref FTemplate[] ptFTemplates, double dTimeOut)
+        {
+            if (ptFinder->h.iTool != VsTools.Finder)
+            {
+                Module1.vsInitFinder(null, ptFinder);
+            }
+            _oCamImage = (void*)oCamImage;
+            ptFinder->h.pImage = _oCamImage;
+            tToolRect = vbToolRect;
+            dTimeout = dTimeOut;
+            iResultFlags = ResultFlags.OK;
+            if (!VsImages.IsImage(_oCamImage))
+            {
+                iResultFlags = ResultFlags.FINDER_INVALID_CAM_IMAGE;
+            }
+            else if (ptFTemplates == null || iNumTemplates > ptFTemplates.Length)
+            {
+                iResultFlags = ResultFlags.FINDER_INVALID_NUMBER_OF_TEMPLATES;
+            }
+            else
+            {
+                int n = iNumTemplates > 0 ? iNumTemplates : ptFTemplates.Length;
+                for (int i = 0; i < n; i++)
+                {
+                    if (ptFTemplates[i] == null || ptFTemplates[i].ptFTemplate_priv->yTrained == 0)
+                    {
+                        iResultFlags = ResultFlags.FINDER_INVALID_TEMPLATE;
+                    }
+                }
+            }
+            iPlanned = iResultFlags == ResultFlags.OK ? 1 : 0;
+            ptFinder->h.iResultFlags = (int)iResultFlags;
+            return (int)iResultFlags;
+        }
+
+        /// <summary>Searches the rect for the templates; each template's ptFPoint gets its matches.</summary>
+        public unsafe int Find(int iNumTemplates, FTemplate[] ptFTemplates)
+        {
+            if (iPlanned == 0)
+            {
+                return (int)iResultFlags;
+            }
+            ptFinder->tToolRect = VsNRect.From(tToolRect);
+            ptFinder->eDisplayMode = (int)eDisplayMode;
+            ptFinder->yDisplayCross = yDisplayCross;
+            ptFinder->yDisplayTemplatePts = yDisplayTemplatePts;
+            ptFinder->iMatchesToFind = iMatchesToFind;
+            ptFinder->dTimeout = dTimeout;
+            NativeMethods.vsEraseToolGraphics(ptFinder);
+            int iFlags = 0;
+            int n = iNumTemplates > 0 ? Math.Min(iNumTemplates, ptFTemplates.Length) : ptFTemplates.Length;
+            double dTime = 0;
+            for (int i = 0; i < n; i++)
+            {
+                ptFTemplates[i].CopyInputs_priv();
+                iFlags |= Module1.vsFindTemplate(ptFinder, ptFTemplates[i].ptFTemplate_priv);
+                ptFTemplates[i].CopyOutputs_priv(1);
+                dTime += ptFinder->dRecogTime;
+            }
+            dRecogTime = dTime;
+            iResultFlags = (ResultFlags)iFlags;
+            ptFinder->h.iResultFlags = iFlags;
+            return (iFlags & 0xFFFF) == 0 ? 0 : -1;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptFinder)));

@@ -122,6 +122,52 @@ namespace ObmeRel
             return iRetVal;
         }
 
+        unsafe void InitInputs()
+        {
+            sUseWhichEdges = (UseWhichEdges)ptFitLine->sUseWhichEdges;
+            sMaxEdgePoints = (short)ptFitLine->sMaxEdgePoints;
+            lDesiredAlg = ptFitLine->lDesiredAlg;
+            sGradDiffWidth = (short)ptFitLine->sGradDiffWidth;
+            sThresh = (short)ptFitLine->sThresh;
+            sBitPlane = 7;
+            sMaxIterations = (short)ptFitLine->sMaxIterations;
+            dSigmaFilter = ptFitLine->dSigmaFilter;
+            dMinFilterDist = ptFitLine->dMinFilterDist;
+            iMinPercentEdges = ptFitLine->iMinPercentEdges;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptFitLine->tToolRect = VsNRect.From(tToolRect);
+            ptFitLine->sUseWhichEdges = (int)sUseWhichEdges;
+            ptFitLine->sMaxEdgePoints = sMaxEdgePoints;
+            ptFitLine->lDesiredAlg = lDesiredAlg;
+            ptFitLine->sGradDiffWidth = sGradDiffWidth;
+            ptFitLine->sThresh = sThresh;
+            ptFitLine->eDisplayMode = (int)eDisplayMode;
+            ptFitLine->yDrawOnly = yDrawOnly;
+            ptFitLine->yDrawFittedLineOnly = yDrawFittedLineOnly;
+            ptFitLine->sMaxIterations = sMaxIterations;
+            ptFitLine->sBiasFilter = (int)sBiasFilter;
+            ptFitLine->eDrawEdgePoints = (int)eDrawEdgePoints;
+            ptFitLine->dSigmaFilter = dSigmaFilter;
+            ptFitLine->dMinFilterDist = dMinFilterDist;
+            ptFitLine->iMinPercentEdges = iMinPercentEdges;
+            ptFitLine->dAllowedAngularRange = dAllowedAngularRange;
+        }
+
+        unsafe void CopyOutputs(int yValid)
+        {
+            iResultFlags = (ResultFlags)ptFitLine->h.iResultFlags;
+            sNumEdgesFound = (short)ptFitLine->sNumEdgesFound;
+            sNumEdgesUsed = (short)ptFitLine->sNumEdgesUsed;
+            if (yValid == 0) return;
+            dFoundCenter[0] = ptFitLine->dFoundX;
+            dFoundCenter[1] = ptFitLine->dFoundY;
+            dFoundAngle = ptFitLine->dFoundAngle;
+            dRMS = ptFitLine->dRMS;
+        }
+
         public unsafe string ErrorString()
         {
             return Marshal.PtrToStringAnsi(new IntPtr(Module1.vsErrorString(ptFitLine)));

@@ -72,6 +72,45 @@ namespace ObmeRel
         /// <summary>
         /// Returns the native code directly, and no managed fields are copied either way.
         /// </summary>
+        unsafe void InitInputs()
+        {
+            iEdgeThreshold = ptSelfInspect->iEdgeThreshold;
+            iBlackToWhite = ptSelfInspect->iBlackToWhite;
+            iWhiteToBlack = ptSelfInspect->iWhiteToBlack;
+        }
+
+        unsafe void CopyInputs()
+        {
+            ptSelfInspect->yEdgeProcessing = yEdgeProcessing;
+            ptSelfInspect->iEdgeThreshold = iEdgeThreshold;
+            ptSelfInspect->iBlackToWhite = iBlackToWhite;
+            ptSelfInspect->iWhiteToBlack = iWhiteToBlack;
+            ptSelfInspect->iNumErosions = iNumErosions;
+            ptSelfInspect->iShowStage = (int)iShowStage;
+        }
+
+        /// <summary>Adds a boundary line through the point at the angle (degrees).</summary>
+        public unsafe int AddLineToSelfInspect(double[] dPoint, double dAngle)
+        {
+            return Module1.vsAddSelfInspectBoundary(ptSelfInspect, new double[] { dPoint[0], dPoint[1], dAngle, 0 });
+        }
+
+        /// <summary>Adds a boundary arc of the circle between the angles (degrees).</summary>
+        public unsafe int AddArcToSelfInspect(double[] dCenter, double dRadius, double dMinAngle, double dMaxAngle)
+        {
+            return Module1.vsAddSelfInspectBoundary(ptSelfInspect, new double[] { dCenter[0], dCenter[1], dRadius, 1, dMinAngle, dMaxAngle });
+        }
+
+        /// <summary>Marks the region the boundaries enclose into the output image; then starts a new sequence.</summary>
+        public unsafe int DoIt()
+        {
+            CopyInputs();
+            int iRetVal = Module1.vsSelfInspectRegion(ptSelfInspect);
+            iResultFlags = (ResultFlags)ptSelfInspect->h.iResultFlags;
+            Module1.vsResetSelfInspectSequence(ptSelfInspect);
+            return iRetVal;
+        }
+
         public unsafe int ResetSelfInspectSequence()
         {
             return Module1.vsResetSelfInspectSequence(ptSelfInspect);

@@ -29,6 +29,12 @@ namespace ObmeRel
             THRESHOLD_SMALL_CHANGE = 0x00040000, //A small change in value
         }
 
+        /// <summary>The input or output bit plane that the callers name: the gray image's most significant bit.</summary>
+        public enum Mode
+        {
+            Threshold = 7
+        }
+
         unsafe private VsStThreshold* ptThreshold;
         unsafe private void* _oInCamImage;
         unsafe private void* _oOutCamImage;

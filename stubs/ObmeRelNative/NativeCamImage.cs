@@ -182,7 +182,7 @@ namespace ObmeRel
                     if (type == 5)
                     {
                         var p = new EncoderParameters(1);
-                        p.Param[0] = new EncoderParameter(Encoder.Quality, (long)(quality > 0 ? Math.Min(quality, 100) : 90));
+                        p.Param[0] = new EncoderParameter(System.Drawing.Imaging.Encoder.Quality, (long)(quality > 0 ? Math.Min(quality, 100) : 90));
                         b.Save(LocalPath(file), Array.Find(ImageCodecInfo.GetImageEncoders(), c => c.FormatID == ImageFormat.Jpeg.Guid), p);
                     }
                     else b.Save(LocalPath(file), format);

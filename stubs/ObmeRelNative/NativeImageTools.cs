@@ -304,8 +304,8 @@ namespace ObmeRel
             double[] m = new double[9];
             for (int i = 0; i < 9; i++) m[i] = t->dTrans[i];
             bool bilinear = t->yBilinear != 0;
-            return Start(&t->h, &t->a, (int)Transform.ResultFlags.TRANSFORM_INVALID_CAM_IMAGE, (int)Transform.ResultFlags.TRANSFORM_INVALID_INPUT_RECT,
-                (int)Transform.ResultFlags.TRANSFORM_INPUT_RECT_CLIPPED, (x, y) =>
+            return Start(&t->h, &t->a, (int)ObmeRel.Transform.ResultFlags.TRANSFORM_INVALID_CAM_IMAGE, (int)ObmeRel.Transform.ResultFlags.TRANSFORM_INVALID_INPUT_RECT,
+                (int)ObmeRel.Transform.ResultFlags.TRANSFORM_INPUT_RECT_CLIPPED, (x, y) =>
             {
                 double sx = m[0] * x + m[1] * y + m[2], sy = m[3] * x + m[4] * y + m[5];
                 return bilinear ? (int)Math.Round(VsImages.Sample(im, sx, sy)) : Gray(im, (int)Math.Round(sx), (int)Math.Round(sy));

@@ -9,7 +9,7 @@ namespace ObmeRel
 {
     /// <summary>The head of every tool structure: which tool it is and its last result flags.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal unsafe struct VsStHeader
+    public unsafe struct VsStHeader
     {
         public int iTool;
         public int iResultFlags;

@@ -9,7 +9,7 @@ namespace ObmeRel
 {
     /// <summary>A tool rect: centre, angle in degrees (clockwise on screen), width and height, in pixels.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal struct VsNRect
+    public struct VsNRect
     {
         public double dX, dY, dAngle, dWidth, dHeight;
 
@@ -87,6 +87,8 @@ namespace ObmeRel
 
         public static void Release(VsStHeader* tool)
         {
+            if (tool->iTool == EdgeLocator) Module1.FreeEdgeLocator((VsStEdgeLocator*)tool);
+            if (tool->iTool == FTemplate) Module1.FreeFTemplate((VsStFTemplate*)tool);
             lock (states) states.Remove((IntPtr)tool);
         }
 
