@@ -77,7 +77,7 @@ namespace ObmeRel
                 {
                     double u, v;
                     r.ToRect(x + x0, y + y0, out u, out v);
-                    inRect[x, y] = Math.Abs(u) <= r.dWidth / 2 && Math.Abs(v) <= r.dHeight / 2;
+                    inRect[x, y] = u >= -r.dWidth / 2 && u < r.dWidth / 2 && v >= -r.dHeight / 2 && v < r.dHeight / 2;
                     fg[x, y] = inRect[x, y] && foreground(x + x0, y + y0);
                 }
             discarded = false;
@@ -225,7 +225,7 @@ namespace ObmeRel
         public static int vsFindConnectivityBlobAtLoc(VsStConnectivityEnviron* t, double x, double y)
         {
             VsBlobs b = Blobs(t);
-            int lx = (int)Math.Round(x) - b.iX0, ly = (int)Math.Round(y) - b.iY0;
+            int lx = VsImages.Px(x) - b.iX0, ly = VsImages.Px(y) - b.iY0;
             if (b.labels == null || lx < 0 || ly < 0 || lx >= b.labels.GetLength(0) || ly >= b.labels.GetLength(1)) return (int)Connectivity.ResultFlags.CONN_NO_CURRENT_BLOB;
             int label = b.labels[lx, ly] - 1;
             if (label < 0 || b.blobs[label].iIndex < 0) return (int)Connectivity.ResultFlags.CONN_NO_CURRENT_BLOB;
@@ -304,7 +304,7 @@ namespace ObmeRel
                     foreach (VsBlob o in all.blobs) if (o != b && o.iIndex >= 0 && o.iParent == b.iParent) return 1;
                     return 0;
                 case Connectivity.Feature.CONN_NUM_BND_SEGS: return b.iPerimeter;
-                default: return (int)Math.Round(vsGetConnectivityDoubleFeature(t, feature));
+                default: return VsImages.Px(vsGetConnectivityDoubleFeature(t, feature));
             }
         }
 
@@ -392,7 +392,7 @@ namespace ObmeRel
                     if (m.mask[my * m.iWidth + mx] < 128) continue;
                     maskPixels++;
                     double u = mx - t->dMaskX, v = my - t->dMaskY;
-                    int x = (int)Math.Round(t->dCenterX + u * c - v * s), y = (int)Math.Round(t->dCenterY + u * s + v * c);
+                    int x = VsImages.Px(t->dCenterX + u * c - v * s), y = VsImages.Px(t->dCenterY + u * s + v * c);
                     if (!VsImages.Inside(im, x, y)) { clipped = true; continue; }
                     if (!seen.Add((long)y * im->iWidth + x)) continue;
                     t->iArea++;

@@ -100,7 +100,7 @@ namespace ObmeRel
         {
             if (!VsImages.IsImage(image)) return -1;
             VsImage* im = (VsImage*)image;
-            int w = (int)Math.Round(r.dWidth), h = (int)Math.Round(r.dHeight), rc = 0;
+            int w = VsImages.Px(r.dWidth), h = VsImages.Px(r.dHeight), rc = 0;
             if (depth < 1) depth = 1;
             if (buf == null || buf.Length < w * h * depth) return -2;
             for (int j = 0; j < h; j++)
@@ -108,7 +108,7 @@ namespace ObmeRel
                 {
                     double x, y;
                     r.ToImage(i - (w - 1) / 2.0, j - (h - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y), v = 0;
+                    int px = VsImages.Px(x), py = VsImages.Px(y), v = 0;
                     if (VsImages.Inside(im, px, py)) v = depth == 1 ? VsImages.Gray(im, px, py) : VsImages.Read(im, px, py);
                     else rc = 1;
                     for (int b = 0; b < depth; b++) buf[(j * w + i) * depth + b] = (byte)(v >> (8 * b));
@@ -120,14 +120,14 @@ namespace ObmeRel
         {
             if (!VsImages.IsImage(image)) return -1;
             VsImage* im = (VsImage*)image;
-            int w = (int)Math.Round(r.dWidth), h = (int)Math.Round(r.dHeight), rc = 0;
+            int w = VsImages.Px(r.dWidth), h = VsImages.Px(r.dHeight), rc = 0;
             if (buf == null || buf.Length < w * h) return -2;
             for (int j = 0; j < h; j++)
                 for (int i = 0; i < w; i++)
                 {
                     double x, y;
                     r.ToImage(i - (w - 1) / 2.0, j - (h - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y);
+                    int px = VsImages.Px(x), py = VsImages.Px(y);
                     if (VsImages.Inside(im, px, py)) VsImages.Write(im, px, py, buf[j * w + i] * (im->iBytesPerPixel == 4 ? 0x010101 : 1));
                     else rc = 1;
                 }

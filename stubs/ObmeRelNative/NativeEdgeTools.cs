@@ -95,7 +95,7 @@ namespace ObmeRel
                 if (m < Math.Max(1, threshold) || m < Math.Abs(g[i - 1]) || m <= Math.Abs(g[i + 1])) continue;
                 if (polarity == 2 && g[i] <= 0 || polarity == 3 && g[i] >= 0) continue;
                 double l = Math.Abs(g[i - 1]), r = Math.Abs(g[i + 1]), d = l - 2 * m + r;
-                edges.Add(new Edge { dPos = i + (d != 0 ? 0.5 * (l - r) / d : 0), iMag = (int)Math.Round(g[i]) });
+                edges.Add(new Edge { dPos = i + (d != 0 ? 0.5 * (l - r) / d : 0), iMag = VsImages.Px(g[i]) });
             }
             return edges;
         }
@@ -137,7 +137,7 @@ namespace ObmeRel
                 t->h.iResultFlags = (int)EdgeLocator.ResultFlags.EDGE_PATHOUTSIDERECT;
                 return -1;
             }
-            int n = (int)Math.Round(t->dLength) + 1, flags = 0;
+            int n = VsImages.Px(t->dLength) + 1, flags = 0;
             if (n > t->iMaxNumPixels) { n = t->iMaxNumPixels; flags |= (int)EdgeLocator.ResultFlags.EDGE_PIXVALOVERFLOW; }
             if (n < 3) { t->h.iResultFlags = (int)EdgeLocator.ResultFlags.EDGE_CLIPPED_TOO_SHORT; return -1; }
             bool cs, ce;
@@ -155,7 +155,7 @@ namespace ObmeRel
                     bool up = p[i - 1] < t->sThresh && p[i] >= t->sThresh, down = p[i - 1] >= t->sThresh && p[i] < t->sThresh;
                     if (!up && !down || t->lDesiredGrads == 2 && !up || t->lDesiredGrads == 3 && !down) continue;
                     double f = t->lDesiredAlg == 2 ? (t->sThresh - p[i - 1]) / (p[i] - p[i - 1]) : 1;
-                    edges.Add(new Edge { dPos = i - 1 + f, iMag = (int)Math.Round(p[i] - p[i - 1]) });
+                    edges.Add(new Edge { dPos = i - 1 + f, iMag = VsImages.Px(p[i] - p[i - 1]) });
                 }
             }
             else edges = Edges(p, t->sGradDiffWidth, t->sThresh, t->lDesiredGrads);
@@ -233,7 +233,7 @@ namespace ObmeRel
                 double u = -r.dWidth / 2 + r.dWidth * (k + 0.5) / scans, x0, y0;
                 r.ToImage(u, -r.dHeight / 2, out x0, out y0);
                 bool cs, ce;
-                int n = (int)Math.Round(r.dHeight);
+                int n = VsImages.Px(r.dHeight);
                 double[] p = Profile(im, x0, y0, r.dAngle + 90, n, 1, out cs, out ce);
                 if (cs || ce) flags |= (int)LineFitter.ResultFlags.FITLINE_RECT_CLIPPED;
                 List<Edge> e = Edges(p, t->sGradDiffWidth, t->sThresh, polarity);
@@ -333,7 +333,7 @@ namespace ObmeRel
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)ArcFitter.ResultFlags.FITARC_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
             double r0 = Math.Max(0, t->dNominalRadius - t->dSearchRadiusRange / 2);
-            int n = Math.Max(3, (int)Math.Round(t->dSearchRadiusRange)), scans = Math.Max(3, t->sMaxEdgePoints);
+            int n = Math.Max(3, VsImages.Px(t->dSearchRadiusRange)), scans = Math.Max(3, t->sMaxEdgePoints);
             int polarity = t->yBrightCircle != 0 ? 3 : 2;
             double span = t->dSearchMaxAngle - t->dSearchMinAngle;
             if (span <= 0) span += 360;

@@ -137,6 +137,12 @@ namespace ObmeRel
             Marshal.FreeHGlobal((IntPtr)im);
         }
 
+        /// <summary>The pixel a coordinate falls in: pixel n covers n - 0.5 up to n + 0.5.</summary>
+        public static int Px(double d)
+        {
+            return (int)Math.Floor(d + 0.5);
+        }
+
         public static bool Inside(VsImage* im, int x, int y)
         {
             return x >= 0 && y >= 0 && x < im->iWidth && y < im->iHeight;

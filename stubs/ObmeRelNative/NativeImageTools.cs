@@ -112,7 +112,7 @@ namespace ObmeRel
         {
             VsImage* inIm = (VsImage*)h->pImage, outIm = (VsImage*)h->pOutImage;
             VsNRect r = a->tToolRect;
-            int w = Math.Max(1, (int)Math.Round(r.dWidth)), ht = Math.Max(1, (int)Math.Round(r.dHeight));
+            int w = Math.Max(1, VsImages.Px(r.dWidth)), ht = Math.Max(1, VsImages.Px(r.dHeight));
             var result = new int[w * ht];
             var inside = new bool[w * ht];
             bool clipped = false, any = false;
@@ -121,13 +121,13 @@ namespace ObmeRel
                 {
                     double x, y;
                     r.ToImage(i - (w - 1) / 2.0, j - (ht - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y);
+                    int px = VsImages.Px(x), py = VsImages.Px(y);
                     if (!VsImages.Inside(inIm, px, py)) { clipped = true; continue; }
                     inside[j * w + i] = any = true;
                     result[j * w + i] = value(px, py);
                 }
             if (!any) return 2;
-            int ox = (int)Math.Round(a->dOutX - (w - 1) / 2.0), oy = (int)Math.Round(a->dOutY - (ht - 1) / 2.0);
+            int ox = VsImages.Px(a->dOutX - (w - 1) / 2.0), oy = VsImages.Px(a->dOutY - (ht - 1) / 2.0);
             int bit = 1 << Math.Max(0, Math.Min(7, a->iOutBitPlane));
             for (int j = 0; j < ht; j++)
                 for (int i = 0; i < w; i++)
@@ -190,7 +190,7 @@ namespace ObmeRel
                     r.ToRect(x, y, out u, out w);
                     double sx, sy;
                     r.ToImage(h ? -u : u, v ? -w : w, out sx, out sy);
-                    return Gray(im, (int)Math.Round(sx), (int)Math.Round(sy));
+                    return Gray(im, VsImages.Px(sx), VsImages.Px(sy));
                 });
         }
 
@@ -277,7 +277,7 @@ namespace ObmeRel
             return Start(&t->h, &t->a, (int)Arithmetic.ResultFlags.ARITH_INVALID_CAM_IMAGE, (int)Arithmetic.ResultFlags.ARITH_RECT_OUT_BOUND,
                 (int)Arithmetic.ResultFlags.ARITH_RECT_CLIPPED, (x, y) =>
             {
-                int va = Gray(a, x, y), vb = Gray(b, (int)Math.Round(x + dx), (int)Math.Round(y + dy)), v;
+                int va = Gray(a, x, y), vb = Gray(b, VsImages.Px(x + dx), VsImages.Px(y + dy)), v;
                 switch (op)
                 {
                     case 0: v = va + vb; break;
@@ -308,7 +308,7 @@ namespace ObmeRel
                 (int)ObmeRel.Transform.ResultFlags.TRANSFORM_INPUT_RECT_CLIPPED, (x, y) =>
             {
                 double sx = m[0] * x + m[1] * y + m[2], sy = m[3] * x + m[4] * y + m[5];
-                return bilinear ? (int)Math.Round(VsImages.Sample(im, sx, sy)) : Gray(im, (int)Math.Round(sx), (int)Math.Round(sy));
+                return bilinear ? VsImages.Px(VsImages.Sample(im, sx, sy)) : Gray(im, VsImages.Px(sx), VsImages.Px(sy));
             });
         }
 
@@ -371,7 +371,7 @@ namespace ObmeRel
                 double g = t->dGain, o = t->dOffset;
                 t->h.pOutImage = t->h.pImage;
                 t->a.dOutX = t->a.tToolRect.dX; t->a.dOutY = t->a.tToolRect.dY;
-                MapArea(&t->h, &t->a, (x, y) => (int)Math.Round(VsImages.Gray(im, x, y) * g + o));
+                MapArea(&t->h, &t->a, (x, y) => VsImages.Px(VsImages.Gray(im, x, y) * g + o));
             }
             return 0;
         }

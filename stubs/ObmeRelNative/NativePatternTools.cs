@@ -99,7 +99,7 @@ namespace ObmeRel
             if (t->dMaxAngle < t->dMinAngle) { t->h.iResultFlags = (int)FTemplate.ResultFlags.FTEMPLATE_INVALID_ANGLES; return -1; }
             VsImage* im = (VsImage*)image;
             VsNRect r = t->tToolRect;
-            int w = (int)Math.Round(r.dWidth), h = (int)Math.Round(r.dHeight);
+            int w = VsImages.Px(r.dWidth), h = VsImages.Px(r.dHeight);
             if (w < 8 || h < 8) { t->h.iResultFlags = (int)FTemplate.ResultFlags.FTEMPLATE_TOO_SMALL; return -1; }
             SetTemplatePixels(t, w, h);
             int inside = 0;
@@ -109,8 +109,8 @@ namespace ObmeRel
                 {
                     double x, y;
                     r.ToImage(i - (w - 1) / 2.0, j - (h - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y), v = 0;
-                    if (VsImages.Inside(im, px, py)) { v = VsImages.Gray(im, px, py); inside++; }
+                    int v = 0;
+                    if (VsImages.Inside(im, VsImages.Px(x), VsImages.Px(y))) { v = (int)Math.Round(VsImages.Sample(im, x, y)); inside++; }
                     t->pbPixels[j * w + i] = (byte)v;
                     t->pbMask[j * w + i] = 255;
                     sum += v; sumSq += v * v;
@@ -199,7 +199,7 @@ namespace ObmeRel
                 {
                     double x, y;
                     r.ToImage(i - (t->iWidth - 1) / 2.0, j - (t->iHeight - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y);
+                    int px = VsImages.Px(x), py = VsImages.Px(y);
                     if (VsImages.Inside(im, px, py) && t->pbMask[j * t->iWidth + i] != 0) VsImages.Write(im, px, py, t->pbPixels[j * t->iWidth + i]);
                 }
             return 0;
@@ -251,16 +251,19 @@ namespace ObmeRel
             return r;
         }
 
-        // Normalised correlation of the points placed at (x, y) in the reduced image; -1 off the image.
+        // Normalised correlation of the points placed at (x, y) in the reduced image (read
+        // bilinearly); -1 off the image.
         static double Score(double[,] img, Sample[] pts, double x, double y, bool allowNegative)
         {
             int w = img.GetLength(0), h = img.GetLength(1);
             double st = 0, si = 0, stt = 0, sii = 0, sti = 0;
             foreach (Sample p in pts)
             {
-                int px = (int)Math.Round(x + p.dx), py = (int)Math.Round(y + p.dy);
-                if (px < 0 || py < 0 || px >= w || py >= h) return -1;
-                double v = img[px, py];
+                double px = x + p.dx, py = y + p.dy;
+                int ix = (int)Math.Floor(px), iy = (int)Math.Floor(py);
+                if (ix < 0 || iy < 0 || ix + 1 >= w || iy + 1 >= h) return -1;
+                double fx = px - ix, fy = py - iy;
+                double v = (img[ix, iy] * (1 - fx) + img[ix + 1, iy] * fx) * (1 - fy) + (img[ix, iy + 1] * (1 - fx) + img[ix + 1, iy + 1] * fx) * fy;
                 st += p.v; si += v; stt += p.v * (double)p.v; sii += v * v; sti += p.v * v;
             }
             int n = pts.Length;
@@ -319,17 +322,23 @@ namespace ObmeRel
                 if (found.Count >= want || candidates.IndexOf(c) > 50 * want) break;
                 double cx = c.x * red + (red - 1) / 2.0, cy = c.y * red + (red - 1) / 2.0;
                 if (found.Exists(m => Math.Abs(m.x - cx) < apart && Math.Abs(m.y - cy) < apart)) continue;
-                // Refine on the full image: positions within the reduction, angles within a step.
-                Match best = new Match { score = -2 };
-                for (double da = -step; da <= step + 1e-9; da += step / 4)
+                // Refine on the full image: positions within the reduction and angles within a step,
+                // then again around the best, one pixel and a quarter of the angle step apart.
+                Match best = new Match { x = Math.Round(cx), y = Math.Round(cy), angle = c.angle, score = -2 };
+                int reach = red;
+                for (double range = step; range >= step / 16; range /= 4, reach = 1)
                 {
-                    Sample[] pts = Points(t, 1, c.angle + da, 1500);
-                    for (int dy = -red; dy <= red; dy++)
-                        for (int dx = -red; dx <= red; dx++)
-                        {
-                            double s = Score(fine, pts, Math.Round(cx) + dx, Math.Round(cy) + dy, neg);
-                            if (s > best.score) best = new Match { x = Math.Round(cx) + dx, y = Math.Round(cy) + dy, angle = c.angle + da, score = s };
-                        }
+                    Match start = best;
+                    for (double da = -range; da <= range + 1e-9; da += range / 4)
+                    {
+                        Sample[] pts = Points(t, 1, start.angle + da, 1500);
+                        for (int dy = -reach; dy <= reach; dy++)
+                            for (int dx = -reach; dx <= reach; dx++)
+                            {
+                                double s = Score(fine, pts, start.x + dx, start.y + dy, neg);
+                                if (s > best.score) best = new Match { x = start.x + dx, y = start.y + dy, angle = start.angle + da, score = s };
+                            }
+                    }
                 }
                 if (best.score < t->dHiResMinScore) continue;
                 Sample[] bp = Points(t, 1, best.angle, 1500);

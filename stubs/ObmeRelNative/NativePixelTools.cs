@@ -247,7 +247,7 @@ namespace ObmeRel
             if (t->iShift < 0 || t->iShift > 16) { t->h.iResultFlags = (int)Projection.ResultFlags.PROJ_INVALID_SHIFT; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
             VsNRect r = t->tToolRect;
-            int nx = Math.Min(4096, Math.Max(1, (int)Math.Round(r.dWidth))), ny = Math.Min(4096, Math.Max(1, (int)Math.Round(r.dHeight)));
+            int nx = Math.Min(4096, Math.Max(1, VsImages.Px(r.dWidth))), ny = Math.Min(4096, Math.Max(1, VsImages.Px(r.dHeight)));
             var xs = new long[nx];
             var ys = new long[ny];
             bool clipped = false, any = false;
@@ -256,7 +256,7 @@ namespace ObmeRel
                 {
                     double x, y;
                     r.ToImage(i - (nx - 1) / 2.0, j - (ny - 1) / 2.0, out x, out y);
-                    int px = (int)Math.Round(x), py = (int)Math.Round(y);
+                    int px = VsImages.Px(x), py = VsImages.Px(y);
                     if (!VsImages.Inside(im, px, py)) { clipped = true; continue; }
                     any = true;
                     int v = VsImages.Gray(im, px, py);

@@ -119,7 +119,7 @@ namespace ObmeRel
                 {
                     double u, v;
                     r.ToRect(x, y, out u, out v);
-                    if (Math.Abs(u) > r.dWidth / 2 || Math.Abs(v) > r.dHeight / 2) continue;
+                    if (u < -r.dWidth / 2 || u >= r.dWidth / 2 || v < -r.dHeight / 2 || v >= r.dHeight / 2) continue;
                     if (!VsImages.Inside(im, x, y)) { clipped = true; continue; }
                     any = true;
                     visit(x, y);
