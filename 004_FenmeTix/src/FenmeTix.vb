@@ -4,22 +4,18 @@ Imports ActiproSoftware.Shared.Imaging.Win32
 Imports ActiproSoftware.DockableWindow
 Imports Logging
 
-Partial Public Class FenmeTix
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "
     Private WithEvents PVision As System.Windows.Forms.Form
     Private usrPort As Integer = 0
 
-    Friend WithEvents tbMain As System.Windows.Forms.ToolBar
     Friend WithEvents ilMain As System.Windows.Forms.ImageList
-    Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
     Friend WithEvents FileMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents FileExitMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents StatusBarMain As System.Windows.Forms.StatusBar
     Friend WithEvents sbStatus As System.Windows.Forms.StatusBarPanel
     Friend WithEvents ilControls As System.Windows.Forms.ImageList
-    Friend WithEvents DWM As ActiproSoftware.DockableWindow.DWManager
     Friend WithEvents EditMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents ViewMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents ViewProcessManagerMenuItem As System.Windows.Forms.MenuItem
@@ -78,8 +74,6 @@ Partial Public Class FenmeTix
     Dim lastURL As String = ""
     Dim lastURLTime As Double = 0
     Dim tActive As Boolean = False
-    Dim pvComms As PVCOMM.VisionServer
-    Dim pvRemote As REMOTESERVER.VisionServer
 
 
     Public Sub New()

@@ -1,11 +1,9 @@
 Imports ObmeRel
 Imports PVCOMM
 
-Partial Public Class Form1
+Partial Public Class a
     Inherits Form
 
-    Dim WithEvents pvComms As PVComm.VisionServer
-    Dim WithEvents pvRemote As REMOTESERVER.VisionServer
 
     Private Function pvComm_CamCalQuery(ByVal access As PVCOMM.VisionServer.PropertyAcess, ByVal SystemObject As String, ByRef value As String, ByRef status As Integer) As Integer
         Dim rc As Integer

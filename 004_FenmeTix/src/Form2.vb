@@ -12,20 +12,14 @@ Imports System.Security.Principal
 Imports System.Threading
 Imports TcpGplEdit
 
-Partial Public Class Form2
+Partial Public Class a
 
     Inherits System.Windows.Forms.Form
 
-    Public FormColor As System.Drawing.Color
     'Members we need to keep for life of application
-    Private vsProcessManager As Process
     Private vsPropertyDisplay As PropertyControl
-    Private vsToolDef As ToolDefinitionControl
     Private vsToolbox As VisionToolBox
-    Private vsResults As VisionResultsControl
     Private vsJog As JogControl
-    Private twToolBox As ActiproSoftware.DockableWindow.DWToolWindow
-    Friend WithEvents sbStatus As System.Windows.Forms.StatusBarPanel
 
 #Region "UI Control Create/Destroy Methods"
 

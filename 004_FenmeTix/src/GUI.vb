@@ -11,7 +11,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 Imports ObmeRel
 
-Partial Public Class GUI
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
 
@@ -76,22 +76,17 @@ Partial Public Class GUI
     ''' A StatusBarPanel shows its text only while the owning StatusBar has ShowPanels set to True.
     ''' Otherwise the bar displays only its own Text.
     ''' </summary>
-    Friend WithEvents sbGrayValue As System.Windows.Forms.StatusBarPanel
     Friend WithEvents MenuItem43 As System.Windows.Forms.MenuItem
     Friend WithEvents ViewLoadRuntimeMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents ViewLoadEditMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents ViewLoadCalMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents layoutEditMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents LayoutRunMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents LayoutCalMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents cmLayouts As System.Windows.Forms.ContextMenu
     ''' <summary>
     ''' ToolBarButton raises no Click event. Presses arrive through the owning ToolBar's ButtonClick
     ''' event, which identifies the button by e.Button, so these buttons must be compared by
     ''' reference there.
     ''' </summary>
     Friend WithEvents ToolBarButton4 As System.Windows.Forms.ToolBarButton
-    Friend WithEvents tbLayouts As System.Windows.Forms.ToolBarButton
     Friend WithEvents FileInitCameraConnect As System.Windows.Forms.MenuItem
     Friend WithEvents CalWizardMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents tbLock As System.Windows.Forms.ToolBarButton

@@ -13,17 +13,11 @@ Imports System.Runtime.InteropServices.Marshal
 Imports System.Security.Cryptography
 Imports Logging
 
-Partial Public Class ObmeRel
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
 #Region " My Windows property controls "
-    Private vsPropertyDisplay   As PropertyControl
-    Private vsToolDef           As ToolDefinitionControl
-    Private vsResults           As VisionResultsControl
 
-    Private twPropertyDisplay   As DWToolWindow
-    Private twToolBox           As DWToolWindow
-    Private twResults           As DWToolWindow
 
     Friend WithEvents cmLayouts As System.Windows.Forms.ContextMenu
     Friend WithEvents tbLayouts As System.Windows.Forms.ToolBarButton
@@ -33,7 +27,6 @@ Partial Public Class ObmeRel
 #Region " ObmeRel Comm components "
     'ObmeRel Comm Client
     Private WithEvents pvComms As PVCOMM.VisionServer
-    Private WithEvents pvRemote As REMOTESERVER.VisionServer
 
 #End Region
     

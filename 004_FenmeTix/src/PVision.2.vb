@@ -9,7 +9,7 @@ Imports FenmeTix.ModuleGlobal
 Imports VsVariables
 Imports System.Drawing.Image
 
-Partial Public Class PVision
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents tbMain As System.Windows.Forms.ToolBar
@@ -20,17 +20,11 @@ Partial Public Class PVision
     Friend WithEvents ViewLoadCalMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents ZoomAutoMenuItem As System.Windows.Forms.MenuItem
 
-    Private twProcessManager As ActiproSoftware.DockableWindow.DWToolWindow
-    Private twPropertyDisplay As ActiproSoftware.DockableWindow.DWToolWindow
-    Private twToolBox As ActiproSoftware.DockableWindow.DWToolWindow
     Private twUserTools As ActiproSoftware.DockableWindow.DWToolWindow
 
-    Private twResults As ActiproSoftware.DockableWindow.DWToolWindow
     Private twJog As ActiproSoftware.DockableWindow.DWToolWindow
 
 
-    Private lastURL As String
-    Private lastURLTime As Double
 
     Private Sub CreateWebBrowserDocument(URL As String)
         If Me.lastURL.ToLower = URL.ToLower AndAlso Timer - lastURLTime < 10 Then

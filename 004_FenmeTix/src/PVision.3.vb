@@ -17,14 +17,12 @@ Imports TCPGPLEDIT
 Imports PVCOMM
 Imports REMOTESERVER
 
-Partial Public Class PVision
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
 
 #Region "PVComm Server"
-    Private WithEvents pvComms As PVCOMM.VisionServer
-    Private WithEvents pvRemote As REMOTESERVER.VisionServer
 
     Private Function pvComm_SystemQuery(ByVal access As PVCOMM.VisionServer.PropertyAcess, ByVal SystemObject As String, _
                                ByRef value As String, ByRef status As Integer) As Integer

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports FenmeTix.ObmeRelInterface
 
-Partial Public Class PVision
+Partial Public Class a
     Inherits System.Windows.Forms.Form
 
 #Region "Vision Object Access"

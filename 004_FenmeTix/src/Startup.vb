@@ -12,7 +12,7 @@ Module Startup
 
 
   Public Sub Main()
-    Dim frmMain As Startfrm
+    Dim frmMain As a
 
     Dim CurrentDomain As AppDomain = AppDomain.CurrentDomain
     AddHandler CurrentDomain.UnhandledException, New UnhandledExceptionEventHandler(AddressOf unhand_me)
@@ -146,7 +146,7 @@ Module Startup
       End If
     Next asm
 
-    frmMain = New Startfrm
+    frmMain = New a
 
     If Not isStartError Then
       Try

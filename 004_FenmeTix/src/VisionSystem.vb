@@ -6,21 +6,10 @@ Imports ObmeRel
 Imports System.IO
 Imports vb = Microsoft.VisualBasic
 
-Partial Public Class VisionSystem
+Partial Public Class a
 	Inherits System.Windows.Forms.Form
-    Private vsProcessManager As Process
-    Private vsToolDef As ToolDefinitionControl
-    Private vsJog As JogControl
-    Private twJog As ActiproSoftware.DockableWindow.DWToolWindow
-    Private calAreaForm As FenmeTix.dlgAreaCalibration
-    Private calRobotForm As FenmeTix.dlgRobotCalibration2
     Private calWizard As dlgCamCalWizard
     Private calUpwardCamera As dlgCamCalUpward
-    Friend WithEvents DWM As ActiproSoftware.DockableWindow.DWManager
-    Friend WithEvents ilVisionTools As System.Windows.Forms.ImageList
-    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents ZoomAutoMenuItem As System.Windows.Forms.MenuItem
 
 
     ' Sub-routine to load a specified template.

@@ -7,17 +7,10 @@ Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.ComponentModel
 
-Partial Public Class VisionWindow
+Partial Public Class a
 	Inherits System.Windows.Forms.Form
-	Friend WithEvents StatusBarMain As System.Windows.Forms.StatusBar
 	Friend WithEvents ilGplComm As System.Windows.Forms.ImageList
-	Private lblHeartbeat As System.Windows.Forms.Label
-	Public PVheartbeatTime As Double
 	Friend WithEvents TimerHeartBeat As System.Windows.Forms.Timer
-	Private calAreaForm As dlgAreaCalibration
-	Private calRobotForm As dlgRobotCalibration2
-	Private calWizard As dlgCamCalWizard
-	Private Startupform As dlgStartup
 	'============================================================================
 	' Function:InitVision()
 	'

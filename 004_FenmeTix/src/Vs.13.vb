@@ -968,11 +968,11 @@ CreateResult:
         ''' to exist.
         ''' </summary>
         <DefaultValue(0), Description("Tool display mode"), Category("Display"), Browsable(False)> _
-        Public Property DisplayMode() As DisplayMode
+        Public Property DisplayMode() As ObmeRel.DisplayMode
             Get
                 Return pixelWindow.eDisplayMode
             End Get
-            Set(ByVal Value As DisplayMode)
+            Set(ByVal Value As ObmeRel.DisplayMode)
                 pixelWindow.eDisplayMode = Value
             End Set
         End Property

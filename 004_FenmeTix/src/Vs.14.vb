@@ -18,7 +18,6 @@ Partial Public Class Vs
         <NonSerialized()> Private pixelWindow As ObmeRel.CountRotPixels
         <NonSerialized()> Private EdgeLocator As ObmeRel.EdgeLocator
         <NonSerialized()> Private eGraphic As Graphics
-        <NonSerialized()> Private oTopHandle, oLeftHandle, oRightHandle, oBottomHandle As GHandle
         <NonSerialized()> Private oIsComplete As Boolean
         <NonSerialized()> Private oButtonNames() As String
         <NonSerialized()> Private oButtonEnabled() As Boolean

@@ -16,7 +16,6 @@ Partial Public Class Vs
         <NonSerialized()> Private oAngleHandle As New GHandleRotate
         <NonSerialized()> Private oIsDrawComplete As Boolean = False
         <NonSerialized()> Private oLastResult As Integer = 0
-        <NonSerialized()> Private Yres As Double
 
         Private oResult As New ResultObject
         Private oVt(0) As ObmeRelInterface.IVisionTool

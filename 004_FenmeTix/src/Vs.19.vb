@@ -19,17 +19,9 @@ Partial Public Class Vs
         ''' This is not serialized, so it must be supplied again through the constructor or
         ''' InitTool.
         ''' </summary>
-        <NonSerializedAttribute()> Private eGraphic As System.Drawing.Graphics
 
         'Handles
-        <NonSerializedAttribute()> Private oTopHandle As Vs.GHandle
-        <NonSerializedAttribute()> Private oLeftHandle As Vs.GHandle
-        <NonSerializedAttribute()> Private oRightHandle As Vs.GHandle
-        <NonSerializedAttribute()> Private oBottomHandle As Vs.GHandle
-        <NonSerializedAttribute()> Private oAngleHandle As Vs.GHandleRotate
 
-        <NonSerializedAttribute()> Private oIsDrawComplete As Boolean
-        <NonSerializedAttribute()> Private oLastResult As Integer
         'int variable used to flag an error
 
 #End Region

@@ -18,8 +18,6 @@ Partial Public Class Vs
     Partial Public Class ClearGrip
         Implements ObmeRelInterface.IVisionTool
 #Region " Local Declarations "
-        <System.NonSerialized()> Dim clearGrip As ObmeRel.ClearGrip
-        <System.NonSerialized()> Dim eGraphic As System.Drawing.Graphics
         <System.NonSerialized()> Private oTopHandle As New GHandle
         <System.NonSerialized()> Private oLeftHandle As New GHandle
         <System.NonSerialized()> Private oRightHandle As New GHandle
@@ -27,8 +25,6 @@ Partial Public Class Vs
         <System.NonSerialized()> Private oAngleHandle As New GHandleRotate
         <System.NonSerialized()> Private oIsDrawComplete As Boolean = False
         <System.NonSerialized()> Private oLastResult As Integer = 0
-        <System.NonSerialized()> Private oButtonNames As String()
-        <System.NonSerialized()> Private oButtonEnabled As Boolean()
         Private oResult As New ResultObject
 
         ''' <summary>

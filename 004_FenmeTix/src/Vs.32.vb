@@ -65,16 +65,6 @@ Partial Public Class Vs
             oMode    '0 - MEAN, 1 - MAX, 2 - min
         End Enum
 
-        ''' <summary>
-        ''' Order must stay MEAN, MAX, MIN, because the stored mode number 0, 1 or 2 is compared
-        ''' against these values.
-        ''' </summary>
-        Public Enum oprMode
-            MEAN
-            MAX
-            MIN
-        End Enum
-
         Public Enum ResultIndex
             sActualTime = 1
 
@@ -187,7 +177,7 @@ Partial Public Class Vs
                     Select Case GrayMode
                         Case oprMode.MAX
                             vsVisionResult.sData(iFirstTime) = vsproc.iMaxPixelVal
-                        Case oprMode.MEAN
+                        Case oprMode.LINEAR_AVERAGE
                             vsVisionResult.sData(iFirstTime) = CInt(vsproc.dMean)
                         Case oprMode.MIN
                             vsVisionResult.sData(iFirstTime) = vsproc.iMinPixelVal

@@ -11,7 +11,6 @@ Partial Public Class Vs
     Partial Public Class ArcFitter
         Implements IVisionTool
 
-        <NonSerialized()> Private oTopHandle, oLeftHandle, oRightHandle, oBottomHandle As GHandle
 
 #Region "Initialize, Save, Contains, Dispose, Clone, Get/SetToolButtons, set/PropertyQuery, Get/SetResultList"
         Public Function InitTool(ByVal Path As String, ByVal camImage As CamImage, ByVal GraphicObj As System.Drawing.Graphics) As Integer Implements IVisionTool.InitTool
@@ -452,7 +451,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("3. Operation"), DefaultValue(ArcFitter.FindWhat.ENUM_FIND_CENTER_INSPECTION), Description("What to search for")> Public Property FindWhat() As ObmeRel.ArcFitter.FindWhat
+        <Category("3. Operation"), DefaultValue(ObmeRel.ArcFitter.FindWhat.ENUM_FIND_CENTER_INSPECTION), Description("What to search for")> Public Property FindWhat() As ObmeRel.ArcFitter.FindWhat
             Get
                 FindWhat = iOpr(10)
             End Get
@@ -601,7 +600,7 @@ Partial Public Class Vs
                 sOpr(1) = Value
             End Set
         End Property
-        <Category("3A. Advanced Operation"), DefaultValue(ArcFitter.DrawEdgePoints.FALSE), Description("Display tool points found.")> Public Property DrawEdgePoints() As ObmeRel.ArcFitter.DrawEdgePoints
+        <Category("3A. Advanced Operation"), DefaultValue(ObmeRel.ArcFitter.DrawEdgePoints.FALSE), Description("Display tool points found.")> Public Property DrawEdgePoints() As ObmeRel.ArcFitter.DrawEdgePoints
             Get
                 DrawEdgePoints = CType(iOpr(11), ObmeRel.ArcFitter.DrawEdgePoints)
             End Get

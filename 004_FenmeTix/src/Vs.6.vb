@@ -319,20 +319,11 @@ Partial Public Class Vs
         ''' These are rebuilt at runtime; after deserialization they are Nothing until reassigned.
         ''' </summary>
         <System.NonSerialized()> Private trec As ObmeRel.vbVsToolRect
-        <System.NonSerialized()> Private blobFinder As ObmeRel.Connectivity
         <System.NonSerialized()> Private eGraphic As System.Drawing.Graphics
         'The following properties are common to all vision tools. See IVisionTool for explanation.
-        <System.NonSerialized()> Private oTopHandle As GHandle
-        <System.NonSerialized()> Private oLeftHandle As GHandle
-        <System.NonSerialized()> Private oRightHandle As GHandle
-        <System.NonSerialized()> Private oBottomHandle As GHandle
-        <System.NonSerialized()> Private oAngleHandle As GHandleRotate
         <System.NonSerialized()> Private oIsComplete As Boolean
-        <System.NonSerialized()> Private oIsDrawComplete As Boolean
-        <System.NonSerialized()> Private oLastResult As Integer
         <System.NonSerialized()> Private oButtonNames() As String
         <System.NonSerialized()> Private oButtonEnabled() As Boolean
-        <System.NonSerialized()> Private debugMode As Boolean
 
 
         Private ObjectName As String

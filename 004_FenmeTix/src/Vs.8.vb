@@ -13,8 +13,6 @@ Partial Public Class Vs
         ''' The fields marked NonSerialized are left out of the saved tool; a loaded tool gets their
         ''' initializer values or whatever the constructor sets.
         ''' </summary>
-        <NonSerialized()> Private blobFinder As Connectivity
-        <NonSerialized()> Private eGraphic As Drawing.Graphics
         <NonSerialized()> Private oTopHandle As New GHandle
         <NonSerialized()> Private oLeftHandle As New GHandle
         <NonSerialized()> Private oRightHandle As New GHandle

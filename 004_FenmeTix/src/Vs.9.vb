@@ -21,10 +21,6 @@ Partial Public Class Vs
         ''' NonSerialized fields are not stored with the tool and must be rebuilt after it is
         ''' loaded.
         ''' </summary>
-        <NonSerialized()> Private blobFinder As Connectivity
-        <NonSerialized()> Private iMaxRuns As Integer
-        <NonSerialized()> Private oButtonNames() As String
-        <NonSerialized()> Private oButtonEnabled() As Boolean
 
         Public Enum ToolInspectType
             NONE

@@ -1144,8 +1144,6 @@ Partial Public Class Vs
         <NonSerialized()> _
         Private pvFinder As ObmeRel.Finder
 
-        <NonSerialized()> _
-        Private obRec As ObmeRel.vbVsToolRect
 
         <NonSerialized()> _
         Private obCamImage As ObmeRel.CamImage

@@ -12,19 +12,9 @@ Partial Public Class a
 	Inherits System.Windows.Forms.Form
 
 
-	Dim vsProcessManager As Process
-	Dim vsToolDef As ToolDefinitionControl
-	Dim vsResults As VisionResultsControl
     Dim twProcessManager As ActiproSoftware.DockableWindow.DWToolWindow
-    Dim twToolBox As ActiproSoftware.DockableWindow.DWToolWindow
-    Dim twResults As ActiproSoftware.DockableWindow.DWToolWindow
 
-    Dim calAreaForm As dlgAreaCalibration
-    Dim calRobotForm As dlgRobotCalibration2
     Dim Startupform As dlgStartup
-    Friend WithEvents DWM As ActiproSoftware.DockableWindow.DWManager
-    Friend WithEvents ilVisionTools As System.Windows.Forms.ImageList
-    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents sbGrayValue As System.Windows.Forms.StatusBarPanel
 
 

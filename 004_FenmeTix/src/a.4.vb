@@ -5,22 +5,9 @@ Imports System.IO
 Partial Public Class a
     Inherits System.Windows.Forms.Form
 
-    Private twPropertyDisplay As ActiproSoftware.DockableWindow.DWToolWindow
 
 #Region " Windows Form Designer generated code "
 
-    Friend WithEvents FileMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents ViewMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents tbLiveVideo As System.Windows.Forms.ToolBarButton
-    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents tbNewProject As System.Windows.Forms.ToolBarButton
-    Friend WithEvents tbSaveProject As System.Windows.Forms.ToolBarButton
-    Friend WithEvents tbOpenProject As System.Windows.Forms.ToolBarButton
-    Friend WithEvents ToolBarButton1 As System.Windows.Forms.ToolBarButton
-    Friend WithEvents ToolBarButton2 As System.Windows.Forms.ToolBarButton
-    Friend WithEvents ToolBarButton4 As System.Windows.Forms.ToolBarButton
-    Friend WithEvents tbLayouts As System.Windows.Forms.ToolBarButton
-    Friend WithEvents tbLock As System.Windows.Forms.ToolBarButton
 #End Region
     Private Function LockUnlockApplication() As Boolean
 

@@ -49,8 +49,6 @@ Partial Class a
     Friend WithEvents MenuItem9 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem13 As System.Windows.Forms.MenuItem
     Friend WithEvents ViewQuickStartMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents ilGplComm As System.Windows.Forms.ImageList
-    Friend WithEvents TimerHeartBeat As System.Windows.Forms.Timer
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents sbCamType As System.Windows.Forms.StatusBarPanel
     Friend WithEvents tbAcquire As System.Windows.Forms.ToolBarButton

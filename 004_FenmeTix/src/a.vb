@@ -2,6 +2,9 @@ Imports ObmeRel
 
 Partial Public Class a
     Inherits System.Windows.Forms.Form
+    Dim twWeb() As ActiproSoftware.DockableWindow.DWToolWindow
+    Public rCal As RemoteCal
+    Public robCal As Vs.RobotCalibration
 
 #Region " Windows Form Designer generated code "
     ''' <summary>
@@ -12,7 +15,6 @@ Partial Public Class a
     Friend WithEvents FileImportVisionProjectMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem46 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem47 As System.Windows.Forms.MenuItem
-    Friend WithEvents ZoomAutoMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents sbHeartbeat As System.Windows.Forms.StatusBarPanel
     Friend WithEvents sbCounter As System.Windows.Forms.StatusBarPanel
     ''' <summary>
@@ -22,7 +24,6 @@ Partial Public Class a
     Friend WithEvents TimerActivate As System.Windows.Forms.Timer
     Friend WithEvents RefreshBufferMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents tbRefresh As System.Windows.Forms.ToolBarButton
-    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
     Friend WithEvents MenuItem48 As System.Windows.Forms.MenuItem
     Friend WithEvents DebugShowVisionToolLinkMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents TimerAutoChangeTool As System.Windows.Forms.Timer

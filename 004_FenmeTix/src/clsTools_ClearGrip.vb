@@ -14,16 +14,8 @@ Partial Public Class ClearGrip
     ''' loading.
     ''' </summary>
     <NonSerialized()> Dim trec As ObmeRel.vbVsToolRect
-    <NonSerialized()> Dim clearGrip As ObmeRel.ClearGrip
     <NonSerialized()> Private eGraphic As System.Drawing.Graphics
-    <NonSerialized()> Private oTopHandle As GHandle
-    <NonSerialized()> Private oLeftHandle As GHandle
-    <NonSerialized()> Private oRightHandle As GHandle
-    <NonSerialized()> Private oBottomHandle As GHandle
-    <NonSerialized()> Private oAngleHandle As GHandleRotate
     <NonSerialized()> Private oIsComplete As Boolean
-    <NonSerialized()> Private oIsDrawComplete As Boolean
-    <NonSerialized()> Private oLastResult As Integer
     Private ObjectName As String
     <NonSerialized()> Private oButtonNames() As String
     <NonSerialized()> Private oButtonEnabled() As Boolean
