@@ -102,7 +102,7 @@ Partial Public Class a
         ' A zero or negative wait time skips the status dialog entirely.
         If vsWaitStartTime > 0 Then
             Call SplashScreen.SplashScreen.CloseForm()
-            Dim dStatus As New dlgStatus3
+            Dim dStatus As New dlgStatus
             dStatus.Owner = Me
             dStatus.TopMost = True
             dStatus.Focus()

@@ -4,7 +4,7 @@ Imports TcpGplEdit
 Imports PVCOMM.VisionServer.ErrorCodes
 Imports System.ComponentModel
 
-Imports pvResultFlags = ObmeRel.FTemplate.FResultCond
+Imports pvResultFlags = ObmeRel.Finder.ResultFlags
 
 Partial Public Class Vs
 

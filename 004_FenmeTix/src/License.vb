@@ -711,7 +711,7 @@ Partial Public Class FinderTemplate
         Try
             d = New ObmeRel.FTemplate(camImage.oCamImage, tmpR, Me.iOpr(Vs.FinderTemplate.iOperate.oDepth), Me.sOpr(Vs.FinderTemplate.sOperate.dMinAngle), Me.sOpr(Vs.FinderTemplate.sOperate.dMaxAngle), iNew, iMax)
             Me.GetDefaultTrain()
-            Me.templateMask = d.pbMask()
+            Me.templateMask = d.pbMask
             lastLoadedProject = ModuleGlobal.VsCurrentProject
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)

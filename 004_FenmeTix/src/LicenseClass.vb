@@ -556,7 +556,7 @@ Partial Public Class Vs
                 oCurrentFile = SaveFileNamePortion
                 ImageLoadSave.pcFileName = PathString & SaveFileNamePortion
                 ' SaveImageData returns True on failure.
-                If ImageLoadSave.SaveImageData(VsGlobal.vsCamI.oCamImage()) Then
+                If ImageLoadSave.SaveImageData(VsGlobal.vsCamI.oCamImage) Then
                     MessageBox.Show("Failed to record image to file " & ImageLoadSave.pcFileName, "Error Saving File", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                     Return -1
                 Else
@@ -591,15 +591,15 @@ Partial Public Class Vs
             End If
             ' Tool graphics are cleared first so overlays from the previous image are not drawn
             ' over the loaded one.
-            VsGlobal.vsCamI.EraseToolGraphics(VsGlobal.vsCamI.oCamImage())
+            VsGlobal.vsCamI.EraseToolGraphics(VsGlobal.vsCamI.oCamImage)
             ImageLoadSave.pcFileName = PathString & FileName
             ' LoadImageData, like SaveImageData, returns True on failure. In that case the image
             ' is not displayed.
-            If ImageLoadSave.LoadImageData(VsGlobal.vsCamI.oCamImage()) Then
+            If ImageLoadSave.LoadImageData(VsGlobal.vsCamI.oCamImage) Then
                 MessageBox.Show("Failed to play image to back " & ImageLoadSave.pcFileName, "Error Saving File", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Return -1
             End If
-            VsGlobal.vsEnv.Display(VsGlobal.vsCamI.oCamImage(), -1, -1)
+            VsGlobal.vsEnv.Display(VsGlobal.vsCamI.oCamImage, -1, -1)
             Return 0
         End Function
 

@@ -118,7 +118,7 @@ Public Class UeyeUsbCameraSettings
             counts = tmpEnv.Inq()
             ' The current camera number is mapped through DirectShowCameraIndex to a position in
             ' UEyeCameras.
-            strCameraName = tmpEnv.UEyeCameras.Item(VsGlobal.vsUsbCamera.DirectShowCameraIndex.Item(VsGlobal.vsCamNum)).cameraID
+            strCameraName = tmpEnv.UEyeCameras(VsGlobal.vsUsbCamera.DirectShowCameraIndex(VsGlobal.vsCamNum)).cameraID
             Me.Text = "Camera Settings for '" + strCameraName + "'"
             ' Each slider gets its own index, 0 to 17.
             UeyePropertySlider1.GplInitForm(0)

@@ -8,7 +8,7 @@ Imports vb = Microsoft.VisualBasic
 
 Partial Public Class a
 	Inherits System.Windows.Forms.Form
-    Private calWizard As dlgCamCalWizard
+    Private calWizard As dlgCamCalUpward
     Private calUpwardCamera As dlgCamCalUpward
 
 
@@ -661,7 +661,7 @@ endLoad:
             AddHandler calUpwardCamera.isClosing, AddressOf VsCalClosingEvent
             AddHandler calUpwardCamera.vsToolChanged, AddressOf VsToolChangedEvent
         Else
-            calWizard = New dlgCamCalWizard
+            calWizard = New dlgCamCalUpward
             AddHandler calWizard.isClosing, AddressOf VsCalClosingEvent
             AddHandler calWizard.vsToolChanged, AddressOf VsToolChangedEvent
         End If

@@ -28,7 +28,7 @@ Partial Public Class a
 		Dim iMsg As Integer
 		Dim RequestedTime As Double
 		Dim startTime As Double
-		Dim fStartupform As dlgStatus3
+		Dim fStartupform As dlgStatus
 		Dim sCamName As String
 		Dim CamNumber As Integer
 
@@ -79,7 +79,7 @@ Partial Public Class a
 			iMsg = 0
 			sCamName = ""
 			Dim sHWtype As String = ""
-			fStartupform = New dlgStatus3
+			fStartupform = New dlgStatus
 			fStartupform.Owner = Me
 			fStartupform.TopMost = True
 			fStartupform.Focus()
@@ -469,7 +469,7 @@ Partial Public Class a
 				AddHandler calRobotForm.vsToolChanged, AddressOf VsToolChangedEvent
 			End If
 			If calWizard Is Nothing Then
-				calWizard = New dlgCamCalWizard
+				calWizard = New dlgCamCalUpward
 				AddHandler calWizard.isClosing, AddressOf VsCalClosingEvent
 				AddHandler calWizard.vsToolChanged, AddressOf VsToolChangedEvent
 			End If

@@ -476,7 +476,7 @@ Partial Public Class Vs
 
                             ' Binning is chosen per camera from vsCamBin and is written as 1 for
                             ' on and 0 for off.
-                            If vsCamBin.Item(camera) Then
+                            If vsCamBin(camera) Then
                                 vsAcquireInfo.yBinX = 1
                                 vsAcquireInfo.yBinY = 1
                             Else
@@ -675,7 +675,7 @@ Partial Public Class Vs
                         cpyRect1.dWidth = vsFrameWidth
 
                         Dim vsCopy4 As New Copy(vsCamI.oCamImage, 0, cpyRect1, 0, _
-                        VsGlobal.vsCamBufferLast.Item(camera).oCamImage)
+                        VsGlobal.vsCamBufferLast(camera).oCamImage)
                         vsCopy4.DoIt()
                         iRet = CInt(vsCopy4.iResultFlags)
                         vsCopy4.Dispose()
@@ -694,7 +694,7 @@ Partial Public Class Vs
 
                         ' This copies the frame held in vsCamBufferLast for this camera back into
                         ' vsCamI, reversing the buffering step of the acquire modes.
-                        Dim vsCopy3 As New Copy(VsCamBufferLast.Item(camera).oCamImage, 0, cpyRect, 0, vsCamI.oCamImage)
+                        Dim vsCopy3 As New Copy(VsCamBufferLast(camera).oCamImage, 0, cpyRect, 0, vsCamI.oCamImage)
                         vsCopy3.DoIt()
                         vsCopy3.Dispose()
 
@@ -740,7 +740,7 @@ Partial Public Class Vs
                         cpyRect1.dWidth = vsFrameWidth
 
                         Dim vsCopy4 As New Copy(vsCamI.oCamImage, 0, cpyRect1, 0, _
-                        VsCamBufferLast.Item(camera).oCamImage)
+                        VsCamBufferLast(camera).oCamImage)
                         vsCopy4.DoIt()
                         ' When buffering is on, the copy's result flags replace the load status in
                         ' iRet, and that value is what gets returned.

@@ -682,7 +682,7 @@ Partial Public Class Vs
                 If (Results.ResultCount > 0) Then
                     ' With results present, a find failure is shown by its ErrorCodes name. Any
                     ' other code is shown as a ResultFlags value.
-                    If (Results.ResultErrorCode = ObmeRel.ErrorCodes.PV_BEPC_VISION_TOOL_FIND_FAILED) Then
+                    If (Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.PV_BEPC_VISION_TOOL_FIND_FAILED) Then
                         Return ErrorCodes.PV_BEPC_VISION_TOOL_FIND_FAILED.ToString()
                     Else
                         Return CType(CInt(Results.ResultErrorCode), ObmeRel.ArcFitter.ResultFlags).ToString()

@@ -66,6 +66,12 @@ Public Class dlgCamCalUpward
 
         AddHandler btnAutoCal.Click, AddressOf btnAutoCal_Click
     End Sub
+    ''' <summary>Sets the kind of calibration the wizard makes.</summary>
+    Public Sub SetCalMode(ByVal Mode As Vs.RobotCalibration.CalType)
+        CalMode = Mode
+        localCalObject.vsCalType = Mode
+    End Sub
+
     ''' <summary>
     ''' Shares one calibration object with both threshold controls, so a threshold change in any of
     ''' them is seen by all three.

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports Vs
+Imports FenmeTix.Vs
 
 
 Partial Public Class dlgSelectCodes

@@ -1,4 +1,4 @@
-Partial Class dlgStatus3
+Partial Class dlgStatus
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.

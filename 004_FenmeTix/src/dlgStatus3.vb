@@ -1,4 +1,4 @@
-Public Class dlgStatus3
+Public Class dlgStatus
 
     Public Sub New()
         MyBase.New()
