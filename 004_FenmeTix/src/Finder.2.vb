@@ -170,9 +170,9 @@ Partial Public Class Vs
             vRoi.dHeight = height
             vRoi.dAngle = angle
 
-            obFinder = New ObmeRel.Finder(camImage.oCamImage, vRoi, 0, pvTemplates)
+            b = New ObmeRel.Finder(camImage.oCamImage, vRoi, 0, pvTemplates)
 
-            obFinder.tToolRect = vRoi
+            b.tToolRect = vRoi
 
             ' A zero or negative time limit is replaced with 100000.
             If (MaxRecognitionTime <= 0) Then
@@ -202,8 +202,8 @@ Partial Public Class Vs
 
             Try
                 ' Returns 0 on success and 1 on any exception, including when InitTool exited
-                ' before obFinder was created.
-                obFinder.Dispose()
+                ' before b was created.
+                b.Dispose()
                 Dispose = 0
             Catch ex As Exception
                 Dispose = 1
@@ -590,10 +590,10 @@ Partial Public Class Vs
                     lPC.dHeight = sSize(VsToolBoxSize.FPCy2) ' This is actually center y
                     lPC.dAngle = sSize(VsToolBoxSize.FPCx3)
 
-                    ' The previous finder is released before a fresh one is built. If obFinder
+                    ' The previous finder is released before a fresh one is built. If b
                     ' is Nothing, the outer Catch reports the exception.
-                    obFinder.Dispose()
-                    obFinder = New ObmeRel.Finder
+                    b.Dispose()
+                    b = New ObmeRel.Finder
 
                     Dim ipf As Boolean = False
 
@@ -604,7 +604,7 @@ Partial Public Class Vs
                     ' the end.
                     If anyChildBoundaryDetected Then
                         ipf = True
-                        ipf = obFinder.Plan(obCamImage.oCamImage, lPC, 0, pvTemplates, 0) <> 0
+                        ipf = b.Plan(obCamImage.oCamImage, lPC, 0, pvTemplates, 0) <> 0
                         Dim message As String
                         message = ""
                         message = message & "The 'Red' template window must be positioned within the bounds of the 'Yellow' training window." & vbCrLf
@@ -643,7 +643,7 @@ maskDone:
 
                     Try
                         ' Train based upon the optimization criteria
-                        ipf = obFinder.Plan(obCamImage.oCamImage, lPC, iOpr(1), pvTemplates, 120) <> 0
+                        ipf = b.Plan(obCamImage.oCamImage, lPC, iOpr(1), pvTemplates, 120) <> 0
                     Catch ex_ As Exception
                         Dim strErrorMsg As String
                         strErrorMsg = ""
@@ -651,7 +651,7 @@ maskDone:
                         strErrorMsg = strErrorMsg & "The calibration for this camera may be outside the range from" & vbCrLf
                         strErrorMsg = strErrorMsg & "the original calibration used to teach this Finder."
 
-                        MessageBox.Show(strErrorMsg, "Finder " & obFinder.ErrorString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(strErrorMsg, "Finder " & b.ErrorString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         GoTo bye
                     End Try
 
@@ -668,17 +668,17 @@ maskDone:
                         strErrorMsg = strErrorMsg & "3. The 'Red' template window does not contain any noticable pattern to train." & vbCrLf & vbCrLf
                         strErrorMsg = strErrorMsg & "Please make appropriate adjustments and try again."
 
-                        MessageBox.Show(strErrorMsg, "Finder " & obFinder.ErrorString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(strErrorMsg, "Finder " & b.ErrorString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                         GoTo bye
                     End If
 
                     ' Planned values are copied only when no bit under ERR_MASK is set.
-                    If (obFinder.iResultFlags And (ObmeRel.Finder.ResultFlags.ERR_MASK)) = ObmeRel.Finder.ResultFlags.NoError Then
+                    If (b.iResultFlags And (ObmeRel.Finder.ResultFlags.ERR_MASK)) = ObmeRel.Finder.ResultFlags.NoError Then
 
                         Dim ft As FinderTemplate
 
-                        obFinder.eDisplayMode = ObmeRel.DisplayMode.DisplayNone
+                        b.eDisplayMode = ObmeRel.DisplayMode.DisplayNone
                         Dim i1 As Integer = 0
                         ' i1 advances once per template even when no global tool matches. This
                         ' keeps pvTemplates(i1) aligned with the order of Templates.
@@ -742,14 +742,14 @@ maskDone:
                     '*************************************
                     '************* Display Errors
                     '*************************************
-                    If (obFinder.iResultFlags And (ObmeRel.Finder.ResultFlags.ERR_MASK)) Then
+                    If (b.iResultFlags And (ObmeRel.Finder.ResultFlags.ERR_MASK)) Then
 
-                        MessageBox.Show(obFinder.ErrorString & " (" & Hex(obFinder.iResultFlags) & ")", "Finder Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(b.ErrorString & " (" & Hex(b.iResultFlags) & ")", "Finder Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                         GoTo bye
 
-                    ElseIf obFinder.iResultFlags Then ' Display other Errors
-                        MessageBox.Show(obFinder.ErrorString & " (" & Hex(obFinder.iResultFlags) & ")", "Finder Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    ElseIf b.iResultFlags Then ' Display other Errors
+                        MessageBox.Show(b.ErrorString & " (" & Hex(b.iResultFlags) & ")", "Finder Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
 
                     ' Teaching flags are cleared only on a full success. Every earlier jump to

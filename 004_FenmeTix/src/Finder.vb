@@ -247,7 +247,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), DefaultValue(0I), Description("X offset applied to result")> Public Property xOffset() As Single
+        <Category("5. Results Settings"), DefaultValue(0I), Description("X offset applied to result")> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -265,7 +265,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), DefaultValue(0I), Description("Angle offset applied to result")> Public Property AngleOffset() As Single
+        <Category("5. Results Settings"), DefaultValue(0I), Description("Angle offset applied to result")> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -403,6 +403,27 @@ Partial Public Class a
         Return (rc)
     End Function
 
+    ''' <summary>
+    ''' The robot arm calibration of the remote calibration's camera from its four vision and robot
+    ''' locations; 0 when the transform was made, -1 when not.
+    ''' </summary>
+    Private Function RemoteRobotCalibration(ByVal RC As RemoteCal) As Integer
+        Dim trans As New RobotTranslation
+        For k As Integer = 0 To 3
+            For axis As Integer = 0 To 2
+                trans.RobotCalLoc(k, axis) = RC.robotLocations(k, axis)
+            Next
+            trans.VisionCalLoc(k, 0) = RC.visionLocations(k, 0)
+            trans.VisionCalLoc(k, 1) = RC.visionLocations(k, 1)
+        Next
+        trans.IsValid = True
+        Dim robCalib As RobotVisionCalib = SetRobotTranslationMatrix(trans)
+        If robCalib Is Nothing Then Return -1
+        vsRobTransI(RC.CamIdx) = trans
+        vsRobotCalibI(RC.CamIdx) = robCalib
+        Return 0
+    End Function
+
     Private Function TargetCalibration(ByVal RC As RemoteCal) As Boolean
         Dim i As Integer
         SelectCamera(RC.cam)

@@ -666,7 +666,7 @@ Partial Public Class Vs
                 iOpr(19) = Value
             End Set
         End Property
-        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Browsable(False), System.ComponentModel.Description("X offset applied to result")> Property xOffset() As Single
+        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Browsable(False), System.ComponentModel.Description("X offset applied to result")> Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -682,7 +682,7 @@ Partial Public Class Vs
                 sSize(9) = Value
             End Set
         End Property
-        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Browsable(False), System.ComponentModel.Description("Angle offset applied to result")> Property AngleOffset() As Single
+        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Browsable(False), System.ComponentModel.Description("Angle offset applied to result")> Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

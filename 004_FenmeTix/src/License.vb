@@ -7,14 +7,14 @@ Imports Logging
 
 
 Partial Class Vs
-Partial Public Class FinderTemplate
-    Implements ObmeRelInterface.IVisionTool
-
-#Region "Enumerations"
     Public Enum PVMode
         BackupImage
         RestoreImage
     End Enum
+Partial Public Class FinderTemplate
+    Implements ObmeRelInterface.IVisionTool
+
+#Region "Enumerations"
 
     ' Enumerate Types for Arrays
     Enum iOperate

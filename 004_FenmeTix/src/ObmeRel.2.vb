@@ -410,7 +410,7 @@ Partial Public Class a
                 Do
                     ' The selected resolution and frame size are written to the environment before
                     ' every attempt, including the retry.
-                    If vsCameraType = Vs.HardwareType.VsMindVision Then
+                    If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsMindVision Then
                         _HWConfig = vsEnvInfo.Inq
                         vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).iSelectedResolution = vsUsbCamera.DirectShowCameraMode(vsCamNum)
                         vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).iWidth = vsUsbCamera.FrameWidth(vsCamNum)
@@ -420,7 +420,7 @@ Partial Public Class a
                         vsEnvInfo.Set()
                     End If
 
-                    If vsCameraType = Vs.HardwareType.UEye Then
+                    If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.UEye Then
                         _HWConfig = vsEnvInfo.Inq
                         vsEnvInfo.UEyeCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).iWidth = vsUsbCamera.FrameWidth(vsCamNum)
                         vsEnvInfo.UEyeCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).iHeight = vsUsbCamera.FrameHeight(vsCamNum)
@@ -617,11 +617,11 @@ Partial Public Class a
                 End If
 
                 ' set Live Frame Rate
-                If (vsCameraType = Vs.HardwareType.VsDalsa) Then
+                If (vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsDalsa) Then
                     _ReturnValue = _eiEnvironInfo.Inq
                     _eiEnvironInfo.iMaxLiveFrameRate = vsLiveFrameRate
                     _ReturnValue = _eiEnvironInfo.Set()
-                ElseIf (vsCameraType = Vs.HardwareType.VsMindVision) Then
+                ElseIf (vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsMindVision) Then
                 End If
                 _eiEnvironInfo.yDetachAttachGenieIfAcquireFailure = -1
 

@@ -101,7 +101,7 @@ Partial Public Class RobotCalibration
             End Set
         End Property
 
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
 
             End Get
@@ -120,7 +120,7 @@ Partial Public Class RobotCalibration
             End Set
         End Property
 
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
 
             End Get

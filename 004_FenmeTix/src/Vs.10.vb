@@ -295,7 +295,7 @@ Partial Public Class Vs
         End Property
 
 
-        <Description("X offset applied to result"), Category("5. Results Settings"), DefaultValue(0)> Property xOffset() As Single
+        <Description("X offset applied to result"), Category("5. Results Settings"), DefaultValue(0)> Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -312,7 +312,7 @@ Partial Public Class Vs
                 sSize(9) = Value
             End Set
         End Property
-        <Description("Angle offset applied to result"), Category("5. Results Settings"), DefaultValue(0)> Property AngleOffset() As Single
+        <Description("Angle offset applied to result"), Category("5. Results Settings"), DefaultValue(0)> Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -268,7 +268,7 @@ Partial Public Class Vs
 
         <CategoryAttribute("5. Results Settings"), _
         DescriptionAttribute("X offset applied to result"), _
-        DefaultValueAttribute(0)> Public Property xOffset() As Single
+        DefaultValueAttribute(0)> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -290,7 +290,7 @@ Partial Public Class Vs
 
         <CategoryAttribute("5. Results Settings"), _
         DescriptionAttribute("Angle offset applied to result"), _
-        DefaultValueAttribute(0)> Public Property AngleOffset() As Single
+        DefaultValueAttribute(0)> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

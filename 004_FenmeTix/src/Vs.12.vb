@@ -89,11 +89,13 @@ Partial Public Class Vs
             SQUARE = 0
             ROUND
             RECTANGULAR
+            NONE = SQUARE
         End Enum
 
         Public Enum InspectLabelDisplayMode
             RGB_DISPLAY = 0
             HSVI_DISPLAY
+            DistanceMode = RGB_DISPLAY
         End Enum
 
         Public Enum ResultIndex
@@ -705,7 +707,7 @@ Partial Public Class Vs
         End Property
 
         <Category("5. Results Settings"), Description("X offset applied to result"), DefaultValue(0), Browsable(False)> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -724,7 +726,7 @@ Partial Public Class Vs
             End Set
         End Property
         <Category("5. Results Settings"), Description("Angle offset applied to result"), DefaultValue(0), Browsable(False)> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

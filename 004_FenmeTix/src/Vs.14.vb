@@ -306,7 +306,7 @@ Partial Public Class Vs
         End Property
 
         <DefaultValue(0), Description("X offset applied to result"), Category("5. Results Settings")> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -326,7 +326,7 @@ Partial Public Class Vs
         End Property
 
         <DefaultValue(0), Category("5. Results Settings"), Description("Angle offset applied to result")> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

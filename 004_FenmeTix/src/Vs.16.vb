@@ -249,7 +249,7 @@ Partial Public Class Vs
         <System.ComponentModel.Category("5. Results Settings"), _
              Description("X offset applied to result"), _
              System.ComponentModel.DefaultValue(0)> _
-        Property xOffset() As Single
+        Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(ImageProcessData.ResultXOffSet)
             End Get
@@ -272,7 +272,7 @@ Partial Public Class Vs
         <System.ComponentModel.Category("5. Results Settings"), _
             Description("Angle offset applied to result"), _
             System.ComponentModel.DefaultValue(0)> _
-        Property AngleOffset() As Single
+        Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(ImageProcessData.ResultAngleOffSet)
             End Get

@@ -782,7 +782,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(False), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result")> Public Property xOffset() As Single
+        <System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(False), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result")> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -800,7 +800,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(False), System.ComponentModel.Description("Angle offset applied to result")> Public Property AngleOffset() As Single
+        <System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(False), System.ComponentModel.Description("Angle offset applied to result")> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -60,8 +60,8 @@ Partial Public Class Vs
                         ToolRect.dAngle = angle
                         ' The previous finder is disposed before a new one is built from the
                         ' current image, tool rectangle, iOpr(1) and the collected templates.
-                        pvObject.Dispose()
-                        pvObject = New ObmeRel.Finder(obCamImage.oCamImage, ToolRect, iOpr(1), pvTemplates)
+                        b.Dispose()
+                        b = New ObmeRel.Finder(obCamImage.oCamImage, ToolRect, iOpr(1), pvTemplates)
                         ' Reset so the second pass walks Templates and pvTemplates in step.
                         ix = 0
 
@@ -72,12 +72,12 @@ Partial Public Class Vs
                             tmp.ScoreLoResMin = CSng(pvTemplates(ix).dLoResMinScore)
                             ix += 1
                         Next
-                        pvObject.tToolRect = ToolRect
-                        pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
+                        b.tToolRect = ToolRect
+                        b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
 
                     End If
                 Catch ex As Exception
-                    ' Any failure in the steps above lands here. pvObject may already be disposed
+                    ' Any failure in the steps above lands here. b may already be disposed
                     ' or replaced at that point.
                     MessageBox.Show("A critical exception has occured during planning of this template." + vbCrLf + " You will need to retrain template '" + oStr(0) + "'", "Template Planning Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
@@ -86,10 +86,10 @@ Partial Public Class Vs
         End Property
         <Category("3. Operation"), Browsable(False), DefaultValue(0), Description("Number of items to attempt to locate.")> Public Property LocateNumberofMatches() As Integer
             Get
-                Return pvObject.iMatchesToFind
+                Return b.iMatchesToFind
             End Get
             Set(ByVal value As Integer)
-                pvObject.iMatchesToFind = value
+                b.iMatchesToFind = value
             End Set
         End Property
         <Category("3. Operation"), DefaultValue(0), Description("Percentage the object is allowed to be clipped with respect to the Finders AOI.")> Public Property PercentageClipped() As Integer
@@ -430,7 +430,7 @@ MaskChecked:
                 Else
                     ' With no results, the finder's own flags are returned as a number, low 16
                     ' bits only.
-                    Return (CInt(pvObject.iResultFlags) And &HFFFF)
+                    Return (CInt(b.iResultFlags) And &HFFFF)
                 End If
             End Get
         End Property
@@ -547,8 +547,8 @@ MaskChecked:
 
             ShowResultTemplateScore = True
             Try
-                pvObject = New ObmeRel.Finder
-                pvObject.iPercentClipped = 0
+                b = New ObmeRel.Finder
+                b.iPercentClipped = 0
                 PercentageClipped = 0
                 ' The default recognition limit is 10000 msec.
                 MaxRecognitionTime = 10000
@@ -556,8 +556,8 @@ MaskChecked:
                 MessageBox.Show(ex.Message)
             End Try
 
-            pvObject.tToolRect = locateRect
-            pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
+            b.tToolRect = locateRect
+            b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
 
             camImage.EraseToolGraphics(camImage.oCamImage)
 
@@ -570,6 +570,28 @@ MaskChecked:
         End Sub
 #End Region
 #Region "Methods"
+        ''' <summary>
+        ''' Copies the whole camera image into vsCamImageBackup, or back from it.
+        ''' </summary>
+        Private Sub PerformImageBackRestore(ByVal Mode As PVMode)
+            Dim tR As New ObmeRel.vbVsImRect
+            Dim tR1 As ObmeRel.vbVsToolRect
+            tR1.dCenter = New Double(1) {}
+            tR.iWidth = vsFrameWidth : tR.iHeight = vsFrameHeight
+            vsCamI.ConvertRect(ObmeRel.CamImage.ConvType.CPV_RECTTOVBRECT, tR1, tR)
+            Select Case Mode
+                Case PVMode.BackupImage
+                    With New ObmeRel.Copy(vsCamI.oCamImage, -1, tR1, 0, vsCamImageBackup.oCamImage)
+                        .DoIt()
+                        .Dispose()
+                    End With
+                Case PVMode.RestoreImage
+                    With New ObmeRel.Copy(vsCamImageBackup.oCamImage, -1, tR1, 0, vsCamI.oCamImage)
+                        .DoIt()
+                        .Dispose()
+                    End With
+            End Select
+        End Sub
         Private Sub InspectionTest(ByRef vsResult As VisionResult)
             Try
                 ' Cleared first so that inspect types not handled below report 0.
@@ -683,24 +705,24 @@ MaskChecked:
             If oMode = ObmeRelInterface.OperationMode.VsRunMode Then
                 Select Case vsToolOverlay
                     Case GraphicMode.GraphicAutomatic
-                        pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
-                        If Index > 0 Then pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
+                        b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
+                        If Index > 0 Then b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
 
-                        pvObject.yDisplayTemplatePts = ShowResultTemplateGraphics
+                        b.yDisplayTemplatePts = ShowResultTemplateGraphics
                     Case GraphicMode.GraphicOff
-                        pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_NONE
-                        pvObject.yDisplayTemplatePts = 0
+                        b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_NONE
+                        b.yDisplayTemplatePts = 0
                     Case GraphicMode.GraphicOn
                         ' GraphicOn leaves eDisplayMode as it was when Index is 0.
-                        pvObject.yDisplayTemplatePts = ShowResultTemplateGraphics
-                        If Index > 0 Then pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
+                        b.yDisplayTemplatePts = ShowResultTemplateGraphics
+                        If Index > 0 Then b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
                     Case Else
                 End Select
 
             Else
-                pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
-                pvObject.yDisplayTemplatePts = ShowResultTemplateGraphics
-                If Index > 1 Then pvObject.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
+                b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_DETAILS
+                b.yDisplayTemplatePts = ShowResultTemplateGraphics
+                If Index > 1 Then b.eDisplayMode = ObmeRel.DisplayMode.VS_DISPLAY_IMAGE_INFO_FIRST_CAND_DETAILS
             End If
         End Sub
 #End Region

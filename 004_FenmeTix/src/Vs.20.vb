@@ -530,7 +530,7 @@ Partial Public Class ComputedLine
         <DefaultValue(0), _
             Description("X offset applied to result"), _
             Category("5. Results Settings")> _
-         Public Property xOffset() As Single
+         Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(eAsize.oXoffset)
             End Get
@@ -554,7 +554,7 @@ Partial Public Class ComputedLine
         <DefaultValue(0), _
             Description("Angle offset applied to result"), _
             Category("Result Settings")> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(eAsize.oAngleOffset)
             End Get

@@ -679,7 +679,7 @@ Partial Public Class Vs
         End Property
 
         <Category("5. Results Settings"), DefaultValue(0), Description("X offset applied to result")> _
-          Public Property xOffset() As Single
+          Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(eAsize.oXoffset)
             End Get
@@ -699,7 +699,7 @@ Partial Public Class Vs
         End Property
 
         <Category("5. Results Settings"), DefaultValue(0), Description("Angle offset applied to result")> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(eAsize.oAngleOffset)
             End Get

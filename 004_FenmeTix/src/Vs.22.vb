@@ -797,7 +797,7 @@ Partial Public Class Vs
         <Category("5. Results Settings"), _
         Description("X offset applied to result"), _
         DefaultValue(0)> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 ' Slots 8, 9 and 10 are the same indices as eAsize.oXoffset, oYoffset and
                 ' oAngleOffset.
@@ -823,7 +823,7 @@ Partial Public Class Vs
         <Category("5. Results Settings"), _
         Description("Angle offset applied to result"), _
         DefaultValue(0)> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -862,7 +862,7 @@ Partial Public Class Vs
         End Property
 
 
-        <Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(True)> Public Property xOffset() As Single
+        <Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(True)> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return Me.sSize(eAsize.oXoffset)
             End Get
@@ -882,7 +882,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), System.ComponentModel.Description("Angle offset applied to result"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(True)> Public Property AngleOffset() As Single
+        <Category("5. Results Settings"), System.ComponentModel.Description("Angle offset applied to result"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Browsable(True)> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return Me.sSize(eAsize.oAngleOffset)
             End Get

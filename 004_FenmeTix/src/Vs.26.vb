@@ -791,7 +791,7 @@ Err_Handler:
 
 #Region "X offset applied to result"
         <CategoryAttribute("5. Results Settings"), DescriptionAttribute("X offset applied to result"), DefaultValueAttribute(0)> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 ' sSize slots 8, 9 and 10 hold the X, Y and angle offsets.
                 xOffset = sSize(8)
@@ -822,7 +822,7 @@ Err_Handler:
 
 #Region "Angle offset applied to result"
         <CategoryAttribute("5. Results Settings"), DescriptionAttribute("Angle offset applied to result"), DefaultValueAttribute(0)> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 AngleOffset = sSize(10)
             End Get

@@ -403,7 +403,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), DefaultValue(0), Browsable(False), Description("X offset applied to result")> Public Property xOffset() As Single
+        <Category("5. Results Settings"), DefaultValue(0), Browsable(False), Description("X offset applied to result")> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -421,7 +421,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <DefaultValue(0), Browsable(False), Category("5. Results Settings"), Description("Angle offset applied to result")> Public Property AngleOffset() As Single
+        <DefaultValue(0), Browsable(False), Category("5. Results Settings"), Description("Angle offset applied to result")> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -706,7 +706,7 @@ Partial Public Class Vs
     , Description("X offset applied to result") _
     , Browsable(False) _
     , DefaultValue(0)> _
-    Public Property xOffset() As Single
+    Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -732,7 +732,7 @@ Partial Public Class Vs
     , Description("Angle offset applied to result") _
     , Browsable(False) _
     , DefaultValue(0)> _
-    Public Property AngleOffset() As Single
+    Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -784,7 +784,7 @@ Partial Public Class Vs
         <ComponentModel.Category("5. Results Settings")> _
         <ComponentModel.DefaultValue(0)> _
         <ComponentModel.Description("X offset applied to result")> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(CSng(Vs.InspectList.eAsize.oXoffset))
             End Get
@@ -816,7 +816,7 @@ Partial Public Class Vs
         <ComponentModel.Category("5. Results Settings")> _
         <ComponentModel.DefaultValue(0)> _
         <ComponentModel.Description("Angle offset applied to result")> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(CSng(Vs.InspectList.eAsize.oAngleOffset))
             End Get

@@ -682,7 +682,7 @@ Recording_Complete:
         <System.ComponentModel.DefaultValue(0), _
         System.ComponentModel.Browsable(False), _
          System.ComponentModel.Description("X offset applied to result"), _
-           System.ComponentModel.Category("5. Results Settings")> Public Property xOffset() As Single
+           System.ComponentModel.Category("5. Results Settings")> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -704,7 +704,7 @@ Recording_Complete:
         <System.ComponentModel.DefaultValue(0), _
         System.ComponentModel.Browsable(False), _
          System.ComponentModel.Description("Angle offset applied to result"), _
-           System.ComponentModel.Category("5. Results Settings")> Public Property AngleOffset() As Single
+           System.ComponentModel.Category("5. Results Settings")> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return (sSize(10))
             End Get

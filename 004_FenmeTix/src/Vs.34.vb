@@ -512,7 +512,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
             End Get
             Set(ByVal Value As Single)
@@ -527,7 +527,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
             End Get
             Set(ByVal Value As Single)

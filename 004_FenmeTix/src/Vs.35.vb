@@ -327,7 +327,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Browsable(False), Description("X offset applied to result"), Category("Settings"), DefaultValue(0)> Property xOffset() As Single
+        <Browsable(False), Description("X offset applied to result"), Category("Settings"), DefaultValue(0)> Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 xOffset = 0
             End Get
@@ -343,7 +343,7 @@ Partial Public Class Vs
                 'Null Set, not used
             End Set
         End Property
-        <Browsable(False), Description("Angle offset applied to result"), Category("Settings"), DefaultValue(0)> Property AngleOffset() As Single
+        <Browsable(False), Description("Angle offset applied to result"), Category("Settings"), DefaultValue(0)> Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 AngleOffset = 0
             End Get

@@ -74,10 +74,10 @@ Partial Public Class Vs
             iOpr(6) = -1
             ' Only DirectShow and uEye cameras get their properties read; any other camera type
             ' leaves them unset.
-            If ModuleGlobal.vsCameraType = ModuleGlobal.CameraType.DirectShow Then
+            If ModuleGlobal.vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.DirectShow Then
                 DsGetProperties()
             End If
-            If ModuleGlobal.vsCameraType = ModuleGlobal.CameraType.uEye Then
+            If ModuleGlobal.vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.uEye Then
                 uEyeGetProperties()
             End If
             ' If the flat-field image cannot be created, the error is only logged. Construction

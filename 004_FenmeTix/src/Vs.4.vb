@@ -332,7 +332,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), Description("X offset applied to result"), DefaultValue(CSng(0))> Public Property xOffset() As Single
+        <Category("5. Results Settings"), Description("X offset applied to result"), DefaultValue(CSng(0))> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -350,7 +350,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Category("5. Results Settings"), Description("Angle offset applied to result"), DefaultValue(CSng(0))> Public Property AngleOffset() As Single
+        <Category("5. Results Settings"), Description("Angle offset applied to result"), DefaultValue(CSng(0))> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -614,7 +614,7 @@ Partial Public Class Vs
                 iOpr(7) = CInt(Value)
             End Set
         End Property
-        <Description("X offset applied to result"), Browsable(True), DefaultValue(0), Category("5. Results Settings")> Public Property xOffset() As Single
+        <Description("X offset applied to result"), Browsable(True), DefaultValue(0), Category("5. Results Settings")> Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 ' The offsets use literal sSize slots 8, 9 and 10. They are stored here only and
                 ' are not used in placement.
@@ -632,7 +632,7 @@ Partial Public Class Vs
                 sSize(9) = Value
             End Set
         End Property
-        <Description("Angle offset applied to result"), Browsable(True), Category("5. Results Settings"), DefaultValue(0)> Public Property AngleOffset() As Single
+        <Description("Angle offset applied to result"), Browsable(True), Category("5. Results Settings"), DefaultValue(0)> Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

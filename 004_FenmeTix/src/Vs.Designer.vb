@@ -580,7 +580,7 @@ Partial Public Class Vs
         <Category("5. Results Settings"), _
             Description("X offset applied to result"), _
             DefaultValue(0)> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(eAsize.oXoffset)
             End Get
@@ -604,7 +604,7 @@ Partial Public Class Vs
         <Category("5. Results Settings"), _
            Description("Angle offset applied to result"), _
            DefaultValue(0)> _
-        Public Property AngleOffset() As Single
+        Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(eAsize.oAngleOffset)
             End Get

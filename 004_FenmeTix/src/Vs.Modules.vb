@@ -91,7 +91,7 @@ Partial Public Class Vs
         End Property
 
         <Browsable(False), CategoryAttribute("5. Results Settings"), Description("X offset applied to result"), DefaultValue(0)> _
-        Public Property xOffset() As Single
+        Public Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 Return sSize(8)
             End Get
@@ -111,7 +111,7 @@ Partial Public Class Vs
         End Property
 
         <Browsable(False), CategoryAttribute("5. Results Settings"), Description("Angle offset applied to result"), DefaultValue(0)> _
-   Public Property AngleOffset() As Single
+   Public Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 Return sSize(10)
             End Get

@@ -12,7 +12,7 @@ Partial Public Class Vs
 
 #Region " EdgeFinder "
 
-    Partial Public Class EdgeFinder
+    <Serializable()> Partial Public Class EdgeFinder
         Implements FenmeTix.ObmeRelInterface.IVisionTool
 
 #Region " Declarations "
@@ -1229,6 +1229,37 @@ Partial Public Class Vs
         Private iOpr() As Integer
 
         Private oVt() As FenmeTix.ObmeRelInterface.IVisionTool
+
+        ''' <summary>
+        ''' FIND is 0, the mode FinderMode falls back to; TRAIN is 1, the mode it forces while a
+        ''' template needs teaching.
+        ''' </summary>
+        Public Enum FOperationMode
+            FIND = 0
+            TRAIN = 1
+            SHOW_TEMPLATE
+            EDIT_TEMPLATE
+        End Enum
+
+        Public Enum FInspectType
+            NONE = 0
+            RESULT_ANGLE
+            RESULT_ID
+            RESULT_SCORE
+        End Enum
+
+        ''' <summary>
+        ''' sSize slots: FAngle is the angle relative to the linked tool, FPCx1 to FPCx3 the training
+        ''' window (centre x, centre y, width, height, angle) that Train plans with.
+        ''' </summary>
+        Enum VsToolBoxSize
+            FAngle = 7
+            FPCx1 = 11
+            FPCy1 = 12
+            FPCx2 = 13
+            FPCy2 = 14
+            FPCx3 = 15
+        End Enum
 
 #End Region
 

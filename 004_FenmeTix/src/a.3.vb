@@ -22,7 +22,7 @@ Partial Public Class a
 
         ' Only the Genie camera type is handled; every other type returns before the user is asked
         ' anything.
-        If vsCameraType <> CameraType.VsGenie Then Exit Sub
+        If vsCameraType <> ObmeRel.VisionEnviron.AcquireHardware.VsGenie Then Exit Sub
 
         Dim iResult As Integer
         Dim envInfo As ObmeRel.VisionEnviron.EnvironInfo = New ObmeRel.VisionEnviron.EnvironInfo(vsEnv.oVisionEnv)
@@ -130,10 +130,10 @@ Partial Public Class a
         ' For USB and uEye cameras the stored rate is copied from the environment, so the
         ' comparison below never differs for them. The environment is only written when another
         ' camera type has a configured rate that differs.
-        If vsCameraType = CameraType.VsGenieUsb Then
+        If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsGenieUsb Then
             vsLiveFrameRate = envInfo.iMaxLiveFrameRate
         End If
-        If vsCameraType = CameraType.VsUeye Then
+        If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsUeye Then
             vsLiveFrameRate = envInfo.iMaxLiveFrameRate
         End If
         If envInfo.iMaxLiveFrameRate <> vsLiveFrameRate Then
@@ -157,7 +157,7 @@ Partial Public Class a
             Try
                 ' This runs on every call, before the same-camera check, so resolution, frame size
                 ' and flip are reapplied even when the camera does not change.
-                If vsCameraType = CameraType.VsGenieUsb Then
+                If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsGenieUsb Then
                     iResult = vsEnvInfo.Inq
                     vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iSelectedResolution = vsUsbCamera.DirectShowCameraMode(CamNum)
                     vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iWidth = vsUsbCamera.FrameWidth(CamNum)
@@ -180,7 +180,7 @@ Partial Public Class a
             If CamNum <> VsGlobal.vsCamNum Or forceSwitch Then
                 'if vsCamNum = -1 VS was just initialized and hasn't done a selectCamera
 
-                If vsCameraType = CameraType.VsUeye Then
+                If vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsUeye Then
                     iResult = vsEnvInfo.Inq
                     ' A negative index marks an unused camera, which gets no uEye settings.
                     If Not VsGlobal.vsUsbCamera.DirectShowCameraIndex(CamNum) < 0 Then 'skip unitialized (Not used cameras)
@@ -355,6 +355,8 @@ Partial Public Class a
         ' last-run process name.
         vsProcessLastName = ""
     End Sub
+
+    Private VsMenuLoadProject As LoadResults
 
     Private Sub VsStartupevent(ByVal Mode As dlgStartup.Mode)
         Startupform.Hide()

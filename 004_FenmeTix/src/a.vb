@@ -2,6 +2,7 @@ Imports ObmeRel
 
 Partial Public Class a
     Inherits System.Windows.Forms.Form
+    Implements iVsm
     Dim twWeb() As ActiproSoftware.DockableWindow.DWToolWindow
     Public rCal As RemoteCal
     Public robCal As Vs.RobotCalibration

@@ -64,7 +64,7 @@ Partial Public Class Vs
 
 
         '       offset in x axes to find mid point 
-        <System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result")> Property xOffset() As Single
+        <System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("X offset applied to result")> Property xOffset() As Single Implements ObmeRelInterface.IVisionTool.xOffset
             Get
                 xOffset = sSize(8)
             End Get
@@ -84,7 +84,7 @@ Partial Public Class Vs
         End Property
 
         '       offset in angles to find mid point 
-        <System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("Angle offset applied to result")> Property AngleOffset() As Single
+        <System.ComponentModel.DefaultValue(CType(0, Integer)), System.ComponentModel.Category("5. Results Settings"), System.ComponentModel.Description("Angle offset applied to result")> Property AngleOffset() As Single Implements ObmeRelInterface.IVisionTool.AngleOffset
             Get
                 AngleOffset = sSize(10)
             End Get

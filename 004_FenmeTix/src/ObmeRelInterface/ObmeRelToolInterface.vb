@@ -41,6 +41,20 @@ Namespace ObmeRelInterface
         ''' </summary>
         VsAreaCalibration = 30
         VsRobotCalibration
+
+        VsAcquire = VsAcquisition
+        VsConnectivity = VsBlobFinder
+        VsFrame2Point = VsComputedLine
+        VsFrame2Line = VsLineLineFrame
+        VsFrame1Point1Line = VsPointLineFrame
+        VsSensorFixedFrame = VsFixedFrame
+        VsSensorWindow = VsSensor
+        VsColorPixelWindow = VsPixelWindowColor
+        VsInspectFrame = VsInsFrame
+        VsInspectRegion = VsInsRegion
+        VsTextLabel = VsText
+        VsBarcode = VsBarcodeReader
+        VsLightRecord = VsLightRecorder
     End Enum
 
     Public Enum OperationMode
@@ -55,6 +69,9 @@ Namespace ObmeRelInterface
     Public Enum AlignType
         VsNone = 0
         VsCenter = -1
+        NONE = VsNone
+        ALIGN_TOPLEFT = VsNone
+        vsLeftJustify = VsNone
     End Enum
 
     Public Enum Shape
@@ -79,6 +96,7 @@ Namespace ObmeRelInterface
         POINT = 1
         LINE = 2
         FRAME = 4
+        CROSS_UNROTATED = POINT
     End Enum
 
     Public Enum InspectLabelType
@@ -91,6 +109,23 @@ Namespace ObmeRelInterface
         PASS_AND_FAIL = 3
         VALUE_REAL = 4
         VALUE_INTEGER = 5
+        vsNone = NONE
+        RESULTS_LABEL = NONE
+        COLORGREEN_TEXTTEMPLATESCORE = -999
+    End Enum
+
+    Public Enum InspectStatus
+        INSPECT_PASSED = 0
+        INSPECT_FAILED = -1
+    End Enum
+
+    Public Enum InspectStatusType
+        PASSED = 0
+        FAIL = -1
+    End Enum
+
+    Public Enum VsInspectResult
+        InspectNotTested = 0
     End Enum
 
 #End Region
@@ -107,9 +142,11 @@ Namespace ObmeRelInterface
         Property width() As Single
         Property height() As Single
         Property angle() As Single
+        Property AngleOffset() As Single
         Property relXpos() As Single
         Property relYpos() As Single
         Property relAngle() As Single
+        Property xOffset() As Single
         Property yOffset() As Single
         Property camera() As Integer
         Property toolShape() As Shape
