@@ -30,16 +30,13 @@ Public Class ElapsedTime
     StartCount = lngStopCount
   End Function
 
+  ''' <summary>
+  ''' Kernel32 is not there under Mono; Stopwatch reads the same high-resolution counter.
+  ''' </summary>
   Private Shared Function QueryPerformanceCounter() As Long
-    Dim curCounter As Long = Nothing
-
-    QueryPerformanceCounter(curCounter)
-    Return curCounter
+    Return Stopwatch.GetTimestamp()
   End Function
   Private Shared Function QueryPerformanceFrequency() As Long
-    Dim curFreq As Long = Nothing
-
-    QueryPerformanceFrequency(curFreq)
-    Return curFreq
+    Return Stopwatch.Frequency
   End Function
 End Class

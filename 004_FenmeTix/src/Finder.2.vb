@@ -83,7 +83,7 @@ Partial Public Class Vs
                     ' The template-score label ignores ShowResults, so POINT results are drawn
                     ' here too. The other branches skip POINT.
                     If ShowResultTemplateScore Then
-                        Call VsGlobal.vsDrawResults(eGraphic, ShowResults, ObmeRelInterface.InspectLabelType.COLORGREEN_TEXTTEMPLATESCORE, ObmeRelInterface.AlignType.VsNone, oMode, oVt(0), Results, oIsDrawComplete, "")
+                        Call VsGlobal.vsDrawResults(eGraphic, ShowResults, CType(-999, ObmeRelInterface.InspectLabelType), ObmeRelInterface.AlignType.VsNone, oMode, oVt(0), Results, oIsDrawComplete, "")
                     Else
                         If ShowResults <> ObmeRelInterface.VsResultType.POINT Then
                             Call VsGlobal.vsDrawResults(eGraphic, ShowResults, InspectLabel, ObmeRelInterface.AlignType.VsNone, oMode, oVt(0), Results, oIsDrawComplete, "")

@@ -34,6 +34,40 @@ Partial Public Class Vs
         Public Enum sOperate
             none = 0
         End Enum
+        ''' <summary>
+        ''' Slot names across the tool's arrays: iOpr settings, sSize geometry (the trained window
+        ''' is the tool's own absolute geometry), sIns and iIns inspection, and the error slot of a
+        ''' result's iData.
+        ''' </summary>
+        Enum ImageProcessData
+            CameraNumber = iOperate.oCamera
+            Iterations = iOperate.oIterations
+            LowerLimit = iOperate.oThreshold
+            InvertBinary = iOperate.oBinaryInvert
+            VsResultGraphicMode = iOperate.oShowResults
+            vsMaxResults = iOperate.oMaxResults
+            KernelSize = iOperate.oKernelRadius
+            Operation = 9
+            XTrained = eAsize.oXpos
+            YTrained = eAsize.oYpos
+            WidthTrained = eAsize.oWidth
+            HeightTrained = eAsize.oHeight
+            AngleTrained = eAsize.oAngle
+            AngleRelative = eAsize.oRelAngle
+            ResultXOffSet = eAsize.oXoffset
+            ResultYOffSet = eAsize.oYoffset
+            ResultAngleOffSet = eAsize.oAngleOffset
+            InspectionMinimum = sInspect.oInsMin
+            InspectionMaximum = sInspect.oInsMax
+            InspectionResult = iInspect.oInsStt
+            ResultError = 0
+        End Enum
+        ''' <summary>
+        ''' The low 16 bits of the filter flags are errors; bits above them are warnings.
+        ''' </summary>
+        Enum ResultMask
+            ObjectErrorBitsMask = &HFFFF
+        End Enum
         Public Enum eAsize
             oXpos = 0                           'World Coordinate
             oYpos                               'World Coordinate

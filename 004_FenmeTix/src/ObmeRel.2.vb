@@ -15,6 +15,8 @@ Imports Logging
 
 Partial Public Class a
     Inherits System.Windows.Forms.Form
+    Private vsToolDef           As ToolDefinitionControl
+    Private vsResults           As VisionResultsControl
 
 #Region " My Windows property controls "
 
@@ -233,7 +235,7 @@ Partial Public Class a
         VsToolTypeName = VisionToolNode.Text
         VsToolType = CType(VisionToolNode.Tag, ToolType)
 
-        VsStartTime = TimerValue()
+        VsStartTime = ElapsedTime.TimerValue()
         ReDim VsTimerElapse(0)
         ReDim VsToolSelTimerElapse(0)
         ' A process node runs the whole process; ClearProperties also deselects the current tool
@@ -282,7 +284,7 @@ Partial Public Class a
 
                         ' The value is discarded. The Seconds() call after Doit gives the tool run
                         ' time, so Doit must stay between the two calls.
-                        Seconds()
+                        ElapsedTime.Seconds()
                         ' Finder templates clear their links in edit mode, and every other tool in
                         ' run mode.
                         If VsVisionTool.Type = ToolType.VsFinderTemplate Then
@@ -293,14 +295,14 @@ Partial Public Class a
 
                         VsCurrentTool.Doit(OperationMode.VsRunMode, ReturnMode.VsReturnAll, False)
                         UpdatePropertyGrid()
-                        VsTimerElapse(0) = Seconds()
+                        VsTimerElapse(0) = ElapsedTime.Seconds()
                         If twToolBox.Active Then vsToolDef.VsUpdateToolBar()
 
                         VsResultsList = New ArrayList
                         VsResultsList.Add(VsGlobal.vsCurrentTool)
                         ' Total time measured from entry, including selection, display and
                         ' property updates, not just Doit.
-                        VsToolSelTimerElapse(0) = TimerValue - VsStartTime
+                        VsToolSelTimerElapse(0) = ElapsedTime.TimerValue - VsStartTime
                         If twResults.Active Then
                             ' A failure in the results window is ignored so it cannot abort the
                             ' tool run.

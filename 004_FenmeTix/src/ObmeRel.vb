@@ -512,8 +512,8 @@ Partial Public Class RobotCalibration
                         ' Timer counts seconds since midnight. DoEvents keeps the form handling
                         ' messages for about 0.2 s, so other events, including this setter, can
                         ' run during the wait.
-                        startTime = Timer
-                        While Timer - startTime < 0.2 ' This will allow timer to set false
+                        startTime = DateAndTime.Timer
+                        While DateAndTime.Timer - startTime < 0.2 ' This will allow timer to set false
                             Application.DoEvents()
                         End While
 
@@ -580,6 +580,26 @@ Partial Public Class RobotCalibration
         ''' The upper bounds are 3 and 2, which gives four positions with three axes each.
         ''' </summary>
         Dim oRobotLocation(3, 2) As Double
+
+        ''' <summary>
+        ''' The names the calibration dialogs use for RobotLocations.
+        ''' </summary>
+        Public Property RobotCoordinates(ByVal pos As Integer, ByVal axis As Integer) As Double
+            Get
+                Return oRobotLocation(pos, axis)
+            End Get
+            Set(ByVal Value As Double)
+                oRobotLocation(pos, axis) = Value
+            End Set
+        End Property
+        Public Property Item(ByVal pos As Integer, ByVal axis As Integer) As Double
+            Get
+                Return oRobotLocation(pos, axis)
+            End Get
+            Set(ByVal Value As Double)
+                oRobotLocation(pos, axis) = Value
+            End Set
+        End Property
 
         'Array to hold the vision locations
         Public Property VisionLocations(ByVal pos As Integer, ByVal axis As Integer) As Double

@@ -11,6 +11,9 @@ Imports System.Drawing.Image
 
 Partial Public Class a
     Inherits System.Windows.Forms.Form
+    Private twPropertyDisplay As ActiproSoftware.DockableWindow.DWToolWindow
+    Private twToolBox As ActiproSoftware.DockableWindow.DWToolWindow
+    Private twResults As ActiproSoftware.DockableWindow.DWToolWindow
 
     Friend WithEvents tbMain As System.Windows.Forms.ToolBar
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
@@ -27,11 +30,11 @@ Partial Public Class a
 
 
     Private Sub CreateWebBrowserDocument(URL As String)
-        If Me.lastURL.ToLower = URL.ToLower AndAlso Timer - lastURLTime < 10 Then
+        If Me.lastURL.ToLower = URL.ToLower AndAlso DateAndTime.Timer - lastURLTime < 10 Then
             Exit Sub
         End If
         Me.lastURL = URL
-        Me.lastURLTime = Timer
+        Me.lastURLTime = DateAndTime.Timer
 
         Dim locDoc As ActiproSoftware.DockableWindow.DWDocumentWindow
         For Each locDoc In DWM.Documents

@@ -218,7 +218,7 @@ Partial Public Class a
         SelectCamera5MenuItem.Enabled = vsCamInfo(5).IsEnabled
         SelectCamera6MenuItem.Enabled = vsCamInfo(6).IsEnabled
     End Sub
-    Public Sub UpdateStatus(ByVal modifyOnly As Boolean) Implements iVsm.UpdateStatus
+    Public Sub UpdateStatus(Optional ByVal modifyOnly As Boolean = False) Implements iVsm.UpdateStatus
 
         'Modified status
         If VsProjectModified Then

@@ -257,7 +257,7 @@ Partial Public Class Vs
             End Set
         End Property
 
-        <Description("Tool Shape"), Category("3. Operation"), DefaultValue(iShape.NONE)> _
+        <Description("Tool Shape"), Category("3. Operation"), DefaultValue(iShape.RECTANGULAR)> _
         Property ToolShapeType() As iShape
             Get
                 Return CType(iOpr(5), iShape)
@@ -416,7 +416,7 @@ Property RelativeToolName() As String
                 Me.iIns(1) = CInt(Value)
             End Set
         End Property
-        <DefaultValue(InspectLabelDisplayMode.DistanceMode), Description("Inspect Label Display Mode (if Real or Integer Selected)"), Category("4. Inspection Settings")> _
+        <DefaultValue(InspectLabelDisplayMode.RGB_DISPLAY), Description("Inspect Label Display Mode (if Real or Integer Selected)"), Category("4. Inspection Settings")> _
      Property InspectLabelDisplay() As InspectLabelDisplayMode
             Get
                 Return CType(Me.iIns(6), InspectLabelDisplayMode)
@@ -620,7 +620,7 @@ Property RelativeToolName() As String
             ' Slot 0 of iOpr holds the camera number current at creation. No property in this
             ' class changes it.
             Me.iOpr(0) = VsGlobal.vsCamNum  'ok
-            Me.iOpr(6) = InspectLabelDisplayMode.DistanceMode  'ok
+            Me.iOpr(6) = InspectLabelDisplayMode.RGB_DISPLAY  'ok
             eGraphic = Graphics
 
             Dim vsRect As New vbVsToolRect
@@ -688,7 +688,7 @@ Property RelativeToolName() As String
                 ' caller passed it in.
                 Select Case iIns(0)
 
-                    Case LFInspectType.COLOR_VS_RGB
+                    Case LFInspectType.RESULT_NORMALIZED
                         Dim LowColor As Single
                         Dim r As Single
                         Dim g As Single
@@ -741,7 +741,7 @@ Property RelativeToolName() As String
                         sIns(11) = b 'Blue
                         sIns(14) = ComputePercentageAccuracy(InspectNominalBlue * per, b)
                         If sIns(14) < ToleranceBlue Then InspectionResult = -1
-                    Case LFInspectType.RGB_VS_RGB
+                    Case LFInspectType.RESULT_FIXED
                         ' Same guard as above. This mode compares the means with the unscaled
                         ' nominals, so a brightness change alone lowers the match.
                         If InspectNominalGreen = 0.0! Then

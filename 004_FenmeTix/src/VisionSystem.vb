@@ -8,6 +8,9 @@ Imports vb = Microsoft.VisualBasic
 
 Partial Public Class a
 	Inherits System.Windows.Forms.Form
+    Private vsProcessManager As Process
+    Private calAreaForm As FenmeTix.dlgAreaCalibration
+    Private calRobotForm As FenmeTix.dlgRobotCalibration2
     Private calWizard As dlgCamCalUpward
     Private calUpwardCamera As dlgCamCalUpward
 

@@ -89,13 +89,11 @@ Partial Public Class Vs
             SQUARE = 0
             ROUND
             RECTANGULAR
-            NONE = SQUARE
         End Enum
 
         Public Enum InspectLabelDisplayMode
             RGB_DISPLAY = 0
             HSVI_DISPLAY
-            DistanceMode = RGB_DISPLAY
         End Enum
 
         Public Enum ResultIndex

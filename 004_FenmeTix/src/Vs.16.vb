@@ -860,7 +860,7 @@ ErrorExit:
                 tRang.dWidth = 100
                 tRang.dHeight = 100
                 ' The constructor needs a rectangle; the trained geometry replaces it just below.
-                tWindow = New ObmeRel.Convolve(camImage.oCamImage, RADIUS_1, tRang, camImage.oCamImage)
+                tWindow = New ObmeRel.Convolve(camImage.oCamImage, PdkVisionSrcBitPlane.GrayScale, tRang, camImage.oCamImage)
 
                 '----------------------------------------------------------
                 'Restore TOOL SIZE (ABSOLUTE COORDINATES)

@@ -230,6 +230,31 @@ Partial Public Class Vs
         End Sub
         Private Sub SetToolGraphics(ByVal oMode As ObmeRelInterface.OperationMode, ByVal Index As Integer)
         End Sub
+        ''' <summary>
+        ''' Adds one result per frame of the pattern grid laid out from BaseResult, in the order
+        ''' vsDrawCustom numbers them (down Y inside each X column), each offset by the pitches and
+        ''' turned with BaseResult's angle. Frames are numbered in ObjectIndex from Index times the
+        ''' grid size.
+        ''' </summary>
+        Private Sub FramePatternResults(ByVal BaseResult As VisionResult, ByVal Index As Integer)
+            Dim n As Integer = Index * FramePatternXIndex * FramePatternYIndex
+            For oXloc As Integer = 0 To FramePatternXIndex - 1
+                For oYloc As Integer = 0 To FramePatternYIndex - 1
+                    Dim pt As PointF = vsGetWorldPosition(BaseResult, oXloc * FramePatternXPitch, oYloc * FramePatternYPitch)
+                    Dim frame As New VisionResult
+                    frame.Xpos = pt.X
+                    frame.Ypos = pt.Y
+                    frame.Theta = BaseResult.Theta
+                    frame.sData = New Single(0) {}
+                    frame.iData = New Integer(0) {}
+                    frame.InspectStatus = BaseResult.InspectStatus
+                    frame.ObjectID = BaseResult.ObjectID
+                    frame.ObjectIndex = n
+                    Results.Results.Add(frame)
+                    n += 1
+                Next
+            Next
+        End Sub
     End Class
 #End Region
 
@@ -315,10 +340,10 @@ Partial Public Class ComputedLine
                System.ComponentModel.Description("Vision Tool Name")> _
         Public Property Name() As String Implements ObmeRelInterface.IVisionTool.Name
             Get
-                Return oStr(eStrIndex.TName)
+                Return oStr(oString.ToolName)
             End Get
             Set(ByVal Value As String)
-                oStr(eStrIndex.TName) = Value
+                oStr(oString.ToolName) = Value
             End Set
         End Property
 #End Region

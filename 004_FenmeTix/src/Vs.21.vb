@@ -79,6 +79,10 @@ Partial Public Class Vs
             iNumEdgesUsed
         End Enum
 
+        Enum iResult
+            PROGRAM_RETURNED_SUCCESS = 0
+        End Enum
+
         ''' <summary>
         ''' These values are indexes into sSize, which is sized 0 to 20.
         ''' </summary>

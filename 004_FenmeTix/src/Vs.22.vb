@@ -67,7 +67,7 @@ Partial Public Class Vs
 
             ' Set class defaults
             iOpr(iOperate.oCamera) = vsCamNum
-            iOpr(iOperate.oShowResults) = VsResultType.CROSS_UNROTATED
+            iOpr(iOperate.oShowResults) = VsResultType.POINT
             eGraphic = Graphics
 
         End Sub

@@ -358,7 +358,7 @@ Partial Public Class Vs
             If oIsDrawComplete Then
             Else
                 Dim drawObj As VsDraw
-                Call vsDrawResults(eGraphic, Me.ShowResults, InspectLabelType.vsNone, AlignType.vsLeftJustify, oMode, Nothing, Me.Results, Me.oIsDrawComplete, "")
+                Call vsDrawResults(eGraphic, Me.ShowResults, InspectLabelType.NONE, AlignType.vsLeftJustify, oMode, Nothing, Me.Results, Me.oIsDrawComplete, "")
                 If (vsGraphicOverlay <> GraphicMode.GraphicOff) Then
                     ' Labels are drawn only when overlays are on and InspectString is non-empty.
                     ' The constructor sets InspectString to an empty string so that Length has a

@@ -183,7 +183,7 @@ Partial Public Class Vs
             ' Default Vision tool operation mode
             iOpr(0) = vsCamNum
             ' The defaults run every process step, with three erosions.
-            iOpr(1) = ProcessOpr.AllSteps
+            iOpr(1) = ProcessOpr.Normal
             iOpr(4) = 3
 
             ' Setting up the defaults.

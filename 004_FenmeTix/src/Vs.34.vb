@@ -241,7 +241,7 @@ Partial Public Class Vs
                 Return Path & vsName
             Catch ex As Exception
                 ' Reached when any step fails, including an index above 99999.
-                Return i.Neg_One
+                Return -1
             End Try
         End Function
 
@@ -289,7 +289,7 @@ Partial Public Class Vs
                 Return -1
             Else
                 ' The display is refreshed only after a successful load.
-                vsEnv.Display(vsCamI.oCamImage, i.Neg_One, i.Neg_One)
+                vsEnv.Display(vsCamI.oCamImage, -1, -1)
             End If
 
             Return 0

@@ -506,8 +506,8 @@ Partial Public Class Vs
             ' The caller's Graphics object is kept, not copied.
             eGraphic = Graphics
 
-            iIns(ToolIns.TOOL_INSPECT_LABEL) = InspectLabelType.RESULTS_LABEL
-            iIns(ToolIns.TOOL_INSPECT_TYPE) = ToolInspectType.INSPECTION_NA
+            iIns(ToolIns.TOOL_INSPECT_LABEL) = InspectLabelType.NONE
+            iIns(ToolIns.TOOL_INSPECT_TYPE) = ToolInspectType.NONE
             ' The DefaultValue attributes only affect the property grid (bold display and Reset).
             ' The starting values come from this constructor, for example threshold 128 and
             ' minimum area 100.
@@ -613,7 +613,7 @@ Partial Public Class Vs
                 ' failure writes InspectStatus (-1), so a pass relies on the caller's preset
                 ' status.
                 Select Case CType(iIns(ToolIns.TOOL_INSPECT_TYPE), ToolInspectType)
-                    Case ToolInspectType.INSPECTION_BLOB_COUNT
+                    Case ToolInspectType.NUM_BLOB_FOUND
                         ' Count and area update only sIns here; InspectionResult.InspectActual
                         ' keeps the value the caller gave it.
                         lVal = blobFinder.iNumTotalBlobs
@@ -623,7 +623,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_AREA
+                    Case ToolInspectType.BLOB_AREA
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_AREA)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         If (sVal < InspectMin) Or (sVal > InspectMax) Then
@@ -631,7 +631,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_MAJOR_ANGLE 'BLOB_MAJOR_AXIS_ANGLE
+                    Case ToolInspectType.MAJOR_AXIS_ANGLE 'BLOB_MAJOR_AXIS_ANGLE
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MAJOR_AXIS_ANGLE)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -640,7 +640,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_WIDTH 'BLOB_MAJOR_AXIS_LENGTH
+                    Case ToolInspectType.MAJOR_LENGTH 'BLOB_MAJOR_AXIS_LENGTH
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MAJOR_AXIS_LENGTH)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -649,7 +649,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_RAD_LENGTH 'BLOB_MAX_RADIUS_LENGTH
+                    Case ToolInspectType.MAX_RADIUS 'BLOB_MAX_RADIUS_LENGTH
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MAX_RADIUS_LENGTH)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -658,7 +658,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_RAD_DEGREES 'BLOB_MAX_RADIUS_ANGLE
+                    Case ToolInspectType.MAX_RADIUS_ANGLE 'BLOB_MAX_RADIUS_ANGLE
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MAX_RADIUS_ANGLE)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -667,7 +667,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_MINOR_ANGLE 'BLOB_MINOR_AXIS_ANGLE
+                    Case ToolInspectType.MINOR_AXIS_ANGLE 'BLOB_MINOR_AXIS_ANGLE
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MINOR_AXIS_ANGLE)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -676,7 +676,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_HEIGHT 'BLOB_MINOR_AXIS_LENGTH
+                    Case ToolInspectType.MINOR_LENGTH 'BLOB_MINOR_AXIS_LENGTH
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MINOR_AXIS_LENGTH)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -685,7 +685,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_AVG_RAD_DEGREES 'RESULT_BLOB_MIN_RADIUS_ANGLE (NOT AVG RADIUS DEGREES)
+                    Case ToolInspectType.MIN_RADIUS_ANGLE 'RESULT_BLOB_MIN_RADIUS_ANGLE (NOT AVG RADIUS DEGREES)
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MIN_RADIUS_ANGLE)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -694,7 +694,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_AVG_RAD_LENGTH  'RESULT_BLOB_MIN_RADIUS_LENGTH (NOT AVG RADIUS LENGTH)
+                    Case ToolInspectType.MIN_RADIUS  'RESULT_BLOB_MIN_RADIUS_LENGTH (NOT AVG RADIUS LENGTH)
                         sVal = InspectionResult.sData(ResultIdx.RESULT_BLOB_MIN_RADIUS_LENGTH)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal
@@ -703,7 +703,7 @@ Partial Public Class Vs
                             Exit Sub
                         End If
 
-                    Case ToolInspectType.INSPECTION_BLOB_PERIM_LENGTH 'BLOB_PERIMETER_LENGTH
+                    Case ToolInspectType.PERIM_LENGTH 'BLOB_PERIMETER_LENGTH
                         sVal = InspectionResult.sData(ResultIdx.RESULT_PERIM_LENGTH)
                         sIns(ToolIns.TOOL_INSPECT_RESULT) = sVal
                         InspectionResult.InspectActual = sVal

@@ -21,6 +21,7 @@ Partial Public Class Vs
         ''' NonSerialized fields are not stored with the tool and must be rebuilt after it is
         ''' loaded.
         ''' </summary>
+        <NonSerialized()> Private blobFinder As Connectivity
 
         Public Enum ToolInspectType
             NONE
@@ -107,6 +108,60 @@ Partial Public Class Vs
         Enum sOperate
             oMaxRadLength
             oMinRadLength
+        End Enum
+
+        ''' <summary>
+        ''' Names for the iOperate slots. Scan direction, grayscale input and threshold mode only
+        ''' record the constructor's settings, which nothing reads back, so they sit in the slots
+        ''' no other setting uses.
+        ''' </summary>
+        Enum ToolOpr
+            TOOL_CAM_NUM = iOperate.oCamera
+            TOOL_MIN_BLOB_AREA = iOperate.oMinArea
+            TOOL_MAX_BLOB_AREA = iOperate.oMaxArea
+            TOOL_MIN_HOLE_AREA = iOperate.oMinHoleArea
+            TOOL_FIND_MODE = iOperate.oBlobReturnType
+            TOOL_BW_THRESHOLD = iOperate.oBlackToWhite
+            TOOL_BACKGROUND = iOperate.oBackground
+            TOOL_PERIMETER_SAMPLE_RATE = iOperate.oSampleRate
+            TOOL_WB_THRESHOLD = iOperate.oWhiteToBlack
+            TOOL_BLOB_COLOR = iOperate.oObjectColor
+            TOOL_MAX_HOLE_AREA = iOperate.oMaxHoleArea
+            TOOL_IGNORE_CLIPPED_BLOBS = iOperate.oIgnoreClip
+            TOOL_SCAN_DIRECTION = iOperate.oShowOptions
+            TOOL_GRAYSCALE_INPUT = 20
+            TOOL_THRESHOLD_MODE = 20
+        End Enum
+
+        ''' <summary>
+        ''' Names for the iIns and sIns slots: TOOL_INSPECT_RESULT is the status in iIns and the
+        ''' measured value in sIns.
+        ''' </summary>
+        Enum ToolIns
+            TOOL_INSPECT_TYPE = iInspect.oInsType
+            TOOL_INSPECT_LABEL = iInspect.oInsLabelType
+            TOOL_INSPECT_RESULT = iInspect.oInsStt
+        End Enum
+
+        ''' <summary>
+        ''' Names for the ResultIndex slots of VisionResult.sData.
+        ''' </summary>
+        Enum ResultIdx
+            RESULT_NUM_BLOBS = ResultIndex.iMaxNumBlobs
+            RESULT_BLOB_AREA = ResultIndex.iBlobArea
+            RESULT_BLOB_MIN_RADIUS_ANGLE = ResultIndex.iMinRadiusAngle
+            RESULT_BLOB_MIN_RADIUS_LENGTH = ResultIndex.iMinRadiusLength
+            RESULT_BLOB_MAX_RADIUS_ANGLE = ResultIndex.iMaxRadiusAngle
+            RESULT_BLOB_MAX_RADIUS_LENGTH = ResultIndex.iMaxRadiusLength
+            RESULT_BLOB_MAJOR_AXIS_ANGLE = ResultIndex.iMajorAxisAngle
+            RESULT_BLOB_MAJOR_AXIS_LENGTH = ResultIndex.iMajorAxisLength
+            RESULT_BLOB_MINOR_AXIS_ANGLE = ResultIndex.iMinorAxisAngle
+            RESULT_BLOB_MINOR_AXIS_LENGTH = ResultIndex.iMinorAxisLength
+            RESULT_PERIM_LENGTH = ResultIndex.iBlobPerimLength
+        End Enum
+
+        Enum SearchDirectionHorizontal
+            SEARCH_HORZ_RIGHT = 0
         End Enum
 
 

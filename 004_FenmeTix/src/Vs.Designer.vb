@@ -24,6 +24,7 @@ Partial Public Class Vs
             oShowResults = 6
             oMaxResults = 7 'Maximum number of results to find
             oResultOnNotFound = 8 'Output result if not found?
+            oOutputResultOnNotFound = oResultOnNotFound
         End Enum
         Enum oString
             ToolName         ' 0
@@ -48,6 +49,12 @@ Partial Public Class Vs
             oInsType
             oInsLabelType
             oInsStt
+            ''' <summary>
+            ''' Doit clears this slot before each line and takes the line's status from it after
+            ''' InspectionTest, which is the status slot.
+            ''' </summary>
+            oInspectActual = oInsStt
+            oInspectType = oInsStt
         End Enum
         Enum sInspect
             oInsMin '= 0

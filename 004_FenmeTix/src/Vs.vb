@@ -1161,19 +1161,19 @@ Partial Public Class Vs
         Private FinderColor As System.Drawing.Color
 
         <NonSerialized()> _
-        Private oTopHandle As Vs.GHandle
+        Private oTopHandle As New Vs.GHandle
 
         <NonSerialized()> _
-        Private oLeftHandle As Vs.GHandle
+        Private oLeftHandle As New Vs.GHandle
 
         <NonSerialized()> _
-        Private oRightHandle As Vs.GHandle
+        Private oRightHandle As New Vs.GHandle
 
         <NonSerialized()> _
-        Private oBottomHandle As Vs.GHandle
+        Private oBottomHandle As New Vs.GHandle
 
         <NonSerialized()> _
-        Private oAngleHandle As Vs.GHandleRotate
+        Private oAngleHandle As New Vs.GHandleRotate
 
         <NonSerialized()> _
         Private oIsComplete As Boolean
@@ -1216,19 +1216,19 @@ Partial Public Class Vs
         ''' that binary serialization keeps. The fields above come back as default values after
         ''' deserialization.
         ''' </summary>
-        Private obTemplates As System.Collections.ArrayList
+        Private obTemplates As New System.Collections.ArrayList
 
-        Private oResult As Vs.ResultObject
+        Private oResult As New Vs.ResultObject
 
-        Private oStr() As String
+        Private oStr(1) As String
 
-        Private sSize() As Single
-        Private sIns() As Single
-        Private iIns() As Integer
-        Private sOpr() As Single
-        Private iOpr() As Integer
+        Private sSize(15) As Single
+        Private sIns(10) As Single
+        Private iIns(10) As Integer
+        Private sOpr(10) As Single
+        Private iOpr(20) As Integer
 
-        Private oVt() As FenmeTix.ObmeRelInterface.IVisionTool
+        Private oVt(0) As FenmeTix.ObmeRelInterface.IVisionTool
 
         ''' <summary>
         ''' FIND is 0, the mode FinderMode falls back to; TRAIN is 1, the mode it forces while a

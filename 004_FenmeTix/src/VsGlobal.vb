@@ -293,8 +293,8 @@ Module VsGlobal
         ReDim VsToolTypeDescription(ToolType.VsAreaOfInterest)
         ReDim VsToolHelpLink(ToolType.VsAreaOfInterest)
 
-        VsToolTypeDescription(ToolType.VsAcquire) = "Acquisition"
-        VsToolHelpLink(ToolType.VsAcquire) = "ObmeRel/Vision_Toolkit/acquire.htm"
+        VsToolTypeDescription(ToolType.VsAcquisition) = "Acquisition"
+        VsToolHelpLink(ToolType.VsAcquisition) = "ObmeRel/Vision_Toolkit/acquire.htm"
 
         VsToolTypeDescription(ToolType.VsFinder) = "Finder"
         VsToolHelpLink(ToolType.VsFinder) = "ObmeRel/Vision_Toolkit/finder.htm"
@@ -302,8 +302,8 @@ Module VsGlobal
         VsToolTypeDescription(ToolType.VsFinderTemplate) = "Finder Template"
         VsToolHelpLink(ToolType.VsFinderTemplate) = "ObmeRel/Vision_Toolkit/finder.htm"
 
-        VsToolTypeDescription(ToolType.VsConnectivity) = "Connectivity"
-        VsToolHelpLink(ToolType.VsConnectivity) = "ObmeRel/Vision_Toolkit/connectivity.htm"
+        VsToolTypeDescription(ToolType.VsBlobFinder) = "Connectivity"
+        VsToolHelpLink(ToolType.VsBlobFinder) = "ObmeRel/Vision_Toolkit/connectivity.htm"
 
         VsToolTypeDescription(ToolType.VsLineFitter) = "Line Fitter"
         VsToolHelpLink(ToolType.VsLineFitter) = "ObmeRel/Vision_Toolkit/line_fitter.htm"
@@ -323,32 +323,32 @@ Module VsGlobal
         VsToolTypeDescription(ToolType.vsToolFilter) = "Tool Filter"
         VsToolHelpLink(ToolType.vsToolFilter) = "ObmeRel/Vision_Toolkit/tool_filter.htm"
 
-        VsToolTypeDescription(ToolType.VsFrame2Point) = "Point-Point Line"
-        VsToolHelpLink(ToolType.VsFrame2Point) = "ObmeRel/Vision_Toolkit/twopoints.htm"
+        VsToolTypeDescription(ToolType.VsComputedLine) = "Point-Point Line"
+        VsToolHelpLink(ToolType.VsComputedLine) = "ObmeRel/Vision_Toolkit/twopoints.htm"
 
-        VsToolTypeDescription(ToolType.VsFrame2Line) = "Line-Line Frame"
-        VsToolHelpLink(ToolType.VsFrame2Line) = "ObmeRel/Vision_Toolkit/lineandline.htm"
+        VsToolTypeDescription(ToolType.VsLineLineFrame) = "Line-Line Frame"
+        VsToolHelpLink(ToolType.VsLineLineFrame) = "ObmeRel/Vision_Toolkit/lineandline.htm"
 
-        VsToolTypeDescription(ToolType.VsFrame1Point1Line) = "Point-Line Frame"
-        VsToolHelpLink(ToolType.VsFrame1Point1Line) = "ObmeRel/Vision_Toolkit/pointandline.htm"
+        VsToolTypeDescription(ToolType.VsPointLineFrame) = "Point-Line Frame"
+        VsToolHelpLink(ToolType.VsPointLineFrame) = "ObmeRel/Vision_Toolkit/pointandline.htm"
 
         VsToolTypeDescription(ToolType.VsClearGrip) = "Clear Grip"
         VsToolHelpLink(ToolType.VsClearGrip) = "ObmeRel/Vision_Toolkit/clear_grip.htm"
 
-        VsToolTypeDescription(ToolType.VsSensorFixedFrame) = "Fixed Frame"
-        VsToolHelpLink(ToolType.VsSensorFixedFrame) = "ObmeRel/Vision_Toolkit/fixed_frame.htm"
+        VsToolTypeDescription(ToolType.VsFixedFrame) = "Fixed Frame"
+        VsToolHelpLink(ToolType.VsFixedFrame) = "ObmeRel/Vision_Toolkit/fixed_frame.htm"
 
-        VsToolTypeDescription(ToolType.VsSensorWindow) = "Sensor Window"
-        VsToolHelpLink(ToolType.VsSensorWindow) = "ObmeRel/Vision_Toolkit/sensor_tool.htm"
+        VsToolTypeDescription(ToolType.VsSensor) = "Sensor Window"
+        VsToolHelpLink(ToolType.VsSensor) = "ObmeRel/Vision_Toolkit/sensor_tool.htm"
 
-        VsToolTypeDescription(ToolType.VsColorPixelWindow) = "Color Pixel Window"
-        VsToolHelpLink(ToolType.VsColorPixelWindow) = "ObmeRel/Vision_Toolkit/pixel_window.htm"
+        VsToolTypeDescription(ToolType.VsPixelWindowColor) = "Color Pixel Window"
+        VsToolHelpLink(ToolType.VsPixelWindowColor) = "ObmeRel/Vision_Toolkit/pixel_window.htm"
 
-        VsToolTypeDescription(ToolType.VsInspectFrame) = "Inspect Frame"
-        VsToolHelpLink(ToolType.VsInspectFrame) = "ObmeRel/Vision_Toolkit/inspect_frame.htm"
+        VsToolTypeDescription(ToolType.VsInsFrame) = "Inspect Frame"
+        VsToolHelpLink(ToolType.VsInsFrame) = "ObmeRel/Vision_Toolkit/inspect_frame.htm"
 
-        VsToolTypeDescription(ToolType.VsInspectRegion) = "Inspect Region"
-        VsToolHelpLink(ToolType.VsInspectRegion) = "ObmeRel/Vision_Toolkit/inspect_region.htm"
+        VsToolTypeDescription(ToolType.VsInsRegion) = "Inspect Region"
+        VsToolHelpLink(ToolType.VsInsRegion) = "ObmeRel/Vision_Toolkit/inspect_region.htm"
 
         VsToolTypeDescription(ToolType.VsFindPoint) = "Find Point"
         VsToolHelpLink(ToolType.VsFindPoint) = "ObmeRel/Vision_Toolkit/find_point.htm"
@@ -359,17 +359,17 @@ Module VsGlobal
         VsToolTypeDescription(ToolType.VsImageProcess) = "Image Process"
         VsToolHelpLink(ToolType.VsImageProcess) = "ObmeRel/Vision_Toolkit/image_process.htm"
 
-        VsToolTypeDescription(ToolType.VsTextLabel) = "Text Label"
-        VsToolHelpLink(ToolType.VsTextLabel) = "ObmeRel/Vision_Toolkit/text_label.htm"
+        VsToolTypeDescription(ToolType.VsText) = "Text Label"
+        VsToolHelpLink(ToolType.VsText) = "ObmeRel/Vision_Toolkit/text_label.htm"
 
         VsToolTypeDescription(ToolType.VsInspectList) = "Inspect List"
         VsToolHelpLink(ToolType.VsInspectList) = "ObmeRel/Vision_Toolkit/inspect_list.htm"
 
-        VsToolTypeDescription(ToolType.VsBarcode) = "Barcode Reader"
-        VsToolHelpLink(ToolType.VsBarcode) = "ObmeRel/Vision_Toolkit/barcode_reader.htm"
+        VsToolTypeDescription(ToolType.VsBarcodeReader) = "Barcode Reader"
+        VsToolHelpLink(ToolType.VsBarcodeReader) = "ObmeRel/Vision_Toolkit/barcode_reader.htm"
 
-        VsToolTypeDescription(ToolType.VsLightRecord) = "Light Recorder"
-        VsToolHelpLink(ToolType.VsLightRecord) = "ObmeRel/Vision_Toolkit/light_record.htm"
+        VsToolTypeDescription(ToolType.VsLightRecorder) = "Light Recorder"
+        VsToolHelpLink(ToolType.VsLightRecorder) = "ObmeRel/Vision_Toolkit/light_record.htm"
 
         VsToolTypeDescription(ToolType.VsAreaOfInterest) = "Area Of Interest"
         VsToolHelpLink(ToolType.VsAreaOfInterest) = "ObmeRel/Vision_Toolkit/area_of_interest.htm"
@@ -3685,5 +3685,65 @@ TopU:
 
 #End Region
 
+    ''' <summary>
+    ''' Finder result data slots (VisionResult.sData) offered as remote result names.
+    ''' </summary>
+    Public Enum VsResultDoubleType
+        FScore = 0
+        FSearchScaleX = 1
+        FSearchScaleY = 2
+        FRecognitionTime = 3
+    End Enum
 
 End Module
+
+''' <summary>
+''' The bit plane the image tools read and write: 7, the most significant bit of the gray image.
+''' </summary>
+Public Enum PdkVisionSrcBitPlane
+    GrayScale = ObmeRel.BasciFilter.BitPlane.BIT_PLANE_R_G_B
+End Enum
+
+''' <summary>
+''' Drawing values for CamImage.DrawRectangle.
+''' </summary>
+Public Class VsIO
+    Public Enum GreyLevel
+        vsWhite = 255
+    End Enum
+    Public Enum RectType
+        vsFillRect = 1
+    End Enum
+End Class
+
+Public Enum DfGenImageFileType
+    DfImageDirectShow = VisionEnviron.AcquireHardware.DirectShow
+End Enum
+
+''' <summary>
+''' Result codes the server reports by name: a measurement that found no edge is the server's
+''' no-result code.
+''' </summary>
+Public Enum ServerMsgResult
+    RESULT_ERRCODE_ZERO_EDGE_FOUND = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
+End Enum
+
+''' <summary>
+''' Acquisition failures carried in a result's error code; a tool placed on such a result does not
+''' run.
+''' </summary>
+<Flags()> Public Enum ToolErrorCode
+    ImageAcqFail = CamImage.ResultFlags.ACQUIRE_NEVER_ACQUIRED
+    ImageAcqMode = CamImage.ResultFlags.ACQUIRE_INVALID_WAIT
+    ImageAcqParam = CamImage.ResultFlags.ACQUIRE_INVALID_INPUT_CHANNELS
+End Enum
+
+''' <summary>
+''' Return codes of a tool's Dispose.
+''' </summary>
+Public Class Interop
+    Public Enum ReturnCode
+        Success = 0
+        Fail = 1
+    End Enum
+End Class

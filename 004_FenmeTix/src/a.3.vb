@@ -49,7 +49,7 @@ Partial Public Class a
         ' after each change, so a failed detach stops the loop before that camera is attached
         ' again.
         For vsCamNum = 1 To vsCamBuffer.Length - 1
-            If vsCamInfo(vsCamNum).IsEnabled() Then
+            If vsCamInfo(vsCamNum).IsEnabled Then
                 ' GenieCameras is indexed by the physical camera number, not by the logical number
                 ' used in vsCamInfo.
                 iCamNumber = vsCamInfo(vsCamNum).PhysicalCamera
@@ -107,7 +107,7 @@ Partial Public Class a
 
         ' The environment is initialized before the window is bound to it and before any handlers
         ' can fire.
-        VisionEnviron.minitialize()
+        ObmeRel.VisionEnviron.minitialize()
 
         'set-up window for Vision
         vsWindow1.VsActivateControl(vsEnv)

@@ -213,7 +213,7 @@ namespace ObmeRel
             switch (relation)
             {
                 case (int)Connectivity.Relation.CONN_FIRST_BLOB: found = nextAt(0, -1); break;
-                case (int)Connectivity.Relation.CONN_NEXT_BLOB: if (cur >= 0) found = nextAt(cur + 1, blobs[cur].iParent); break;
+                case (int)Connectivity.Relation.CONN_NEXT_BLOB: found = cur >= 0 ? nextAt(cur + 1, blobs[cur].iParent) : nextAt(0, -1); break;
                 case (int)Connectivity.Relation.CONN_CHILD_BLOB: if (cur >= 0) found = nextAt(0, cur); break;
                 case (int)Connectivity.Relation.CONN_PARENT_BLOB: if (cur >= 0) found = blobs[cur].iParent; break;
             }

@@ -41,20 +41,6 @@ Namespace ObmeRelInterface
         ''' </summary>
         VsAreaCalibration = 30
         VsRobotCalibration
-
-        VsAcquire = VsAcquisition
-        VsConnectivity = VsBlobFinder
-        VsFrame2Point = VsComputedLine
-        VsFrame2Line = VsLineLineFrame
-        VsFrame1Point1Line = VsPointLineFrame
-        VsSensorFixedFrame = VsFixedFrame
-        VsSensorWindow = VsSensor
-        VsColorPixelWindow = VsPixelWindowColor
-        VsInspectFrame = VsInsFrame
-        VsInspectRegion = VsInsRegion
-        VsTextLabel = VsText
-        VsBarcode = VsBarcodeReader
-        VsLightRecord = VsLightRecorder
     End Enum
 
     Public Enum OperationMode
@@ -96,7 +82,6 @@ Namespace ObmeRelInterface
         POINT = 1
         LINE = 2
         FRAME = 4
-        CROSS_UNROTATED = POINT
     End Enum
 
     Public Enum InspectLabelType
@@ -109,9 +94,6 @@ Namespace ObmeRelInterface
         PASS_AND_FAIL = 3
         VALUE_REAL = 4
         VALUE_INTEGER = 5
-        vsNone = NONE
-        RESULTS_LABEL = NONE
-        COLORGREEN_TEXTTEMPLATESCORE = -999
     End Enum
 
     Public Enum InspectStatus
