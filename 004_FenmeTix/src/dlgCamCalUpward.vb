@@ -28,7 +28,7 @@ Public Class dlgCamCalUpward
     Dim isThreshBusy As Boolean = False
     Dim isThreshEnable As Boolean = False
     ''' <summary>
-    ''' Set by the Stop button. Nothing in this form clears it.
+    ''' Set by the Stop button and cleared when btnAutoCal_Click starts a run.
     ''' </summary>
     Dim AbortCalibration As Boolean = False
     ''' <summary>
@@ -1158,6 +1158,112 @@ Public Class dlgCamCalUpward
         txtAutoCalStatus.AppendText(Message & vbNewLine)
 
     End Sub
+
+    ''' <summary>
+    ''' Moves the disc on the tooling from the picture location to four points, a quarter of the
+    ''' AOI each way in X and Y, and stores the robot location and the disc's vision location of
+    ''' each as calibration points 1 to 4. Unless rotation is disabled, the vision location is the
+    ''' midpoint of the disc seen before and after half a turn about Z, which is the tool's axis.
+    ''' Stop ends the run before the next point.
+    ''' </summary>
+    Private Sub btnAutoCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim SignX() As Double = {-1, 1, -1, 1}
+        Dim SignY() As Double = {-1, -1, 1, 1}
+        Dim PicLoc As GplLoc
+        Dim MoveTo As New GplLoc
+        Dim RobLoc As GplLoc
+        Dim Vis As GplLoc
+        Dim Vis2 As GplLoc
+        Dim Offset As Double
+        Dim i As Integer
+
+        AutoCalActive = True
+        AbortCalibration = False
+        localCalObject.vsEnableThresholdTimer = False
+        PostMessage(True, "Moving to the picture location.")
+        PicLoc = GetPictureLoc(vsCamNum)
+        MovePicture(vsCamNum)
+
+        Offset = Math.Min(localCalObject.width, localCalObject.height) / 4
+        MoveTo.Robot = localCalObject.vsRobot
+        MoveTo.Z = PicLoc.Z
+        MoveTo.Yaw = PicLoc.Yaw
+        MoveTo.Pitch = PicLoc.Pitch
+        For i = 0 To 3
+            Application.DoEvents()
+            If AbortCalibration Then
+                PostMessage(False, "Calibration stopped.")
+                Exit For
+            End If
+            MoveTo.X = PicLoc.X + SignX(i) * Offset
+            MoveTo.Y = PicLoc.Y + SignY(i) * Offset
+            MoveTo.Roll = PicLoc.Roll
+            PostMessage(False, "Moving to point " & CStr(i + 1) & ".")
+            If MoveLoc(MoveTo.Robot, MoveTo) <> 0 Then Exit For
+            TakePicture()
+            Vis = FindBlob()
+            If Vis.ObjStt <> 0 Then Exit For
+            If Not chkDisableRotate.Checked Then
+                MoveTo.Roll = PicLoc.Roll + 180
+                If MoveLoc(MoveTo.Robot, MoveTo) <> 0 Then Exit For
+                TakePicture()
+                Vis2 = FindBlob()
+                If Vis2.ObjStt <> 0 Then Exit For
+                Vis.X = (Vis.X + Vis2.X) / 2
+                Vis.Y = (Vis.Y + Vis2.Y) / 2
+            End If
+            RobLoc = GetRobotLoc(MoveTo.Robot)
+            localCalObject.RobotLocations(i, 0) = RobLoc.X
+            localCalObject.RobotLocations(i, 1) = RobLoc.Y
+            localCalObject.RobotLocations(i, 2) = RobLoc.Z
+            localCalObject.VisionLocations(i, 0) = Vis.X
+            localCalObject.VisionLocations(i, 1) = Vis.Y
+            PostMessage(False, "Point " & CStr(i + 1) & ": robot " & Format(RobLoc.X, "0.000") & ", " & _
+                Format(RobLoc.Y, "0.000") & "  vision " & Format(Vis.X, "0.000") & ", " & Format(Vis.Y, "0.000"))
+        Next
+        MovePicture(vsCamNum)
+        If i = 4 Then
+            PostMessage(False, "All four points are set. Click 'Next' to compute the calibration.")
+        End If
+        AutoCalActive = False
+    End Sub
+
+    ''' <summary>
+    ''' Fits the vision to robot transform of this camera to the four calibration points and shows
+    ''' its errors. Returns 0 when the transform is made and kept, otherwise the error of the fit
+    ''' (-1 when none was made).
+    ''' </summary>
+    Private Function ComputeCalibration() As Integer
+        Dim RobTrans As New RobotTranslation
+        Dim RobCal As RobotVisionCalib
+        Dim Ret As Integer
+        Dim i, axis As Integer
+
+        For i = 0 To 3
+            For axis = 0 To 2
+                RobTrans.RobotCalLoc(i, axis) = localCalObject.RobotLocations(i, axis)
+            Next
+            RobTrans.VisionCalLoc(i, 0) = localCalObject.VisionLocations(i, 0)
+            RobTrans.VisionCalLoc(i, 1) = localCalObject.VisionLocations(i, 1)
+        Next
+        RobTrans.IsValid = True
+        RobCal = SetRobotTranslationMatrix(RobTrans)
+        If RobCal Is Nothing Then Return -1
+        ' SetRobotTranslationMatrix does not pass on the result of the fit, so the fit is run again
+        ' for it.
+        Ret = RobCal.DoIt()
+        txtResults.Clear()
+        If Ret <> 0 Then
+            txtResults.AppendText("Calibration Failed" & vbNewLine)
+            Return Ret
+        End If
+        vsRobTransI(vsCamNum) = RobTrans
+        vsRobotCalibI(vsCamNum) = RobCal
+        VsCalType(vsCamNum) = VsCalTypes.VsUpward
+        txtResults.AppendText("RMS = " & RobCal.RMS & vbNewLine)
+        txtResults.AppendText("MaxError = " & RobCal.MaxError & vbNewLine)
+        Return 0
+    End Function
 
     Private Sub btnStopCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStopCal.Click
         AbortCalibration = True

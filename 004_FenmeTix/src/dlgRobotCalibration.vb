@@ -736,6 +736,54 @@ Public Class dlgRobotCalibration
         End Select
 
     End Sub
+    ''' <summary>
+    ''' Stores the fields as point position (1 to 4): robot coordinates when setRobot is True,
+    ''' otherwise the vision location and its pixel location.
+    ''' </summary>
+    Private Sub SetCalPoints(ByVal position As Integer, ByVal setRobot As Boolean)
+        If localCalObject Is Nothing Then Exit Sub
+        Dim i As Integer = position - 1
+        Try
+            If (i >= 0 And i <= 3) And (txtX.Text.Length > 0 And _
+                txtY.Text.Length > 0 And txtZ.Text.Length > 0) Then
+                If setRobot Then
+                    localCalObject.RobotCoordinates(i, 0) = CDbl(txtX.Text)
+                    localCalObject.RobotCoordinates(i, 1) = CDbl(txtY.Text)
+                    localCalObject.RobotCoordinates(i, 2) = CDbl(txtZ.Text)
+                Else
+                    localCalObject.VisionLocations(i, 0) = CDbl(txtX.Text)
+                    localCalObject.VisionLocations(i, 1) = CDbl(txtY.Text)
+                    Dim pv As PointF = VisionToPC(localCalObject.VisionLocations(i, 0), _
+                        localCalObject.VisionLocations(i, 1), 0, 0)
+                    PcCoordinates(i, 0) = pv.X
+                    PcCoordinates(i, 1) = pv.Y
+                End If
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Data entry error for position " & position.ToString, "Entry error", _
+            MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Makes the vision to robot transform of this camera from the four point pairs.
+    ''' </summary>
+    Private Sub ComputeCalibration()
+        Dim robTrans As New RobotTranslation
+        Dim i, axis As Integer
+        For i = 0 To 3
+            For axis = 0 To 2
+                robTrans.RobotCalLoc(i, axis) = localCalObject.RobotCoordinates(i, axis)
+            Next
+            robTrans.VisionCalLoc(i, 0) = localCalObject.VisionLocations(i, 0)
+            robTrans.VisionCalLoc(i, 1) = localCalObject.VisionLocations(i, 1)
+        Next
+        robTrans.IsValid = True
+        vsRobTransI(vsCamNum) = robTrans
+        vsRobotCalibI(vsCamNum) = SetRobotTranslationMatrix(robTrans)
+        vsCalType(vsCamNum) = VsGlobal.VsCalTypes.VsArea
+    End Sub
+
     Private Sub SetLiveVideo(ByVal isLive As Boolean)
         LiveVideo(isLive)
         If Not isLive Then

@@ -770,6 +770,52 @@ Public Class dlgRobotCalibration2
         End Select
     End Sub
     ''' <summary>
+    ''' SetCalPoints - Stores the fields as point position (1 to 4): robot coordinates when
+    ''' setRobot is True, otherwise the vision location and its pixel location.
+    ''' </summary>
+    Private Sub SetCalPoints(ByVal position As Integer, ByVal setRobot As Boolean)
+        If localCalObject Is Nothing Then Exit Sub
+        Dim pt As PointF
+        Try
+            If position > 0 And position < 5 Then
+                If txtX.Text.Length > 0 And txtY.Text.Length > 0 And txtZ.Text.Length > 0 Then
+                    If setRobot = True Then
+                        localCalObject.Item(position - 1, 0) = CDbl(txtX.Text)
+                        localCalObject.Item(position - 1, 1) = CDbl(txtY.Text)
+                        localCalObject.Item(position - 1, 2) = CDbl(txtZ.Text)
+                    Else
+                        localCalObject.VisionLocations(position - 1, 0) = CDbl(txtX.Text)
+                        localCalObject.VisionLocations(position - 1, 1) = CDbl(txtY.Text)
+                        pt = VsGlobal.VisionToPC(localCalObject.VisionLocations(position - 1, 0), localCalObject.VisionLocations(position - 1, 1), 0.0, 0.0)
+                        PcCoordinates(position - 1, 0) = pt.X
+                        PcCoordinates(position - 1, 1) = pt.Y
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Data entry error for position " & position.ToString, "Entry error", _
+                    MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+    ''' <summary>
+    ''' ComputeCalibration - Makes the vision to robot transform of this camera from the four
+    ''' point pairs.
+    ''' </summary>
+    Private Sub ComputeCalibration()
+        Dim robTrans As New VsGlobal.RobotTranslation
+        For i As Integer = 0 To 3
+            For axis As Integer = 0 To 2
+                robTrans.RobotCalLoc(i, axis) = localCalObject.Item(i, axis)
+            Next
+            robTrans.VisionCalLoc(i, 0) = localCalObject.VisionLocations(i, 0)
+            robTrans.VisionCalLoc(i, 1) = localCalObject.VisionLocations(i, 1)
+        Next
+        robTrans.IsValid = True
+        VsGlobal.vsRobTransI(VsGlobal.vsCamNum) = robTrans
+        VsGlobal.vsRobotCalibI(VsGlobal.vsCamNum) = VsGlobal.SetRobotTranslationMatrix(robTrans)
+        VsGlobal.VsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsArea
+    End Sub
+    ''' <summary>
     ''' SetLiveVideo - Toggles live video and thresh updates
     ''' </summary>
     Private Sub SetLiveVideo(ByVal isLive As Boolean)

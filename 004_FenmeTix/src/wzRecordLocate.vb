@@ -87,6 +87,30 @@ Public Class wzRecordLocate
         End If
 
     End Sub
+    Private Sub btnRecord_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' Stores the robot's current position (data id 3506: X, Y, Z, ...) as the robot location
+        ' of this quadrant. Z is kept only when Z is used, otherwise 0 is stored.
+        Dim Stt As Integer
+        Dim RobPos() As String = ReadDataId(3506, localCalObject.vsRobot, 1, 0, Stt).Split(","c)
+        If Stt <> 0 Then
+            MessageBox.Show("Not connected to controller", "Connection Required", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End If
+        Try
+            txtX.Text = RobPos(0)
+            txtY.Text = RobPos(1)
+            localCalObject.RobotLocations(QuadIndex - 1, 0) = CDbl(RobPos(0))
+            localCalObject.RobotLocations(QuadIndex - 1, 1) = CDbl(RobPos(1))
+            localCalObject.RobotLocations(QuadIndex - 1, 2) = 0.0#
+            If localCalObject.vsUseZ Then
+                txtZ.Text = RobPos(2)
+                localCalObject.RobotLocations(QuadIndex - 1, 2) = CDbl(RobPos(2))
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub SetCalPoints(ByVal position As Integer, ByVal setRobot As Boolean)
         ' Sets the pixel location of the calibration points, 
         ' if this is the first time the points are entered.

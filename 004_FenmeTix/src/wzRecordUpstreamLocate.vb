@@ -84,6 +84,33 @@ Public Class wzRecordUpstreamLocate
         End If
     End Sub
 
+    ''' <summary>
+    ''' Stores the robot's current position (data id 3506: X, Y, Z, ...) as the robot location of
+    ''' this quadrant. Z is kept only when Z is used, otherwise 0 is stored.
+    ''' </summary>
+    Private Sub btnRecord_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim stt As Integer
+        Dim robPos() As String
+        robPos = ReadDataId(3506, localCalObject.vsRobot, 1, 0, stt).Split(","c)
+        If stt <> 0 Then
+            MessageBox.Show("Not connected to controller", "Connection Required", _
+                MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            Exit Sub
+        End If
+        Try
+            txtX.Text = robPos(0)
+            txtY.Text = robPos(1)
+            localCalObject.RobotLocations(QuadIndex - 1, 0) = CDbl(robPos(0))
+            localCalObject.RobotLocations(QuadIndex - 1, 1) = CDbl(robPos(1))
+            localCalObject.RobotLocations(QuadIndex - 1, 2) = 0.0
+            If localCalObject.vsUseZ Then
+                txtZ.Text = robPos(2)
+                localCalObject.RobotLocations(QuadIndex - 1, 2) = CDbl(robPos(2))
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Private Sub SetCalPoints(ByVal position As Integer, ByVal setRobot As Boolean)
         Dim pt As PointF
         If localCalObject Is Nothing Then Exit Sub
