@@ -26,6 +26,7 @@ namespace ObmeRel
         // Each camera's settings, 0 to 100 (50 leaves the image as it is): gain, exposure, brightness.
         public readonly List<int[]> settings = new List<int[]>();
         public readonly List<bool> enabled = new List<bool>();
+        public int iMaxLiveFrameRate = 10, iNumImagesToToss;
 
         public static string Folder()
         {
@@ -178,6 +179,8 @@ namespace ObmeRel
             info.eAcquireHardware = (VisionEnviron.EnvironInfo.AcquireHardware)e.eHardware;
             Size first = n > 0 ? e.FrameSize(0) : new Size(640, 480);
             info.iDefaultImageSize = new[] { first.Width, first.Height };
+            info.iMaxLiveFrameRate = e.iMaxLiveFrameRate;
+            info.iNumImagesToToss = e.iNumImagesToToss;
             info.iNumDSCamsDetected = info.iNumUEyeCamsDetected = info.iNumGenieCamsDetected = 0;
             info.iPortDevice = new VsIPortDevice[1];
             switch (e.eHardware)
@@ -233,6 +236,8 @@ namespace ObmeRel
         {
             VsCameraEnv e = VsCameraEnv.Get((IntPtr)env);
             if (e == null) return -1;
+            if (info.iMaxLiveFrameRate > 0) e.iMaxLiveFrameRate = info.iMaxLiveFrameRate;
+            e.iNumImagesToToss = info.iNumImagesToToss;
             for (int i = 0; i < e.cameras.Count; i++)
                 for (int k = 0; k < 3; k++)
                 {
