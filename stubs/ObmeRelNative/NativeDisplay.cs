@@ -87,7 +87,6 @@ namespace ObmeRel
     {
         static Control window;
         static IntPtr shown;
-        static Bitmap picture;
         static int nextId;
         static readonly object sync = new object();
 
@@ -130,29 +129,25 @@ namespace ObmeRel
         public static void Redraw()
         {
             Control c = window;
-            if (c == null || c.IsDisposed) return;
-            Bitmap next = VsImages.IsImage((void*)shown) ? VsImages.ToBitmap((VsImage*)shown) : null;
-            lock (sync)
-            {
-                if (picture != null) picture.Dispose();
-                picture = next;
-            }
-            if (!c.IsHandleCreated) return;
+            if (c == null || c.IsDisposed || !c.IsHandleCreated) return;
             if (c.InvokeRequired) c.BeginInvoke((MethodInvoker)c.Invalidate);
             else c.Invalidate();
         }
 
+        // The image is read when the window paints, so it shows the pixels as they are then.
         static void Paint(object sender, PaintEventArgs e)
         {
             Control c = (Control)sender;
             lock (sync)
             {
-                Bitmap p = picture;
-                if (p == null) return;
-                float sx = (float)c.ClientSize.Width / p.Width, sy = (float)c.ClientSize.Height / p.Height;
-                e.Graphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.NearestNeighbor;
-                e.Graphics.DrawImage(p, new Rectangle(0, 0, c.ClientSize.Width, c.ClientSize.Height));
-                VsGraphics.Draw(e.Graphics, shown, sx, sy);
+                if (!VsImages.IsImage((void*)shown)) return;
+                using (Bitmap p = VsImages.ToBitmap((VsImage*)shown))
+                {
+                    float sx = (float)c.ClientSize.Width / p.Width, sy = (float)c.ClientSize.Height / p.Height;
+                    e.Graphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.NearestNeighbor;
+                    e.Graphics.DrawImage(p, new Rectangle(0, 0, c.ClientSize.Width, c.ClientSize.Height));
+                    VsGraphics.Draw(e.Graphics, shown, sx, sy);
+                }
             }
         }
     }
