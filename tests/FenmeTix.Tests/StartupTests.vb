@@ -1,65 +1,186 @@
-' The program started as Startup.Main starts it, in a folder of its own, with the camera stand-in.
-Public Class StartupTests
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+' The program started as Startup.Main starts it, in a folder of its own, with the camera stand-in;
+' the tests of this collection share it and its close is checked when they are done.
+Public Class RunningProgram
+    Implements IDisposable
+    Public Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fenmetix" & Guid.NewGuid().ToString("N"))
+    Public Main As Form
+    ' What the user types into the next file dialog; the other modal dialogs are answered No.
+    Public FileAnswer As String
+    Public Messages As New List(Of String)
+    Private ReadOnly program As Thread
+    Private ReadOnly watcher As Thread
+    Private ReadOnly oldDir As String = Directory.GetCurrentDirectory()
+    Private ReadOnly firstRun As Object = Registry.GetValue("HKEY_CLASSES_ROOT\System.Options", "bios2", Nothing)
+    Private stopping As Boolean
 
-    Private Shared Function Member(ByVal target As Object, ByVal type As Type, ByVal name As String) As Object
-        Dim p As PropertyInfo = type.GetProperty(name, Flags)
-        If p IsNot Nothing Then Return p.GetValue(target)
-        Return type.GetField(name, Flags).GetValue(target)
-    End Function
-
-    <Fact>
-    Public Sub MainFormShowsItsDocumentToolWindowsAndTheCameraImage()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "fenmetix" & Guid.NewGuid().ToString("N"))
-        Dim firstRun As Object = Registry.GetValue("HKEY_CLASSES_ROOT\System.Options", "bios2", Nothing)
-        Directory.CreateDirectory(Path.Combine(dir, "layouts"))
+    Public Sub New()
+        Directory.CreateDirectory(Path.Combine(Dir, "layouts"))
         For Each f As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "layouts"))
-            File.Copy(f, Path.Combine(dir, "layouts", Path.GetFileName(f)))
+            File.Copy(f, Path.Combine(Dir, "layouts", Path.GetFileName(f)))
         Next
-        File.WriteAllText(Path.Combine(dir, "Preferences.vpr"), "*cameratype," & CInt(ObmeRel.VisionEnviron.AcquireHardware.ACQUIRE_DIRECT_SHOW) & vbCrLf)
-        Dim oldDir As String = Directory.GetCurrentDirectory()
-        Directory.SetCurrentDirectory(dir)
-        Dim program As New Thread(Sub() GetType(FenmeTix.a).Assembly.EntryPoint.Invoke(Nothing, Nothing))
+        File.WriteAllText(Path.Combine(Dir, "Preferences.vpr"), "*cameratype," & CInt(ObmeRel.VisionEnviron.AcquireHardware.ACQUIRE_DIRECT_SHOW) & vbCrLf)
+        Directory.SetCurrentDirectory(Dir)
+        program = New Thread(Sub() GetType(FenmeTix.a).Assembly.EntryPoint.Invoke(Nothing, Nothing))
         program.SetApartmentState(ApartmentState.STA)
         program.Start()
-        Try
-            ' Answers the start's messages (hardware map, evaluation) as a user would, until the main form shows.
-            Dim main As Form = Nothing
-            For i As Integer = 0 To 600
-                Thread.Sleep(100)
-                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                    If TypeOf f Is FenmeTix.a AndAlso f.Visible Then main = f
-                    If f.Modal AndAlso Not TypeOf f Is FenmeTix.a Then f.BeginInvoke(Sub() f.DialogResult = DialogResult.No)
-                Next
-                If main IsNot Nothing AndAlso Not CBool(main.Invoke(Function() Member(main, GetType(FenmeTix.a), "TimerSplash").Enabled)) Then Exit For
-            Next
-            Assert.NotNull(main)
-            Dim dwm As ActiproSoftware.DockableWindow.DWManager = CType(Member(main, GetType(FenmeTix.a), "DWM"), ActiproSoftware.DockableWindow.DWManager)
-            Dim keys As New List(Of String)
-            main.Invoke(Sub()
-                            For Each w As ActiproSoftware.DockableWindow.DWToolWindow In dwm.ToolWindows
-                                keys.Add(w.Key)
-                            Next
-                        End Sub)
-            Assert.Equal("vs1", CStr(main.Invoke(Function() dwm.ActiveDocument.Key)))
-            For Each key As String In {"ToolDef", "ToolBox", "ResultsControl", "ProcessManager", "PropertyDisplay"}
-                Assert.Contains(key, keys)
-            Next
+        watcher = New Thread(AddressOf Answer) With {.IsBackground = True}
+        watcher.Start()
+        For i As Integer = 0 To 600
+            Thread.Sleep(100)
+            If Main IsNot Nothing AndAlso Not CBool(Main.Invoke(Function() [Get](Of System.Windows.Forms.Timer)("TimerSplash").Enabled)) Then Exit For
+        Next
+    End Sub
 
-            main.Invoke(Sub() CType(Member(main, GetType(FenmeTix.a), "FileAquireMenuItem"), MenuItem).PerformClick())
-            Dim cam As ObmeRel.CamImage = CType(Member(Nothing, GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal"), "vsCamI"), ObmeRel.CamImage)
-            Using picture As New System.Drawing.Bitmap(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "camera", "cam1", "part1.png"))
-                Assert.Equal(CInt(picture.GetPixel(320, 240).R), cam.ReadPoint(320, 240))
-                Assert.Equal(CInt(picture.GetPixel(10, 10).R), cam.ReadPoint(10, 10))
-            End Using
-            main.Invoke(Sub() main.Close())
+    ' Answers the program's dialogs as a user would: the start's messages, and file dialogs.
+    Private Sub Answer()
+        Do Until stopping
+            Thread.Sleep(100)
+            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                If TypeOf f Is FenmeTix.a AndAlso f.Visible Then Main = f
+                If Not f.Modal OrElse TypeOf f Is FenmeTix.a Then Continue For
+                If Not f.Visible Then Continue For
+                If FileAnswer Is Nothing Then
+                    Messages.Add(f.Text & ": " & String.Join(" ", Controls(f).Select(Function(c) c.Text)))
+                    f.BeginInvoke(Sub() f.DialogResult = DialogResult.No)
+                    Continue For
+                End If
+                Dim name As Control = Controls(f).FirstOrDefault(Function(c) TypeOf c Is ComboBox AndAlso c.Visible AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList)
+                Dim ok As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Visible AndAlso {"Open", "Save"}.Contains(b.Text.Replace("&", "")))
+                If ok IsNot Nothing AndAlso name IsNot Nothing Then
+                    Dim typed As String = FileAnswer
+                    FileAnswer = Nothing
+                    f.Invoke(Sub()
+                                 name.Text = typed
+                                 ok.PerformClick()
+                             End Sub)
+                End If
+            Next
+        Loop
+    End Sub
+
+    Private Shared Function Controls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Controls(c)))
+    End Function
+
+    Public Function [Get](Of T)(ByVal name As String) As T
+        Dim type As Type = GetType(FenmeTix.a)
+        Dim p As PropertyInfo = type.GetProperty(name, Flags)
+        If p IsNot Nothing Then Return CType(p.GetValue(Main), T)
+        Return CType(type.GetField(name, Flags).GetValue(Main), T)
+    End Function
+
+    Public Shared Function GlobalValue(Of T)(ByVal name As String) As T
+        Return CType(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetField(name, Flags).GetValue(Nothing), T)
+    End Function
+
+    ' Clicks a menu item on the program's thread, as the user does; it returns when the click is handled.
+    Public Sub Click(ByVal menuItem As String)
+        Main.Invoke(Sub() [Get](Of MenuItem)(menuItem).PerformClick())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Main.Invoke(Sub() Main.Close())
             Assert.True(program.Join(20000))
-            Assert.Contains("Exiting", File.ReadAllText(Path.Combine(dir, "PVLog0.log")))
+            Assert.Contains("Exiting", File.ReadAllText(Path.Combine(Dir, "PVLog0.log")))
         Finally
+            stopping = True
+            watcher.Join()
             Directory.SetCurrentDirectory(oldDir)
             Using k As RegistryKey = Registry.ClassesRoot.CreateSubKey("System.Options")
                 If firstRun IsNot Nothing Then k.SetValue("bios2", firstRun) Else k.DeleteValue("bios2", False)
             End Using
         End Try
+    End Sub
+End Class
+
+Public Class StartupTests
+    Implements IClassFixture(Of RunningProgram)
+    Private ReadOnly run As RunningProgram
+
+    Public Sub New(ByVal program As RunningProgram)
+        run = program
+    End Sub
+
+    Private Shared Function Camera() As ObmeRel.CamImage
+        Return RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI")
+    End Function
+
+    ' Whether the camera image holds the picture's gray values at a few points.
+    Private Shared Function Shows(ByVal picture As String) As Boolean
+        Using b As New System.Drawing.Bitmap(picture)
+            Return {New System.Drawing.Point(320, 240), New System.Drawing.Point(10, 10), New System.Drawing.Point(500, 100)}.All(
+                Function(p) b.GetPixel(p.X, p.Y).R = Camera().ReadPoint(p.X, p.Y))
+        End Using
+    End Function
+
+    Private Shared Function CameraFiles(ByVal folder As String) As String()
+        Return Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "camera", folder))
+    End Function
+
+    <Fact>
+    Public Sub MainFormShowsItsDocumentToolWindowsAndTheCameraImage()
+        Assert.NotNull(run.Main)
+        Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
+        Dim keys As New List(Of String)
+        run.Main.Invoke(Sub()
+                            For Each w As ActiproSoftware.DockableWindow.DWToolWindow In dwm.ToolWindows
+                                keys.Add(w.Key)
+                            Next
+                        End Sub)
+        Assert.Equal("vs1", CStr(run.Main.Invoke(Function() dwm.ActiveDocument.Key)))
+        For Each key As String In {"ToolDef", "ToolBox", "ResultsControl", "ProcessManager", "PropertyDisplay"}
+            Assert.Contains(key, keys)
+        Next
+        run.Click("FileAquireMenuItem")
+        Assert.Contains(CameraFiles("cam1"), AddressOf Shows)
+    End Sub
+
+    <Fact>
+    Public Sub ImageStoredAndLoadedBackHoldsItsPixels()
+        run.Click("SelectCamera1MenuItem")
+        Dim stored As String = Path.Combine(run.Dir, "stored.png")
+        run.FileAnswer = stored
+        run.Click("ImageStoreMenuItem")
+        Assert.True(Shows(stored))
+        run.Main.Invoke(Sub() Camera().Fill(0))
+        run.FileAnswer = stored
+        run.Click("ImageLoadMenuItem")
+        Assert.True(Shows(stored))
+
+        File.WriteAllText(Path.Combine(run.Dir, "notes.png"), "not an image")
+        run.FileAnswer = Path.Combine(run.Dir, "notes.png")
+        run.Click("ImageLoadMenuItem")
+        Assert.Contains(run.Messages, Function(m) m.StartsWith("Error Loading File"))
+    End Sub
+
+    <Fact>
+    Public Sub SelectedCameraAcquiresItsOwnImage()
+        run.Click("SelectCamera2MenuItem")
+        Assert.Equal(2, RunningProgram.GlobalValue(Of Integer)("vsCamNum"))
+        Assert.Contains(CameraFiles("cam2"), AddressOf Shows)
+        Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
+        Assert.Equal("Camera 2", CStr(run.Main.Invoke(Function() dwm.ActiveDocument.Text)))
+        run.Click("SelectCamera1MenuItem")
+        Assert.Contains(CameraFiles("cam1"), AddressOf Shows)
+    End Sub
+
+    <Fact>
+    Public Sub ZoomStaysWithinItsBoundsAndResets()
+        For i As Integer = 1 To 40
+            run.Click("ZoomInMenuItem")
+        Next
+        Assert.InRange(RunningProgram.GlobalValue(Of Single)("vsZoomFactor"), 4.0F, 4.1F)
+        For i As Integer = 1 To 40
+            run.Click("ZoomOutMenuItem")
+        Next
+        Assert.InRange(RunningProgram.GlobalValue(Of Single)("vsZoomFactor"), 0.2F, 0.3F)
+        run.Click("ZoomResetMenuItem")
+        Assert.Equal(1.0F, RunningProgram.GlobalValue(Of Single)("vsZoomFactor"))
+        run.Click("ZoomAutoMenuItem")
+        Assert.True(RunningProgram.GlobalValue(Of Boolean)("vsZoomLock"))
+        run.Click("ZoomAutoMenuItem")
+        Assert.False(RunningProgram.GlobalValue(Of Boolean)("vsZoomLock"))
     End Sub
 End Class
