@@ -33,8 +33,8 @@ namespace ObmeRel
             dAngle90Vector = new double[2];
             dGoodAngle0Vector = new double[2];
             dGoodAngle90Vector = new double[2];
-            VisionToRobotTrans = new double[3, 4];
-            RobotToVisionTrans = new double[2, 4];
+            VisionToRobotTrans = new double[4, 4];
+            RobotToVisionTrans = new double[4, 4];
         }
 
         /// <summary>

@@ -183,4 +183,14 @@ Public Class StartupTests
         run.Click("ZoomAutoMenuItem")
         Assert.False(RunningProgram.GlobalValue(Of Boolean)("vsZoomLock"))
     End Sub
+
+    <Fact>
+    Public Sub ShowCameraInformationListsTheCameraAndItsCalibration()
+        run.Click("SelectCamera1MenuItem")
+        run.Click("DebugShowCameraMenuItem")
+        Dim shown As String = run.Messages.Last()
+        Assert.StartsWith("Selected Camera Information", shown)
+        Assert.Contains("Selected Camera = 1", shown)
+        Assert.Contains("Robot-to-vision Calibration:", shown)
+    End Sub
 End Class
