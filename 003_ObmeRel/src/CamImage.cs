@@ -147,13 +147,13 @@ namespace ObmeRel
             return Convert(dPixel, dMM, true, false);
         }
 
-        /// <summary>The mm that the pixel sizes (x, y) cover.</summary>
+        /// <summary>The mm per pixel (x, y) at the pixel point.</summary>
         public unsafe int MMPerPixel(double[] dPixels, double[] dMM)
         {
             return Convert(dPixels, dMM, true, true);
         }
 
-        /// <summary>The pixels that the mm sizes (x, y) cover.</summary>
+        /// <summary>The pixels per mm (x, y) at the mm point.</summary>
         public unsafe int PixelPerMM(double[] dMM, double[] dPixels)
         {
             return Convert(dMM, dPixels, false, true);

@@ -135,6 +135,8 @@ Public Class ToolDefinitionControl
             For Each folderNode In tvToolBox.Nodes
                 If folderNode.Tag = Typ Then
                     bootstrapped = True
+                    ' Expanded first, so that EnsureVisible below finds it open and keeps the node added to it.
+                    folderNode.Expand()
                     Dim nd As TreeNode
                     For Each nd In folderNode.Nodes
                         If nd.Text.ToLower = VisionTool.Name.ToLower Then
@@ -156,10 +158,6 @@ NextStep:   If bootstrapped Then
         node.ImageIndex = VisionTool.Type
         node.SelectedImageIndex = VisionTool.Type
         folderNode.Nodes.Add(node)
-        ' EnsureVisible can expand a collapsed folder, and BeforeExpand then rebuilds that
-        ' folder's children from vsToolList, replacing the node just added. VsSelectNode below
-        ' looks the tool up again by name, so the final selection does not depend on this node
-        ' surviving.
         node.EnsureVisible()
         UpdateTreeNode(node)
         tvToolBox.SelectedNode = node

@@ -82,14 +82,14 @@ namespace ObmeRel
             return Map(m, inPt, outPt, vector);
         }
 
-        // A point goes through the whole transform; a vector of sizes (x, y) through its scales only.
+        // A point goes through the whole transform; for a vector the scales (x, y) at that point come back.
         static int Map(double* m, double* inPt, double* outPt, bool vector)
         {
             double x = inPt[0], y = inPt[1];
             if (vector)
             {
-                outPt[0] = x * Math.Sqrt(m[0] * m[0] + m[3] * m[3]);
-                outPt[1] = y * Math.Sqrt(m[1] * m[1] + m[4] * m[4]);
+                outPt[0] = Math.Sqrt(m[0] * m[0] + m[3] * m[3]);
+                outPt[1] = Math.Sqrt(m[1] * m[1] + m[4] * m[4]);
             }
             else Transform(m, x, y, out outPt[0], out outPt[1]);
             return 0;

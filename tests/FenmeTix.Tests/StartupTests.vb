@@ -5,8 +5,9 @@ Public Class RunningProgram
     Public Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fenmetix" & Guid.NewGuid().ToString("N"))
     Public Main As Form
-    ' What the user types into the next file dialog; the other modal dialogs are answered No.
-    Public FileAnswer As String
+    ' What the user gives the next dialogs that ask for text, in turn: a string typed into their
+    ' text boxes before OK (Open, Save, Protect), or an action done on the dialog. Others are answered No.
+    Public Answers As New Concurrent.ConcurrentQueue(Of Object)
     Public Messages As New List(Of String)
     Private ReadOnly program As Thread
     Private ReadOnly watcher As Thread
@@ -28,7 +29,8 @@ Public Class RunningProgram
         watcher.Start()
         For i As Integer = 0 To 600
             Thread.Sleep(100)
-            If Main IsNot Nothing AndAlso Not CBool(Main.Invoke(Function() [Get](Of System.Windows.Forms.Timer)("TimerSplash").Enabled)) Then Exit For
+            If Main IsNot Nothing AndAlso Not CBool(Main.Invoke(Function() [Get](Of System.Windows.Forms.Timer)("TimerSplash").Enabled)) AndAlso
+                Messages.Any(Function(m) m.StartsWith("Please Activate")) Then Exit For
         Next
     End Sub
 
@@ -40,38 +42,52 @@ Public Class RunningProgram
                 If TypeOf f Is FenmeTix.a AndAlso f.Visible Then Main = f
                 If Not f.Modal OrElse TypeOf f Is FenmeTix.a Then Continue For
                 If Not f.Visible Then Continue For
-                If FileAnswer Is Nothing Then
-                    Messages.Add(f.Text & ": " & String.Join(" ", Controls(f).Select(Function(c) c.Text)))
-                    f.BeginInvoke(Sub() f.DialogResult = DialogResult.No)
-                    Continue For
-                End If
-                Dim name As Control = Controls(f).FirstOrDefault(Function(c) TypeOf c Is ComboBox AndAlso c.Visible AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList)
-                Dim ok As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Visible AndAlso {"Open", "Save"}.Contains(b.Text.Replace("&", "")))
-                If ok IsNot Nothing AndAlso name IsNot Nothing Then
-                    Dim typed As String = FileAnswer
-                    FileAnswer = Nothing
+                Dim answer As Object = Nothing
+                Dim boxes As Control() = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList).Take(1).ToArray()
+                If boxes.Length = 0 Then boxes = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is TextBox AndAlso Not CType(c, TextBox).ReadOnly).ToArray()
+                Dim ok As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Visible AndAlso {"Open", "Save", "OK", "Protect"}.Contains(b.Text.Replace("&", "")))
+                If Answers.TryPeek(answer) AndAlso (TypeOf answer Is Action(Of Form) OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
+                    Answers.TryDequeue(answer)
                     f.Invoke(Sub()
-                                 name.Text = typed
+                                 If TypeOf answer Is Action(Of Form) Then
+                                     CType(answer, Action(Of Form))(f)
+                                     Return
+                                 End If
+                                 For Each box As Control In boxes
+                                     box.Text = CStr(answer)
+                                 Next
                                  ok.PerformClick()
                              End Sub)
+                ElseIf answer Is Nothing OrElse boxes.Length = 0 Then
+                    f.BeginInvoke(Sub()
+                                      Messages.Add(f.Text & ": " & String.Join(" ", Controls(f).Select(Function(c) c.Text)))
+                                      f.DialogResult = DialogResult.No
+                                  End Sub)
                 End If
             Next
         Loop
     End Sub
 
-    Private Shared Function Controls(ByVal parent As Control) As IEnumerable(Of Control)
+    Public Shared Function Controls(ByVal parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Controls(c)))
     End Function
 
     Public Function [Get](Of T)(ByVal name As String) As T
-        Dim type As Type = GetType(FenmeTix.a)
-        Dim p As PropertyInfo = type.GetProperty(name, Flags)
-        If p IsNot Nothing Then Return CType(p.GetValue(Main), T)
-        Return CType(type.GetField(name, Flags).GetValue(Main), T)
+        Return Member(Of T)(Main, name)
     End Function
 
+    ' A field or property of the form or control, WithEvents fields included.
+    Public Shared Function Member(Of T)(ByVal target As Object, ByVal name As String) As T
+        Dim p As PropertyInfo = target.GetType().GetProperty(name, Flags)
+        If p IsNot Nothing Then Return CType(p.GetValue(target), T)
+        Return CType(target.GetType().GetField(name, Flags).GetValue(target), T)
+    End Function
+
+    ' A field of the program's modules VsGlobal or ModuleGlobal.
     Public Shared Function GlobalValue(Of T)(ByVal name As String) As T
-        Return CType(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetField(name, Flags).GetValue(Nothing), T)
+        Dim field As FieldInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetField(name, Flags)
+        If field Is Nothing Then field = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModuleGlobal").GetField(name, Flags)
+        Return CType(field.GetValue(Nothing), T)
     End Function
 
     ' Clicks a menu item on the program's thread, as the user does; it returns when the click is handled.
@@ -95,8 +111,13 @@ Public Class RunningProgram
     End Sub
 End Class
 
+<CollectionDefinition("Running program")>
+Public Class RunningProgramCollection
+    Implements ICollectionFixture(Of RunningProgram)
+End Class
+
+<Collection("Running program")>
 Public Class StartupTests
-    Implements IClassFixture(Of RunningProgram)
     Private ReadOnly run As RunningProgram
 
     Public Sub New(ByVal program As RunningProgram)
@@ -141,16 +162,16 @@ Public Class StartupTests
     Public Sub ImageStoredAndLoadedBackHoldsItsPixels()
         run.Click("SelectCamera1MenuItem")
         Dim stored As String = Path.Combine(run.Dir, "stored.png")
-        run.FileAnswer = stored
+        run.Answers.Enqueue(stored)
         run.Click("ImageStoreMenuItem")
         Assert.True(Shows(stored))
         run.Main.Invoke(Sub() Camera().Fill(0))
-        run.FileAnswer = stored
+        run.Answers.Enqueue(stored)
         run.Click("ImageLoadMenuItem")
         Assert.True(Shows(stored))
 
         File.WriteAllText(Path.Combine(run.Dir, "notes.png"), "not an image")
-        run.FileAnswer = Path.Combine(run.Dir, "notes.png")
+        run.Answers.Enqueue(Path.Combine(run.Dir, "notes.png"))
         run.Click("ImageLoadMenuItem")
         Assert.Contains(run.Messages, Function(m) m.StartsWith("Error Loading File"))
     End Sub

@@ -1,0 +1,118 @@
+Imports System.ComponentModel
+
+' Project, preferences and layout jobs, through the menus of the running program.
+<Collection("Running program")>
+Public Class ProjectTests
+    Private ReadOnly run As RunningProgram
+
+    Public Sub New(ByVal program As RunningProgram)
+        run = program
+    End Sub
+
+    Private Shared Function Tools() As ArrayList
+        Return RunningProgram.GlobalValue(Of ArrayList)("vsToolList")
+    End Function
+
+    ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
+    Private Sub CreateTool(ByVal kind As String, ByVal name As String)
+        run.Click("ViewUserToolsMenuItem")
+        Dim box As Control = run.Get(Of Control)("vsToolbox")
+        Dim tree As TreeView = RunningProgram.Member(Of TreeView)(box, "tvToolBox")
+        run.Answers.Enqueue(name)
+        run.Main.Invoke(Sub()
+                            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = kind)
+                            RunningProgram.Member(Of MenuItem)(box, "createMenuItem").PerformClick()
+                        End Sub)
+    End Sub
+
+    ' Each tool's name, type and the values its property grid shows.
+    Private Function Described() As String()
+        Return CType(run.Main.Invoke(Function() Tools().Cast(Of Object).SelectMany(
+            Function(t) TypeDescriptor.GetProperties(t).Cast(Of PropertyDescriptor).Where(Function(p) p.IsBrowsable AndAlso Not p.IsReadOnly).Select(
+                Function(p) t.GetType().Name & "." & p.Name & "=" & Convert.ToString(p.GetValue(t)))).ToArray()), String())
+    End Function
+
+    Private Sub Open(ByVal file As String)
+        run.Answers.Enqueue(file)
+        run.Click("FileLoadVisionToolsMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub ProjectWithTwoToolsSavedAndOpenedHoldsTheSameTools()
+        run.Click("FileBlankProjectMenuItem")
+        CreateTool("Connectivity", "parts")
+        CreateTool("Pixel Windows", "window")
+        ' A value changed as the property grid changes it.
+        run.Main.Invoke(Sub() TypeDescriptor.GetProperties(Tools()(0))("Threshold").SetValue(Tools()(0), 90))
+        Dim saved As String() = Described()
+        Assert.Contains("FindBlob.Threshold=90", saved)
+        Dim file As String = Path.Combine(run.Dir, "two.pvp")
+        run.Answers.Enqueue(file)
+        run.Click("FileSaveAsMenuItem")
+        run.Click("FileCloseProjectMenuItem")
+        Assert.Empty(Tools())
+
+        Open(file)
+        Assert.Equal(2, Tools().Count)
+        Assert.Equal(saved, Described())
+        Assert.Equal(file, RunningProgram.GlobalValue(Of String)("VsCurrentProject"))
+
+        IO.File.WriteAllText(Path.Combine(run.Dir, "damaged.pvp"), "<SOAP-ENV:Envelope>")
+        Open(Path.Combine(run.Dir, "damaged.pvp"))
+        Assert.Contains(run.Messages, Function(m) m.StartsWith("Error Loading Project File"))
+    End Sub
+
+    <Fact>
+    Public Sub ProtectedProjectOpensProtectedAndOnlyItsPasswordUnprotectsIt()
+        run.Click("FileBlankProjectMenuItem")
+        CreateTool("Connectivity", "parts")
+        Dim file As String = Path.Combine(run.Dir, "guarded.pvp")
+        run.Answers.Enqueue(file)
+        run.Click("FileSaveAsMenuItem")
+        run.Answers.Enqueue(file)
+        run.Answers.Enqueue("secret")
+        run.Click("FileProtectMenuItem")
+
+        Open(Path.ChangeExtension(file, ".pvr"))
+        Assert.True(RunningProgram.GlobalValue(Of Boolean)("VsProjectProtected"))
+        Assert.Equal("parts", CType(Tools()(0), FenmeTix.ObmeRelInterface.IVisionTool).Name)
+        run.Answers.Enqueue("wrong")
+        run.Click("AdvUnprotectMenuItem")
+        Assert.StartsWith("Access Denied", run.Messages.Last())
+        Assert.True(RunningProgram.GlobalValue(Of Boolean)("VsProjectProtected"))
+        run.Answers.Enqueue("secret")
+        run.Click("AdvUnprotectMenuItem")
+        Assert.False(RunningProgram.GlobalValue(Of Boolean)("VsProjectProtected"))
+    End Sub
+
+    <Fact>
+    Public Sub PreferencesAndLayoutSurviveASaveAndALoad()
+        run.Answers.Enqueue(New Action(Of Form)(
+            Sub(f)
+                RunningProgram.Controls(f).First(Function(c) c.Name = "txtIpAddress").Text = "127.0.0.1"
+                CType(RunningProgram.Controls(f).First(Function(c) c.Name = "btnApply"), Button).PerformClick()
+            End Sub))
+        run.Click("FilePreferencesMenuItem")
+        Assert.Contains("*ipaddress,127.0.0.1", File.ReadAllLines(Path.Combine(run.Dir, "Preferences.vpr")))
+        ' Cancel reads the saved preferences back over what the dialog changed.
+        run.Answers.Enqueue(New Action(Of Form)(
+            Sub(f)
+                RunningProgram.Controls(f).First(Function(c) c.Name = "txtIpAddress").Text = "10.0.0.9"
+                CType(RunningProgram.Controls(f).First(Function(c) c.Name = "btnCancel"), Button).PerformClick()
+            End Sub))
+        run.Click("FilePreferencesMenuItem")
+        Assert.Equal("127.0.0.1", RunningProgram.GlobalValue(Of String)("IpAddress"))
+
+        Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
+        Dim shown As Func(Of String()) = Function() CType(run.Main.Invoke(Function() dwm.ToolWindows.Cast(Of ActiproSoftware.DockableWindow.DWToolWindow).Where(Function(w) w.Active).Select(Function(w) w.Key).ToArray()), String())
+        Dim edit As String() = shown()
+        Dim layout As String = Path.Combine(run.Dir, "mine.lyt")
+        run.Answers.Enqueue(layout)
+        run.Click("FileSaveLayoutMenuItem")
+        run.Click("ViewLoadRuntimeMenuItem")
+        Assert.NotEqual(edit, shown())
+        run.Answers.Enqueue(layout)
+        run.Click("FileLoadLayoutMenuItem")
+        Assert.Equal(edit, shown())
+    End Sub
+End Class
