@@ -1,6 +1,5 @@
 ''' <summary>
-''' Shows and edits the project's version and its note; the project's version file keeps them
-''' when the project is saved.
+''' Shows and edits the project's version and its note; OK writes them to the project's version file.
 ''' </summary>
 Public Class dlgProjectVersion
     Inherits System.Windows.Forms.Form
@@ -43,7 +42,7 @@ Public Class dlgProjectVersion
         If Me.DialogResult = DialogResult.OK AndAlso (vsVersion <> txtVersion.Text OrElse vsVersionInfo <> txtInfo.Text) Then
             vsVersion = txtVersion.Text
             vsVersionInfo = txtInfo.Text
-            VsProjectModified = True
+            If VsCurrentProject.Length > 0 Then SaveProjectVersion(VsCurrentProject)
         End If
     End Sub
 End Class
