@@ -14,10 +14,10 @@ Public Class dlgSaveTemplate
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.ClientSize = New Size(440, 300)
         Dim y As Integer = 8
-        For Each pair As Object() In New Object()() {New Object() {"File:", txtFile, 22}, New Object() {"Description:", txtDescription, 60}, New Object() {"Wizard steps (one a line):", txtSteps, 120}}
+        For Each pair As Object() In New Object()() {New Object() {"File:", txtFile, 22}, New Object() {"Description:", txtDescription, 60}, New Object() {"Wizard steps, one a line (title|type|tool|description):", txtSteps, 120}}
             Dim lbl As New Label
             lbl.Text = CStr(pair(0))
-            lbl.SetBounds(10, y, 200, 16)
+            lbl.SetBounds(10, y, 420, 16)
             Dim box As TextBox = CType(pair(1), TextBox)
             box.Multiline = CInt(pair(2)) > 22
             box.ScrollBars = If(box.Multiline, ScrollBars.Vertical, ScrollBars.None)
@@ -60,12 +60,13 @@ Public Class dlgSaveTemplate
         End Set
     End Property
 
+    ' The wizard reads the steps separated by "~"; here each stands on a line of its own.
     Public Property vsTemplateSteps() As String
         Get
-            Return txtSteps.Text
+            Return String.Join("~", txtSteps.Lines.Where(Function(l) l.Trim.Length > 0).ToArray)
         End Get
         Set(ByVal Value As String)
-            txtSteps.Text = Value
+            txtSteps.Lines = Value.Split("~"c)
         End Set
     End Property
 
