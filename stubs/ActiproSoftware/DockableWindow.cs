@@ -239,7 +239,8 @@ namespace ActiproSoftware.DockableWindow
         public void SaveLayoutToFile(string file)
         {
             var lines = new List<string> { Header };
-            foreach (var w in ToolWindows)
+            // The selected window of each side comes last, so that a load selects it again.
+            foreach (var w in ToolWindows.Cast<DWToolWindow>().OrderBy(t => t.Active))
             {
                 var panel = groups[w.Side].Panel;
                 int size = w.Side == DockStyle.Left || w.Side == DockStyle.Right ? panel.Width : panel.Height;
@@ -277,7 +278,7 @@ namespace ActiproSoftware.DockableWindow
                 ToolWindows.Add(w);
                 var panel = groups[r.side].Panel;
                 if (r.side == DockStyle.Left || r.side == DockStyle.Right) panel.Width = r.size; else panel.Height = r.size;
-                Place(w, r.side, r.shown, false);
+                Place(w, r.side, r.shown, r.shown);
             }
             LayoutLoaded?.Invoke(this, EventArgs.Empty);
         }

@@ -13,18 +13,6 @@ Public Class ProjectTests
         Return RunningProgram.GlobalValue(Of ArrayList)("vsToolList")
     End Function
 
-    ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
-    Private Sub CreateTool(ByVal kind As String, ByVal name As String)
-        run.Click("ViewUserToolsMenuItem")
-        Dim box As Control = run.Get(Of Control)("vsToolbox")
-        Dim tree As TreeView = RunningProgram.Member(Of TreeView)(box, "tvToolBox")
-        run.Answers.Enqueue(name)
-        run.Main.Invoke(Sub()
-                            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = kind)
-                            RunningProgram.Member(Of MenuItem)(box, "createMenuItem").PerformClick()
-                        End Sub)
-    End Sub
-
     ' Each tool's name, type and the values its property grid shows.
     Private Function Described() As String()
         Return CType(run.Main.Invoke(Function() Tools().Cast(Of Object).SelectMany(
@@ -40,8 +28,8 @@ Public Class ProjectTests
     <Fact>
     Public Sub ProjectWithTwoToolsSavedAndOpenedHoldsTheSameTools()
         run.Click("FileBlankProjectMenuItem")
-        CreateTool("Connectivity", "parts")
-        CreateTool("Pixel Windows", "window")
+        run.CreateTool("Connectivity", "parts")
+        run.CreateTool("Pixel Windows", "window")
         ' A value changed as the property grid changes it.
         run.Main.Invoke(Sub() TypeDescriptor.GetProperties(Tools()(0))("Threshold").SetValue(Tools()(0), 90))
         Dim saved As String() = Described()
@@ -65,7 +53,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub ProtectedProjectOpensProtectedAndOnlyItsPasswordUnprotectsIt()
         run.Click("FileBlankProjectMenuItem")
-        CreateTool("Connectivity", "parts")
+        run.CreateTool("Connectivity", "parts")
         Dim file As String = Path.Combine(run.Dir, "guarded.pvp")
         run.Answers.Enqueue(file)
         run.Click("FileSaveAsMenuItem")

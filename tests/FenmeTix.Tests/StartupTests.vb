@@ -90,6 +90,18 @@ Public Class RunningProgram
         Return CType(field.GetValue(Nothing), T)
     End Function
 
+    ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
+    Public Sub CreateTool(ByVal kind As String, ByVal name As String)
+        Click("ViewUserToolsMenuItem")
+        Dim box As Control = [Get](Of Control)("vsToolbox")
+        Dim tree As TreeView = Member(Of TreeView)(box, "tvToolBox")
+        Answers.Enqueue(name)
+        Main.Invoke(Sub()
+                        tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = kind)
+                        Member(Of MenuItem)(box, "createMenuItem").PerformClick()
+                    End Sub)
+    End Sub
+
     ' Clicks a menu item on the program's thread, as the user does; it returns when the click is handled.
     Public Sub Click(ByVal menuItem As String)
         Main.Invoke(Sub() [Get](Of MenuItem)(menuItem).PerformClick())

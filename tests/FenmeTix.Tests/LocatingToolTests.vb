@@ -1,0 +1,49 @@
+Imports System.Drawing
+
+' The locating tools, created from the toolbox and run as the tool definition runs them, on a
+' synthetic image loaded through File > Image > Load.
+<Collection("Running program")>
+Public Class LocatingToolTests
+    Private ReadOnly run As RunningProgram
+
+    Public Sub New(ByVal program As RunningProgram)
+        run = program
+    End Sub
+
+    ' A black image with white squares of the given size centred at the points.
+    Private Sub LoadImage(ByVal name As String, ByVal size As Integer, ByVal ParamArray centres As Point())
+        Dim file As String = Path.Combine(run.Dir, name)
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Black)
+            For Each c As Point In centres
+                g.FillRectangle(Brushes.White, c.X - size \ 2, c.Y - size \ 2, size, size)
+            Next
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.Click("SelectCamera1MenuItem")
+        run.Answers.Enqueue(file)
+        run.Click("ImageLoadMenuItem")
+    End Sub
+
+    Private Function RunTool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
+        Dim toolDef As Control = run.Get(Of Control)("vsToolDef")
+        run.Main.Invoke(Sub() RunningProgram.Member(Of MenuItem)(toolDef, "FileRunToolMenuItem").PerformClick())
+        Return RunningProgram.GlobalValue(Of ArrayList)("vsToolList").Cast(Of FenmeTix.ObmeRelInterface.IVisionTool).First(Function(t) t.Name = name)
+    End Function
+
+    <Fact>
+    Public Sub BlobToolFindsEachSpotAndListsItInTheResults()
+        run.Click("FileBlankProjectMenuItem")
+        LoadImage("spots.png", 40, New Point(120, 120), New Point(320, 220), New Point(520, 370))
+        run.CreateTool("Connectivity", "spots")
+        ' A new blob tool asks for no results until its maximum is set in the property grid.
+        Dim spots As Object = RunningProgram.GlobalValue(Of ArrayList)("vsToolList")(0)
+        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(spots)("maxResults").SetValue(spots, 10))
+        Dim found As FenmeTix.ObmeRelInterface.IVisionTool = RunTool("spots")
+        Dim centres As String() = found.Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) $"{Math.Round(r.Xpos)},{Math.Round(r.Ypos)}").OrderBy(Function(c) c).ToArray()
+        Assert.Equal({"120,120", "320,220", "520,370"}, centres)
+        Dim grid As ListView = RunningProgram.Member(Of ListView)(run.Get(Of Control)("vsResults"), "lvResults")
+        Assert.Equal(3, CInt(run.Main.Invoke(Function() grid.Items.Count)))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+End Class
