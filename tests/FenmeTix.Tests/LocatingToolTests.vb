@@ -46,4 +46,18 @@ Public Class LocatingToolTests
         Assert.Equal(3, CInt(run.Main.Invoke(Function() grid.Items.Count)))
         run.Click("FileBlankProjectMenuItem")
     End Sub
+    <Fact>
+    Public Sub LineFitterFindsTheEdgeItsBoxCrossesAndNothingWithoutOne()
+        run.Click("FileBlankProjectMenuItem")
+        LoadImage("edge.png", 0)
+        run.CreateTool("Line Fitter", "edge")
+        Assert.Empty(RunTool("edge").Results.Results)
+
+        ' The right part of the image white: one edge, upright, at x = 300.
+        LoadImage("edge.png", 480, New Point(540, 240))
+        Dim line As FenmeTix.Vs.VisionResult = RunTool("edge").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.InRange(line.Xpos, 299.0, 300.0)
+        Assert.Equal(90.0, line.Theta, 1)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class

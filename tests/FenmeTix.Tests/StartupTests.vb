@@ -14,6 +14,7 @@ Public Class RunningProgram
     Private ReadOnly oldDir As String = Directory.GetCurrentDirectory()
     Private ReadOnly firstRun As Object = Registry.GetValue("HKEY_CLASSES_ROOT\System.Options", "bios2", Nothing)
     Private stopping As Boolean
+    Private ReadOnly shown As New Dictionary(Of Form, DateTime)
 
     Public Sub New()
         Directory.CreateDirectory(Path.Combine(Dir, "layouts"))
@@ -44,6 +45,10 @@ Public Class RunningProgram
                 If Not f.Visible Then Continue For
                 Dim answer As Object = Nothing
                 Dim boxes As Control() = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList).Take(1).ToArray()
+                ' Mono's file dialog makes thumbnails of the folder's pictures on a thread of its
+                ' own, and closing it before they are done locks the dialog: give it time.
+                If Not shown.ContainsKey(f) Then shown(f) = DateTime.Now
+                If boxes.Length > 0 AndAlso DateTime.Now - shown(f) < TimeSpan.FromSeconds(1.5) Then Continue For
                 If boxes.Length = 0 Then boxes = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is TextBox AndAlso Not CType(c, TextBox).ReadOnly).ToArray()
                 Dim ok As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Visible AndAlso {"Open", "Save", "OK", "Protect"}.Contains(b.Text.Replace("&", "")))
                 If Answers.TryPeek(answer) AndAlso (TypeOf answer Is Action(Of Form) OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
