@@ -60,4 +60,24 @@ Public Class LocatingToolTests
         Assert.Equal(90.0, line.Theta, 1)
         run.Click("FileBlankProjectMenuItem")
     End Sub
+    <Fact>
+    Public Sub ArcFitterFindsTheCircleAroundItsNominalArc()
+        run.Click("FileBlankProjectMenuItem")
+        Dim file As String = Path.Combine(run.Dir, "hole.png")
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            g.FillEllipse(Brushes.Black, 330 - 55, 250 - 55, 110, 110)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.Answers.Enqueue(file)
+        run.Click("ImageLoadMenuItem")
+        run.CreateTool("Arc Fitter", "hole")
+        Dim arc As Object = RunningProgram.GlobalValue(Of ArrayList)("vsToolList")(0)
+        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(arc)("SearchRadiusRange").SetValue(arc, 20.0F))
+        Dim circle As FenmeTix.Vs.VisionResult = RunTool("hole").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.InRange(circle.Xpos, 329.0, 331.0)
+        Assert.InRange(circle.Ypos, 249.0, 251.0)
+        Assert.InRange(circle.sData(3), 54.0F, 56.0F)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class
