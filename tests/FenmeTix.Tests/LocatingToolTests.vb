@@ -25,11 +25,24 @@ Public Class LocatingToolTests
         run.Click("ImageLoadMenuItem")
     End Sub
 
-    Private Function RunTool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
-        Dim toolDef As Control = run.Get(Of Control)("vsToolDef")
-        run.Main.Invoke(Sub() RunningProgram.Member(Of MenuItem)(toolDef, "FileRunToolMenuItem").PerformClick())
+    Private Shared Function Tool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
         Return RunningProgram.GlobalValue(Of ArrayList)("vsToolList").Cast(Of FenmeTix.ObmeRelInterface.IVisionTool).First(Function(t) t.Name = name)
     End Function
+
+    ' Selects the tool in the tool definition and runs it from its menu.
+    Private Function RunTool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
+        Dim toolDef As Object = run.Get(Of Control)("vsToolDef")
+        run.Main.Invoke(Sub()
+                            CallByName(toolDef, "VsSelectNode", CallType.Method, name, Tool(name).Type)
+                            RunningProgram.Member(Of MenuItem)(toolDef, "FileRunToolMenuItem").PerformClick()
+                        End Sub)
+        Return Tool(name)
+    End Function
+
+    ' Sets a property as the property grid does.
+    Private Sub SetProperty(ByVal name As String, ByVal member As String, ByVal value As Object)
+        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(Tool(name))(member).SetValue(Tool(name), value))
+    End Sub
 
     <Fact>
     Public Sub BlobToolFindsEachSpotAndListsItInTheResults()
@@ -37,8 +50,7 @@ Public Class LocatingToolTests
         LoadImage("spots.png", 40, New Point(120, 120), New Point(320, 220), New Point(520, 370))
         run.CreateTool("Connectivity", "spots")
         ' A new blob tool asks for no results until its maximum is set in the property grid.
-        Dim spots As Object = RunningProgram.GlobalValue(Of ArrayList)("vsToolList")(0)
-        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(spots)("maxResults").SetValue(spots, 10))
+        SetProperty("spots", "maxResults", 10)
         Dim found As FenmeTix.ObmeRelInterface.IVisionTool = RunTool("spots")
         Dim centres As String() = found.Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) $"{Math.Round(r.Xpos)},{Math.Round(r.Ypos)}").OrderBy(Function(c) c).ToArray()
         Assert.Equal({"120,120", "320,220", "520,370"}, centres)
@@ -72,12 +84,28 @@ Public Class LocatingToolTests
         run.Answers.Enqueue(file)
         run.Click("ImageLoadMenuItem")
         run.CreateTool("Arc Fitter", "hole")
-        Dim arc As Object = RunningProgram.GlobalValue(Of ArrayList)("vsToolList")(0)
-        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(arc)("SearchRadiusRange").SetValue(arc, 20.0F))
+        SetProperty("hole", "SearchRadiusRange", 20.0F)
         Dim circle As FenmeTix.Vs.VisionResult = RunTool("hole").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
         Assert.InRange(circle.Xpos, 329.0, 331.0)
         Assert.InRange(circle.Ypos, 249.0, 251.0)
         Assert.InRange(circle.sData(3), 54.0F, 56.0F)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+    <Fact>
+    Public Sub ToolRelativeToAPartFollowsItWhenThePartMoves()
+        run.Click("FileBlankProjectMenuItem")
+        LoadImage("part.png", 200, New Point(300, 240))
+        run.CreateTool("Connectivity", "part")
+        SetProperty("part", "maxResults", 1)
+        Assert.Equal(300.0, RunTool("part").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 0)
+        run.CreateTool("Line Fitter", "side")
+        SetProperty("side", "xPos", 200.0F)
+        SetProperty("side", "RelativeToolName", "part (Connectivity)")
+        Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 199.0, 200.0)
+
+        LoadImage("part.png", 200, New Point(360, 240))
+        RunTool("part")
+        Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 259.0, 260.0)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class
