@@ -73,22 +73,22 @@ Public Class ProjectTests
         Assert.False(RunningProgram.GlobalValue(Of Boolean)("VsProjectProtected"))
     End Sub
 
+    ' Types the controller's address in File > Preferences and leaves by the named button.
+    Private Sub EditPreferences(ByVal address As String, ByVal button As String)
+        run.Answers.Enqueue(New Action(Of Form)(
+            Sub(f)
+                RunningProgram.Controls(f).First(Function(c) c.Name = "txtIpAddress").Text = address
+                CType(RunningProgram.Controls(f).First(Function(c) c.Name = button), Button).PerformClick()
+            End Sub))
+        run.Click("FilePreferencesMenuItem")
+    End Sub
+
     <Fact>
     Public Sub PreferencesAndLayoutSurviveASaveAndALoad()
-        run.Answers.Enqueue(New Action(Of Form)(
-            Sub(f)
-                RunningProgram.Controls(f).First(Function(c) c.Name = "txtIpAddress").Text = "127.0.0.1"
-                CType(RunningProgram.Controls(f).First(Function(c) c.Name = "btnApply"), Button).PerformClick()
-            End Sub))
-        run.Click("FilePreferencesMenuItem")
+        EditPreferences("127.0.0.1", "btnApply")
         Assert.Contains("*ipaddress,127.0.0.1", File.ReadAllLines(Path.Combine(run.Dir, "Preferences.vpr")))
         ' Cancel reads the saved preferences back over what the dialog changed.
-        run.Answers.Enqueue(New Action(Of Form)(
-            Sub(f)
-                RunningProgram.Controls(f).First(Function(c) c.Name = "txtIpAddress").Text = "10.0.0.9"
-                CType(RunningProgram.Controls(f).First(Function(c) c.Name = "btnCancel"), Button).PerformClick()
-            End Sub))
-        run.Click("FilePreferencesMenuItem")
+        EditPreferences("10.0.0.9", "btnCancel")
         Assert.Equal("127.0.0.1", RunningProgram.GlobalValue(Of String)("IpAddress"))
 
         Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
