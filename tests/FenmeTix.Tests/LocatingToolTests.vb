@@ -108,4 +108,32 @@ Public Class LocatingToolTests
         Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 259.0, 260.0)
         run.Click("FileBlankProjectMenuItem")
     End Sub
+    ' An L of two bars, its corner at the point.
+    Private Sub LoadL(ByVal corner As Point)
+        Dim file As String = Path.Combine(run.Dir, "l.png")
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Black)
+            g.FillRectangle(Brushes.White, corner.X, corner.Y - 60, 20, 60)
+            g.FillRectangle(Brushes.White, corner.X, corner.Y - 20, 60, 20)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.Answers.Enqueue(file)
+        run.Click("ImageLoadMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub FinderTrainedOnAPartFindsItWhereItMoved()
+        run.Click("FileBlankProjectMenuItem")
+        LoadL(New Point(290, 270))
+        run.CreateTool("Finder", "loc")
+        ' The finder's training wizard opens beside the program; its first run trains it.
+        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgAppWizard).Single().Close())
+        Dim at As FenmeTix.Vs.VisionResult = RunTool("loc").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        LoadL(New Point(370, 310))
+        Dim moved As FenmeTix.Vs.VisionResult = RunTool("loc").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.Equal(80.0, moved.Xpos - at.Xpos, 0)
+        Assert.Equal(40.0, moved.Ypos - at.Ypos, 0)
+        Assert.Equal(0.0, moved.Theta, 0)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class
