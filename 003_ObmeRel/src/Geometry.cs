@@ -34,17 +34,17 @@ namespace ObmeRel {
 
 		//////////////////////////////////////////////////////////////////////////////
 		// Method: LineLineIntersect()
-		// Task:   Where the lines through two points each cross; nonzero if parallel
+		// Task:   Where the lines through two points each cross; 1 if they do, 0 if parallel
 		//////////////////////////////////////////////////////////////////////////////
 		public int LineLineIntersect (double[,] dLine1, double[,] dLine2, double[] dResult) {
 			double x1 = dLine1[0, 0], y1 = dLine1[0, 1], x2 = dLine1[1, 0], y2 = dLine1[1, 1];
 			double x3 = dLine2[0, 0], y3 = dLine2[0, 1], x4 = dLine2[1, 0], y4 = dLine2[1, 1];
 			double d = (x1 - x2) * (y3 - y4) - (y1 - y2) * (x3 - x4);
-			if (System.Math.Abs (d) < 1e-12) return -1;
+			if (System.Math.Abs (d) < 1e-12) return 0;
 			double a = x1 * y2 - y1 * x2, b = x3 * y4 - y3 * x4;
 			dResult[0] = (a * (x3 - x4) - (x1 - x2) * b) / d;
 			dResult[1] = (a * (y3 - y4) - (y1 - y2) * b) / d;
-			return 0;
+			return 1;
 		}
 
 #endregion

@@ -136,4 +136,27 @@ Public Class LocatingToolTests
         Assert.Equal(0.0, moved.Theta, 0)
         run.Click("FileBlankProjectMenuItem")
     End Sub
+    <Fact>
+    Public Sub LineLineFrameStandsWhereItsTwoLinesCross()
+        run.Click("FileBlankProjectMenuItem")
+        ' White from x = 200 and y = 150 on: the corner of a part.
+        LoadImage("corner.png", 660, New Point(530, 480))
+        run.CreateTool("Line Fitter", "upright")
+        SetProperty("upright", "xPos", 200.0F)
+        SetProperty("upright", "yPos", 300.0F)
+        run.CreateTool("Line Fitter", "level")
+        SetProperty("level", "xPos", 400.0F)
+        SetProperty("level", "yPos", 150.0F)
+        SetProperty("level", "angle", 90.0F)
+        RunTool("upright")
+        RunTool("level")
+        run.CreateTool("Line-Line Frame", "corner")
+        Dim name As Func(Of String, String) = Function(n) CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(n)}))
+        SetProperty("corner", "SourceLine1Name", name("upright"))
+        SetProperty("corner", "SourceLine2Name", name("level"))
+        Dim corner As FenmeTix.Vs.VisionResult = RunTool("corner").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.InRange(corner.Xpos, 199.0, 200.0)
+        Assert.InRange(corner.Ypos, 149.0, 150.0)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class

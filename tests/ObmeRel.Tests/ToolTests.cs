@@ -154,6 +154,6 @@ public class ToolTests : IDisposable
         double[] foot = new double[2];
         Assert.Equal(0, geometry.PointLine(new double[] { 5, 5 }, new double[,] { { 0, 0 }, { 10, 0 } }, foot));
         Assert.Equal(new[] { 5.0, 0 }, foot);
-        Assert.NotEqual(0, geometry.LineLineIntersect(new double[,] { { 0, 0 }, { 1, 0 } }, new double[,] { { 0, 1 }, { 1, 1 } }, foot));
+        Assert.Equal(0, geometry.LineLineIntersect(new double[,] { { 0, 0 }, { 1, 0 } }, new double[,] { { 0, 1 }, { 1, 1 } }, foot));
     }
 }
