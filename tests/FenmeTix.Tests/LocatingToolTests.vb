@@ -12,7 +12,7 @@ Public Class LocatingToolTests
 
     ' A black image with white squares of the given size centred at the points.
     Private Sub LoadImage(ByVal name As String, ByVal size As Integer, ByVal ParamArray centres As Point())
-        Dim file As String = Path.Combine(run.Dir, name)
+        Dim file As String = run.PicturePath(name)
         Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.Black)
             For Each c As Point In centres
@@ -37,6 +37,11 @@ Public Class LocatingToolTests
                             RunningProgram.Member(Of MenuItem)(toolDef, "FileRunToolMenuItem").PerformClick()
                         End Sub)
         Return Tool(name)
+    End Function
+
+    ' The name the property grid lists a tool under, as in "part (Connectivity)".
+    Private Shared Function PropertyName(ByVal name As String) As String
+        Return CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(name)}))
     End Function
 
     ' Sets a property as the property grid does.
@@ -75,7 +80,7 @@ Public Class LocatingToolTests
     <Fact>
     Public Sub ArcFitterFindsTheCircleAroundItsNominalArc()
         run.Click("FileBlankProjectMenuItem")
-        Dim file As String = Path.Combine(run.Dir, "hole.png")
+        Dim file As String = run.PicturePath("hole.png")
         Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.White)
             g.FillEllipse(Brushes.Black, 330 - 55, 250 - 55, 110, 110)
@@ -100,7 +105,7 @@ Public Class LocatingToolTests
         Assert.Equal(300.0, RunTool("part").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 0)
         run.CreateTool("Line Fitter", "side")
         SetProperty("side", "xPos", 200.0F)
-        SetProperty("side", "RelativeToolName", "part (Connectivity)")
+        SetProperty("side", "RelativeToolName", PropertyName("part"))
         Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 199.0, 200.0)
 
         LoadImage("part.png", 200, New Point(360, 240))
@@ -110,7 +115,7 @@ Public Class LocatingToolTests
     End Sub
     ' An L of two bars, its corner at the point.
     Private Sub LoadL(ByVal corner As Point)
-        Dim file As String = Path.Combine(run.Dir, "l.png")
+        Dim file As String = run.PicturePath("l.png")
         Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.Black)
             g.FillRectangle(Brushes.White, corner.X, corner.Y - 60, 20, 60)
@@ -151,12 +156,40 @@ Public Class LocatingToolTests
         RunTool("upright")
         RunTool("level")
         run.CreateTool("Line-Line Frame", "corner")
-        Dim name As Func(Of String, String) = Function(n) CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(n)}))
-        SetProperty("corner", "SourceLine1Name", name("upright"))
-        SetProperty("corner", "SourceLine2Name", name("level"))
+        SetProperty("corner", "SourceLine1Name", PropertyName("upright"))
+        SetProperty("corner", "SourceLine2Name", PropertyName("level"))
         Dim corner As FenmeTix.Vs.VisionResult = RunTool("corner").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
         Assert.InRange(corner.Xpos, 199.0, 200.0)
         Assert.InRange(corner.Ypos, 149.0, 150.0)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+    <Fact>
+    Public Sub PointLineFrameAndPointPointLineStandOnTheirSources()
+        run.Click("FileBlankProjectMenuItem")
+        LoadImage("corner.png", 660, New Point(530, 480))
+        run.CreateTool("Line Fitter", "upright")
+        SetProperty("upright", "xPos", 200.0F)
+        SetProperty("upright", "yPos", 300.0F)
+        For Each p As Point In {New Point(300, 200), New Point(400, 300)}
+            run.CreateTool("Fixed Frame", "at" & p.X)
+            SetProperty("at" & p.X, "xPos", CSng(p.X))
+            SetProperty("at" & p.X, "yPos", CSng(p.Y))
+            RunTool("at" & p.X)
+        Next
+        RunTool("upright")
+        run.CreateTool("Point-Line Frame", "foot")
+        SetProperty("foot", "SourceLineName", PropertyName("upright"))
+        SetProperty("foot", "SourcePointName", PropertyName("at300"))
+        run.CreateTool("Point-Point Line", "diagonal")
+        SetProperty("diagonal", "SourcePoint1Name", PropertyName("at300"))
+        SetProperty("diagonal", "SourcePoint2Name", PropertyName("at400"))
+
+        ' The point dropped square onto the upright edge, and the line from one point to the other.
+        Dim foot As FenmeTix.Vs.VisionResult = RunTool("foot").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.InRange(foot.Xpos, 199.0, 200.0)
+        Assert.Equal(200.0, foot.Ypos, 0)
+        Dim diagonal As FenmeTix.Vs.VisionResult = RunTool("diagonal").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.Equal({300.0, 200.0, 45.0}, {diagonal.Xpos, diagonal.Ypos, diagonal.Theta})
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class

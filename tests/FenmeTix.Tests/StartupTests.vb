@@ -95,6 +95,12 @@ Public Class RunningProgram
         Return CType(field.GetValue(Nothing), T)
     End Function
 
+    ' A folder of its own for one picture: Mono's file dialog opens where the last file was and
+    ' makes thumbnails of the pictures there, so it has at most two to make.
+    Public Function PicturePath(ByVal name As String) As String
+        Return Path.Combine(Directory.CreateDirectory(Path.Combine(Dir, Guid.NewGuid().ToString("N"))).FullName, name)
+    End Function
+
     ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
     Public Sub CreateTool(ByVal kind As String, ByVal name As String)
         Click("ViewUserToolsMenuItem")
@@ -178,7 +184,7 @@ Public Class StartupTests
     <Fact>
     Public Sub ImageStoredAndLoadedBackHoldsItsPixels()
         run.Click("SelectCamera1MenuItem")
-        Dim stored As String = Path.Combine(run.Dir, "stored.png")
+        Dim stored As String = run.PicturePath("stored.png")
         run.Answers.Enqueue(stored)
         run.Click("ImageStoreMenuItem")
         Assert.True(Shows(stored))
@@ -187,8 +193,9 @@ Public Class StartupTests
         run.Click("ImageLoadMenuItem")
         Assert.True(Shows(stored))
 
-        File.WriteAllText(Path.Combine(run.Dir, "notes.png"), "not an image")
-        run.Answers.Enqueue(Path.Combine(run.Dir, "notes.png"))
+        Dim notes As String = run.PicturePath("notes.png")
+        File.WriteAllText(notes, "not an image")
+        run.Answers.Enqueue(notes)
         run.Click("ImageLoadMenuItem")
         Assert.Contains(run.Messages, Function(m) m.StartsWith("Error Loading File"))
     End Sub
