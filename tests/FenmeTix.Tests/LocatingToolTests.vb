@@ -192,4 +192,29 @@ Public Class LocatingToolTests
         Assert.Equal({300.0, 200.0, 45.0}, {diagonal.Xpos, diagonal.Ypos, diagonal.Theta})
         run.Click("FileBlankProjectMenuItem")
     End Sub
+    <Fact>
+    Public Sub PointFinderAndCenterLineFindABarsEdgeAndItsMiddle()
+        run.Click("FileBlankProjectMenuItem")
+        ' An upright white bar from x = 280 to 360.
+        LoadImage("bar.png", 80, New Point(320, 80), New Point(320, 160), New Point(320, 240), New Point(320, 320), New Point(320, 400))
+        run.CreateTool("Find Point", "edge")
+        Assert.InRange(RunTool("edge").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 279.0, 280.0)
+        run.CreateTool("Find CenterLine", "middle")
+        Assert.InRange(RunTool("middle").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 319.0, 320.0)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub ToolFilterSortsTheSourcesResultsFromTheRight()
+        run.Click("FileBlankProjectMenuItem")
+        LoadImage("spots.png", 40, New Point(120, 120), New Point(320, 220), New Point(520, 370))
+        run.CreateTool("Connectivity", "spots")
+        SetProperty("spots", "maxResults", 10)
+        RunTool("spots")
+        run.CreateTool("Tool Filter", "pick")
+        SetProperty("pick", "SourceToolName", PropertyName("spots"))
+        SetProperty("pick", "SortResults", FenmeTix.Vs.ResultFilter.oSortOperation.SORTFORMRIGHT)
+        Assert.Equal({520, 320, 120}, RunTool("pick").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) CInt(Math.Ceiling(r.Xpos))))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class
