@@ -103,4 +103,17 @@ Public Class ProjectTests
         run.Click("FileLoadLayoutMenuItem")
         Assert.Equal(edit, shown())
     End Sub
+    <Fact>
+    Public Sub SampleProjectFromQuickStartRunsItsProcess()
+        run.Click("FileBlankProjectMenuItem")
+        run.Click("ViewQuickStartMenuItem")
+        run.Answers.Enqueue(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExampleProjects", "sample.pvp"))
+        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgStartup).Single().Controls.OfType(Of Button).Single(Function(b) b.Text = "Open a sample project").PerformClick())
+        Assert.EndsWith("sample.pvp", RunningProgram.GlobalValue(Of String)("VsCurrentProject"))
+        Dim grid As ListView = RunningProgram.Member(Of ListView)(run.Get(Of Control)("vsResults"), "lvResults")
+        Dim rows As String() = CType(run.Main.Invoke(Function() grid.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()), String())
+        Assert.NotEmpty(rows)
+        Assert.All(rows, Sub(r) Assert.Equal("parts (Connectivity)", r))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class
