@@ -66,7 +66,7 @@ Public Class dlgSaveTemplate
             Return String.Join("~", txtSteps.Lines.Where(Function(l) l.Trim.Length > 0).ToArray)
         End Get
         Set(ByVal Value As String)
-            txtSteps.Lines = Value.Split("~"c)
+            txtSteps.Lines = If(Value, "").Split("~"c)
         End Set
     End Property
 

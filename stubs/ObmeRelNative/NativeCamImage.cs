@@ -30,11 +30,6 @@ namespace ObmeRel
             if (e != null) e.Release();
         }
 
-        public static VsCameraEnv vsEnvironment(long env)
-        {
-            return VsCameraEnv.Get((IntPtr)env);
-        }
-
         /// <summary>A new image; a source image gives it its camera and calibration.</summary>
         public static VsImage* vsCreateCamImage(long env, long source, int width, int height, bool colour)
         {
