@@ -11,7 +11,7 @@ Public Class LocatingToolTests
     End Sub
 
     ' A black image with white squares of the given size centred at the points.
-    Private Sub LoadImage(ByVal name As String, ByVal size As Integer, ByVal ParamArray centres As Point())
+    Friend Sub LoadImage(ByVal name As String, ByVal size As Integer, ByVal ParamArray centres As Point())
         Dim file As String = run.PicturePath(name)
         Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.Black)
@@ -25,12 +25,12 @@ Public Class LocatingToolTests
         run.Click("ImageLoadMenuItem")
     End Sub
 
-    Private Shared Function Tool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
+    Friend Shared Function Tool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
         Return RunningProgram.GlobalValue(Of ArrayList)("vsToolList").Cast(Of FenmeTix.ObmeRelInterface.IVisionTool).First(Function(t) t.Name = name)
     End Function
 
     ' Selects the tool in the tool definition and runs it from its menu.
-    Private Function RunTool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
+    Friend Function RunTool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
         Dim toolDef As Object = run.Get(Of Control)("vsToolDef")
         run.Main.Invoke(Sub()
                             CallByName(toolDef, "VsSelectNode", CallType.Method, name, Tool(name).Type)
@@ -40,12 +40,12 @@ Public Class LocatingToolTests
     End Function
 
     ' The name the property grid lists a tool under, as in "part (Connectivity)".
-    Private Shared Function PropertyName(ByVal name As String) As String
+    Friend Shared Function PropertyName(ByVal name As String) As String
         Return CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(name)}))
     End Function
 
     ' Sets a property as the property grid does.
-    Private Sub SetProperty(ByVal name As String, ByVal member As String, ByVal value As Object)
+    Friend Sub SetProperty(ByVal name As String, ByVal member As String, ByVal value As Object)
         run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(Tool(name))(member).SetValue(Tool(name), value))
     End Sub
 

@@ -6,7 +6,7 @@ Public Class RunningProgram
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fenmetix" & Guid.NewGuid().ToString("N"))
     Public Main As Form
     ' What the user gives the next dialogs that ask for text, in turn: a string typed into their
-    ' text boxes before OK (Open, Save, Protect), or an action done on the dialog. Others are answered No.
+    ' text boxes before OK (Open, Save, Protect), or an action done on a dialog of its type. Others are answered No.
     Public Answers As New Concurrent.ConcurrentQueue(Of Object)
     Public Messages As New List(Of String)
     Private ReadOnly program As Thread
@@ -51,11 +51,15 @@ Public Class RunningProgram
                 If boxes.Length > 0 AndAlso DateTime.Now - shown(f) < TimeSpan.FromSeconds(1.5) Then Continue For
                 If boxes.Length = 0 Then boxes = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is TextBox AndAlso Not CType(c, TextBox).ReadOnly).ToArray()
                 Dim ok As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Visible AndAlso {"Open", "Save", "OK", "Protect"}.Contains(b.Text.Replace("&", "")))
-                If Answers.TryPeek(answer) AndAlso (TypeOf answer Is Action(Of Form) OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
+                ' An action takes the dialog of its parameter's type; others before it are answered No.
+                Dim action As [Delegate] = Nothing
+                If Answers.TryPeek(answer) AndAlso TypeOf answer Is [Delegate] Then action = CType(answer, [Delegate])
+                If action IsNot Nothing AndAlso Not action.Method.GetParameters()(0).ParameterType.IsInstanceOfType(f) Then answer = Nothing
+                If answer IsNot Nothing AndAlso (action IsNot Nothing OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
                     Answers.TryDequeue(answer)
                     f.Invoke(Sub()
-                                 If TypeOf answer Is Action(Of Form) Then
-                                     CType(answer, Action(Of Form))(f)
+                                 If action IsNot Nothing Then
+                                     action.DynamicInvoke(f)
                                      Return
                                  End If
                                  For Each box As Control In boxes

@@ -1,0 +1,119 @@
+Imports System.Drawing
+
+' The inspection tools and the application templates, in the running program, on synthetic
+' images loaded as the locating tools' tests load them.
+<Collection("Running program")>
+Public Class InspectionToolTests
+    Private ReadOnly run As RunningProgram
+    Private ReadOnly steps As LocatingToolTests
+
+    Public Sub New(ByVal program As RunningProgram)
+        run = program
+        steps = New LocatingToolTests(program)
+    End Sub
+
+    <Fact>
+    Public Sub PixelWindowCountsTheWhitePixelsAndAveragesTheGrays()
+        run.Click("FileBlankProjectMenuItem")
+        ' A 60 x 60 white square in the middle of the 107 x 107 pixel window.
+        steps.LoadImage("square.png", 60, New Point(320, 240))
+        run.CreateTool("Pixel Windows", "window")
+        Assert.Equal(3600.0F, CType(steps.RunTool("window"), FenmeTix.Vs.PixelWindow).ResultPixelCount)
+        steps.SetProperty("window", "PixelMode", FenmeTix.Vs.PixelWindow.iPixelMode.GRAY_STATS)
+        Assert.Equal(3600 * 255 / (107 * 107), CType(steps.RunTool("window"), FenmeTix.Vs.PixelWindow).ResultMean, 2)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub BarcodeReaderReadsTheCodeInItsWindow()
+        run.Click("FileBlankProjectMenuItem")
+        Dim file As String = run.PicturePath("code.png")
+        Dim writer As New ZXing.BarcodeWriter With {.Format = ZXing.BarcodeFormat.CODE_128, .Options = New ZXing.Common.EncodingOptions With {.Width = 300, .Height = 120}}
+        Using code As Bitmap = writer.Write("PART-4711"), b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            g.DrawImage(code, 170, 180)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.Answers.Enqueue(file)
+        run.Click("ImageLoadMenuItem")
+        run.CreateTool("Barcode Reader", "code")
+        steps.SetProperty("code", "width", 400.0F)
+        steps.SetProperty("code", "height", 200.0F)
+        Assert.Equal("PART-4711", steps.RunTool("code").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().vsStringData)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    ' Sets up the inspect list's first row in its setup dialog: the source and the limits of its X.
+    Private Sub SetUpList(ByVal list As String, ByVal source As String, ByVal min As String, ByVal max As String)
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgVsInspectListSetup)(
+            Sub(f)
+                Dim row As Control = RunningProgram.Member(Of Control)(f, "VsInspectListItem1")
+                Dim dropDown As MethodInfo = GetType(ComboBox).GetMethod("OnDropDown", RunningProgram.Flags)
+                Dim toolName As ComboBox = RunningProgram.Member(Of ComboBox)(row, "cbToolName")
+                dropDown.Invoke(toolName, {EventArgs.Empty})
+                toolName.SelectedItem = source
+                Dim kind As ComboBox = RunningProgram.Member(Of ComboBox)(row, "cbInspectType")
+                dropDown.Invoke(kind, {EventArgs.Empty})
+                kind.SelectedItem = "ResultXPos"
+                RunningProgram.Member(Of TextBox)(row, "txtMinValue").Text = min
+                RunningProgram.Member(Of TextBox)(row, "txtMaxValue").Text = max
+                RunningProgram.Member(Of Button)(f, "btnDone").PerformClick()
+            End Sub))
+        run.Main.Invoke(Sub() LocatingToolTests.Tool(list).SetToolButton(run.Main, 0))
+    End Sub
+
+    <Fact>
+    Public Sub InspectListPassesOnlyWhileItsSourceIsWithinTheLimits()
+        run.Click("FileBlankProjectMenuItem")
+        steps.LoadImage("part.png", 60, New Point(320, 240))
+        run.CreateTool("Connectivity", "part")
+        steps.SetProperty("part", "maxResults", 1)
+        run.CreateTool("Inspect List", "check")
+        steps.SetProperty("check", "FrameSource", LocatingToolTests.PropertyName("part"))
+        SetUpList("check", LocatingToolTests.PropertyName("part"), "300", "340")
+        Dim status As Func(Of Integer) = Function() steps.RunTool("check").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().InspectStatus
+        Assert.Equal(0, status())
+        steps.LoadImage("part.png", 60, New Point(420, 240))
+        steps.RunTool("part")
+        Assert.Equal(-1, status())
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub TemplateSavedFromAProjectBuildsItsToolsAndLeadsThroughThemInTheWizard()
+        run.Click("FileBlankProjectMenuItem")
+        run.CreateTool("Connectivity", "parts")
+        steps.SetProperty("parts", "maxResults", 3)
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(run.Dir, "ExampleTemplates")).FullName
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgSaveTemplate)(
+            Sub(save)
+                save.vsFilePath = Path.Combine(folder, "parts.pvt")
+                save.vsTemplateDescription = "Finds the parts."
+                save.vsTemplateSteps = "Find the parts|0|parts|Place the window over the parts."
+                save.AcceptButton = save.Controls.OfType(Of Button).First(Function(b) b.Text = "OK")
+                save.AcceptButton.PerformClick()
+            End Sub))
+        run.Click("SaveTemplateMenuItem")
+        run.Click("FileBlankProjectMenuItem")
+        Assert.Empty(RunningProgram.GlobalValue(Of ArrayList)("vsToolList"))
+
+        ' Yes to the warning that the camera isn't calibrated; the template is the only one in
+        ' the folder, so the list has it chosen.
+        run.Answers.Enqueue(New Action(Of Form)(Sub(f) f.DialogResult = DialogResult.Yes))
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgLoadTemplate)(Sub(f) f.AcceptButton.PerformClick()))
+        run.Click("OpenTemplateMenuItem")
+        Assert.Equal(3, LocatingToolTests.Tool("parts").maxResults)
+        run.Main.Invoke(
+            Sub()
+                Dim wizard As FenmeTix.dlgAppWizard = Application.OpenForms.OfType(Of FenmeTix.dlgAppWizard).Single()
+                Assert.Equal("Finds the parts.", RunningProgram.Member(Of TextBox)(wizard, "txtDescription").Text)
+                RunningProgram.Member(Of Button)(wizard, "btnNext").PerformClick()
+                Dim toolButton As Button = RunningProgram.Member(Of Button)(wizard, "btnSelect")
+                Assert.True(toolButton.Enabled)
+                toolButton.PerformClick()
+                Assert.Same(LocatingToolTests.Tool("parts"), RunningProgram.GlobalValue(Of Object)("vsCurrentTool"))
+                wizard.Close()
+            End Sub)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+End Class
