@@ -442,7 +442,7 @@ Partial Public Class Vs
           DefaultValue(0), _
           Browsable(False), _
         Description("Result Error Code")> _
-        Public ReadOnly Property ResultErrorCode() As LineFitter.ResultFlags
+        Public ReadOnly Property ResultErrorCode() As ObmeRel.LineFitter.ResultFlags
             Get
                 Return Results.ResultErrorCode
             End Get

@@ -21,7 +21,7 @@ Partial Public Class Vs
         ''' <summary>
         ''' One fitter for each of the two edge lines. Index 0 and 1 are used in pairs throughout.
         ''' </summary>
-        <NonSerialized()> Dim lineFitter(1) As LineFitter
+        <NonSerialized()> Dim lineFitter(1) As ObmeRel.LineFitter
         <NonSerialized()> Dim oTopHandle As New GHandle
         <NonSerialized()> Dim oLeftHandle As New GHandle
         <NonSerialized()> Dim oRightHandle As New GHandle
@@ -44,8 +44,8 @@ Partial Public Class Vs
             iOpr(iOperate.oShowResults) = 2
 
             eGraphic = Graphics
-            lineFitter(0) = New LineFitter(camImage.oCamImage)
-            lineFitter(1) = New LineFitter(camImage.oCamImage)
+            lineFitter(0) = New ObmeRel.LineFitter(camImage.oCamImage)
+            lineFitter(1) = New ObmeRel.LineFitter(camImage.oCamImage)
             lineFitter(0).eDisplayMode = DisplayMode.DM_INVISIBLE
             lineFitter(1).eDisplayMode = DisplayMode.DM_INVISIBLE
 
@@ -257,11 +257,11 @@ Partial Public Class Vs
         End Sub
 #End Region
 #Region "Operations"
-        <Description("Tool operating mode"), Category("3. Operation"), DefaultValue(0)> Public Property EdgeMode() As LineFitter.UseWhichEdges
+        <Description("Tool operating mode"), Category("3. Operation"), DefaultValue(0)> Public Property EdgeMode() As ObmeRel.LineFitter.UseWhichEdges
             Get
-                Return CType(iOpr(iOperate.oWhichEdge), LineFitter.UseWhichEdges)
+                Return CType(iOpr(iOperate.oWhichEdge), ObmeRel.LineFitter.UseWhichEdges)
             End Get
-            Set(ByVal Value As LineFitter.UseWhichEdges)
+            Set(ByVal Value As ObmeRel.LineFitter.UseWhichEdges)
                 iOpr(iOperate.oWhichEdge) = Value
             End Set
         End Property
@@ -350,11 +350,11 @@ Partial Public Class Vs
                 lineFitter(1).dSigmaFilter = Value
             End Set
         End Property
-        <Description("Tool Bias filter"), Category("3A. Advanced Operation"), DefaultValue(0)> Public Property BiasFilter() As LineFitter.BiasFilter
+        <Description("Tool Bias filter"), Category("3A. Advanced Operation"), DefaultValue(0)> Public Property BiasFilter() As ObmeRel.LineFitter.BiasFilter
             Get
-                Return CType(iOpr(iOperate.oBiasFilter), LineFitter.BiasFilter)
+                Return CType(iOpr(iOperate.oBiasFilter), ObmeRel.LineFitter.BiasFilter)
             End Get
-            Set(ByVal Value As LineFitter.BiasFilter)
+            Set(ByVal Value As ObmeRel.LineFitter.BiasFilter)
                 iOpr(iOperate.oBiasFilter) = Value
             End Set
         End Property
@@ -366,11 +366,11 @@ Partial Public Class Vs
                 sOpr(sOperate.oMinFilterDist) = Value
             End Set
         End Property
-        <Description("Display tool points found."), Category("3A. Advanced Operation"), DefaultValue(0)> Public Property DrawEdgePoints() As LineFitter.DrawEdgePoints
+        <Description("Display tool points found."), Category("3A. Advanced Operation"), DefaultValue(0)> Public Property DrawEdgePoints() As ObmeRel.LineFitter.DrawEdgePoints
             Get
-                Return CType(iOpr(iOperate.oDisplayPoints), LineFitter.DrawEdgePoints)
+                Return CType(iOpr(iOperate.oDisplayPoints), ObmeRel.LineFitter.DrawEdgePoints)
             End Get
-            Set(ByVal value As LineFitter.DrawEdgePoints)
+            Set(ByVal value As ObmeRel.LineFitter.DrawEdgePoints)
                 iOpr(iOperate.oDisplayPoints) = value
             End Set
         End Property
@@ -574,7 +574,7 @@ Partial Public Class Vs
                     If Results.ResultErrorCode = CInt(ServerMsgResult.RESULT_ERRCODE_ZERO_EDGE_FOUND) Then
                         Return ServerMsgResult.RESULT_ERRCODE_ZERO_EDGE_FOUND.ToString
                     Else
-                        Dim ResultFlag As LineFitter.ResultFlags = CType(Results.ResultErrorCode, LineFitter.ResultFlags)
+                        Dim ResultFlag As ObmeRel.LineFitter.ResultFlags = CType(Results.ResultErrorCode, ObmeRel.LineFitter.ResultFlags)
                         Return ResultFlag.ToString
                     End If
                 Else

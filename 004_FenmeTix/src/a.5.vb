@@ -485,10 +485,10 @@ Partial Public Class a
                 VsWindowToolDropEvent(VisionToolName, vtool, noPrompt)
 
             Case ObmeRelInterface.ToolType.VsLineFitter
-                Dim mLineFitter As New Vs.EdgeFinder(vsCamI, vsWindow1.vsPanel.CreateGraphics())
+                Dim mLineFitter As New Vs.LineFitter(vsCamI, vsWindow1.vsPanel.CreateGraphics())
                 If VisionToolName.Length > 0 Then
                     'Pass in the previous name and re-create it.
-                    mLineFitter = CType(vsGetObjectReference(VisionToolName, CType(VisionToolType, ObmeRelInterface.ToolType)).Clone, Vs.EdgeFinder)
+                    mLineFitter = CType(vsGetObjectReference(VisionToolName, CType(VisionToolType, ObmeRelInterface.ToolType)).Clone, Vs.LineFitter)
                 Else
                     Dim eRect As New vbVsToolRect
                     eRect.dCenter = New Double(1) {}

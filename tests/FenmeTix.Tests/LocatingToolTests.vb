@@ -68,6 +68,8 @@ Public Class LocatingToolTests
         run.Click("FileBlankProjectMenuItem")
         LoadImage("edge.png", 0)
         run.CreateTool("Line Fitter", "edge")
+        ' The box's width runs along the line it fits: at 90 degrees it fits an upright edge.
+        SetProperty("edge", "angle", 90.0F)
         Assert.Empty(RunTool("edge").Results.Results)
 
         ' The right part of the image white: one edge, upright, at x = 300.
@@ -105,6 +107,7 @@ Public Class LocatingToolTests
         Assert.Equal(300.0, RunTool("part").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 0)
         run.CreateTool("Line Fitter", "side")
         SetProperty("side", "xPos", 200.0F)
+        SetProperty("side", "angle", 90.0F)
         SetProperty("side", "RelativeToolName", PropertyName("part"))
         Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 199.0, 200.0)
 
@@ -149,10 +152,10 @@ Public Class LocatingToolTests
         run.CreateTool("Line Fitter", "upright")
         SetProperty("upright", "xPos", 200.0F)
         SetProperty("upright", "yPos", 300.0F)
+        SetProperty("upright", "angle", 90.0F)
         run.CreateTool("Line Fitter", "level")
         SetProperty("level", "xPos", 400.0F)
         SetProperty("level", "yPos", 150.0F)
-        SetProperty("level", "angle", 90.0F)
         RunTool("upright")
         RunTool("level")
         run.CreateTool("Line-Line Frame", "corner")
@@ -170,6 +173,7 @@ Public Class LocatingToolTests
         run.CreateTool("Line Fitter", "upright")
         SetProperty("upright", "xPos", 200.0F)
         SetProperty("upright", "yPos", 300.0F)
+        SetProperty("upright", "angle", 90.0F)
         For Each p As Point In {New Point(300, 200), New Point(400, 300)}
             run.CreateTool("Fixed Frame", "at" & p.X)
             SetProperty("at" & p.X, "xPos", CSng(p.X))
