@@ -34,8 +34,7 @@ Public Class InspectionToolTests
             g.DrawImage(code, 170, 180)
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
-        run.Answers.Enqueue(file)
-        run.Click("ImageLoadMenuItem")
+        run.LoadPicture(file)
         run.CreateTool("Barcode Reader", "code")
         steps.SetProperty("code", "width", 400.0F)
         steps.SetProperty("code", "height", 200.0F)

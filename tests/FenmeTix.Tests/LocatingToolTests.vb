@@ -21,8 +21,7 @@ Public Class LocatingToolTests
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
         run.Click("SelectCamera1MenuItem")
-        run.Answers.Enqueue(file)
-        run.Click("ImageLoadMenuItem")
+        run.LoadPicture(file)
     End Sub
 
     Friend Shared Function Tool(ByVal name As String) As FenmeTix.ObmeRelInterface.IVisionTool
@@ -88,8 +87,7 @@ Public Class LocatingToolTests
             g.FillEllipse(Brushes.Black, 330 - 55, 250 - 55, 110, 110)
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
-        run.Answers.Enqueue(file)
-        run.Click("ImageLoadMenuItem")
+        run.LoadPicture(file)
         run.CreateTool("Arc Fitter", "hole")
         SetProperty("hole", "SearchRadiusRange", 20.0F)
         Dim circle As FenmeTix.Vs.VisionResult = RunTool("hole").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
@@ -125,8 +123,7 @@ Public Class LocatingToolTests
             g.FillRectangle(Brushes.White, corner.X, corner.Y - 20, 60, 20)
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
-        run.Answers.Enqueue(file)
-        run.Click("ImageLoadMenuItem")
+        run.LoadPicture(file)
     End Sub
 
     <Fact>

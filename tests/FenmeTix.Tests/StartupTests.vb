@@ -105,6 +105,14 @@ Public Class RunningProgram
         Return Path.Combine(Directory.CreateDirectory(Path.Combine(Dir, Guid.NewGuid().ToString("N"))).FullName, name)
     End Function
 
+    ' Loads a picture through File > Image > Load, then deletes it: the next file dialog opens in
+    ' its folder, and Mono's dialog locks if it is closed while it makes thumbnails of pictures there.
+    Public Sub LoadPicture(ByVal file As String)
+        Answers.Enqueue(file)
+        Click("ImageLoadMenuItem")
+        IO.File.Delete(file)
+    End Sub
+
     ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
     Public Sub CreateTool(ByVal kind As String, ByVal name As String)
         Click("ViewUserToolsMenuItem")
@@ -199,9 +207,9 @@ Public Class StartupTests
 
         Dim notes As String = run.PicturePath("notes.png")
         File.WriteAllText(notes, "not an image")
-        run.Answers.Enqueue(notes)
-        run.Click("ImageLoadMenuItem")
+        run.LoadPicture(notes)
         Assert.Contains(run.Messages, Function(m) m.StartsWith("Error Loading File"))
+        File.Delete(stored)
     End Sub
 
     <Fact>
