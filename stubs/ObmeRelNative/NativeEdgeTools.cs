@@ -227,6 +227,8 @@ namespace ObmeRel
             if (r.dHeight < 3) { t->h.iResultFlags = (int)LineFitter.ResultFlags.FITLINE_WIDTH_TOO_SMALL; return -1; }
             int scans = Math.Max(2, t->sMaxEdgePoints), flags = 0;
             var pts = new List<PointF>();
+            VsGraphics.Erase(t);
+            if (t->eDisplayMode != 0) VsGraphics.Add(t, im, Color.Lime, true, VsGraphics.Corners(r.dX, r.dY, r.dWidth, r.dHeight, r.dAngle));
             int polarity = t->sBiasFilter == 1 ? 2 : t->sBiasFilter == 2 ? 3 : 1;
             for (int k = 0; k < scans; k++)
             {
@@ -279,13 +281,9 @@ namespace ObmeRel
             t->dRMS = rms;
             t->sNumEdgesUsed = pts.Count;
             t->h.iResultFlags = flags;
-            VsGraphics.Erase(t);
             if (t->eDisplayMode != 0)
-            {
-                VsGraphics.Add(t, im, Color.Lime, true, VsGraphics.Corners(r.dX, r.dY, r.dWidth, r.dHeight, r.dAngle));
                 VsGraphics.Add(t, im, Color.Red, false, new PointF((float)(t->dFoundX - ca * r.dWidth / 2), (float)(t->dFoundY - sa * r.dWidth / 2)),
                     new PointF((float)(t->dFoundX + ca * r.dWidth / 2), (float)(t->dFoundY + sa * r.dWidth / 2)));
-            }
             return 0;
         }
 
