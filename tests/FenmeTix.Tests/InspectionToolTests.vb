@@ -113,6 +113,9 @@ Public Class InspectionToolTests
                 Assert.Same(LocatingToolTests.Tool("parts"), RunningProgram.GlobalValue(Of Object)("vsCurrentTool"))
                 wizard.Close()
             End Sub)
+        ' File > New Vision Project > Edit tool in last application wizard opens it again.
+        run.Click("RunAppWizardMenuItem")
+        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgAppWizard).Single().Close())
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class
