@@ -436,8 +436,8 @@ namespace ObmeRel
 
         /// <summary>
         /// The region is the pixels on the same side of every line, and of every arc's circle, as the
-        /// middle of the boundaries. In it, pixels that pass the threshold (or are edges) are marked,
-        /// the marks are eroded, and the output image gets 255 where marked, 0 elsewhere.
+        /// middle of the boundaries, eroded. In it, pixels that pass the threshold (or are edges) are
+        /// marked, and the output image gets 255 where marked, 0 elsewhere.
         /// </summary>
         public static int vsSelfInspectRegion(VsStSelfInspectRegion* t)
         {
@@ -453,29 +453,35 @@ namespace ObmeRel
                 ? -(x - b[0]) * Math.Sin(b[2] * Math.PI / 180) + (y - b[1]) * Math.Cos(b[2] * Math.PI / 180)
                 : Math.Sqrt((x - b[0]) * (x - b[0]) + (y - b[1]) * (y - b[1])) - b[2];
             int w = im->iWidth, h = im->iHeight;
+            var inside = new bool[w, h];
+            for (int y = 0; y < h; y++)
+                for (int x = 0; x < w; x++)
+                {
+                    inside[x, y] = true;
+                    foreach (double[] b in items)
+                        if (Math.Sign(side(x, y, b)) != Math.Sign(side(mx, my, b)) && side(mx, my, b) != 0) { inside[x, y] = false; break; }
+                }
+            // The region is eroded, so the part's own edges along the boundaries aren't marked.
+            for (int e = 0; e < t->iNumErosions; e++)
+            {
+                var next = new bool[w, h];
+                for (int y = 1; y < h - 1; y++)
+                    for (int x = 1; x < w - 1; x++)
+                        next[x, y] = inside[x, y] && inside[x - 1, y] && inside[x + 1, y] && inside[x, y - 1] && inside[x, y + 1];
+                inside = next;
+            }
             var marks = new bool[w, h];
             int region = 0;
             for (int y = 0; y < h; y++)
                 for (int x = 0; x < w; x++)
                 {
-                    bool inRegion = true;
-                    foreach (double[] b in items)
-                        if (Math.Sign(side(x, y, b)) != Math.Sign(side(mx, my, b)) && side(mx, my, b) != 0) { inRegion = false; break; }
-                    if (!inRegion) continue;
+                    if (!inside[x, y]) continue;
                     region++;
                     int v = VsImages.Gray(im, x, y);
                     marks[x, y] = t->yEdgeProcessing != 0
                         ? Math.Abs(Gray(im, x + 1, y) - Gray(im, x - 1, y)) + Math.Abs(Gray(im, x, y + 1) - Gray(im, x, y - 1)) >= t->iEdgeThreshold
                         : v >= t->iBlackToWhite && v <= t->iWhiteToBlack;
                 }
-            for (int e = 0; e < t->iNumErosions; e++)
-            {
-                var next = new bool[w, h];
-                for (int y = 1; y < h - 1; y++)
-                    for (int x = 1; x < w - 1; x++)
-                        next[x, y] = marks[x, y] && marks[x - 1, y] && marks[x + 1, y] && marks[x, y - 1] && marks[x, y + 1];
-                marks = next;
-            }
             int marked = 0;
             for (int y = 0; y < h && y < outIm->iHeight; y++)
                 for (int x = 0; x < w && x < outIm->iWidth; x++)

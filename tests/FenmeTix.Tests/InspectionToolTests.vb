@@ -118,4 +118,45 @@ Public Class InspectionToolTests
         run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgAppWizard).Single().Close())
         run.Click("FileBlankProjectMenuItem")
     End Sub
+
+    ' A white part 200 x 120 in the middle, with a dark flaw in it or not.
+    Private Sub LoadPart(ByVal flaw As Boolean)
+        Dim file As String = run.PicturePath("part.png")
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Black)
+            g.FillRectangle(Brushes.White, 220, 180, 200, 120)
+            If flaw Then g.FillEllipse(Brushes.Black, 350, 220, 16, 16)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.LoadPicture(file)
+    End Sub
+
+    <Fact>
+    Public Sub InspectRegionFailsAPartWithAFlawInsideItsSides()
+        run.Click("FileBlankProjectMenuItem")
+        LoadPart(False)
+        run.CreateTool("Connectivity", "part")
+        steps.SetProperty("part", "maxResults", 1)
+        steps.RunTool("part")
+        run.CreateTool("Inspect Region", "region")
+        steps.SetProperty("region", "FrameSource", LocatingToolTests.PropertyName("part"))
+        ' A line fitter on each side of the part.
+        Dim sides As New Dictionary(Of String, Single()) From {{"left", {220, 240, 90}}, {"right", {420, 240, 90}}, {"top", {320, 180, 0}}, {"bottom", {320, 300, 0}}}
+        Dim n As Integer = 1
+        For Each side As KeyValuePair(Of String, Single()) In sides
+            run.CreateTool("Line Fitter", side.Key)
+            steps.SetProperty(side.Key, "xPos", side.Value(0))
+            steps.SetProperty(side.Key, "yPos", side.Value(1))
+            steps.SetProperty(side.Key, "angle", side.Value(2))
+            steps.SetProperty(side.Key, "height", 40.0F)
+            steps.SetProperty("region", "PerimeterTool0" & n, LocatingToolTests.PropertyName(side.Key))
+            n += 1
+        Next
+        ' The flaw is the one blob in the region, and fails the part.
+        Dim inspect As Func(Of FenmeTix.Vs.VisionResult) = Function() steps.RunTool("region").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.Equal({0, 0}, {inspect().InspectStatus, CInt(inspect().InspectActual)})
+        LoadPart(True)
+        Assert.Equal({-1, 1}, {inspect().InspectStatus, CInt(inspect().InspectActual)})
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
 End Class
