@@ -154,7 +154,7 @@ Public Class dlgCamCalUpward
         If Wizard1.SelectedPage Is pgCameraCalType Then
             noUpdate = True
             UpdateDescription()
-            localCalObject.vsCalType = Vs.RobotCalibration.CalType.CameraUpward
+            localCalObject.vsCalType = CalMode
             noUpdate = False
 
 
@@ -190,7 +190,7 @@ Public Class dlgCamCalUpward
 
         End If
         If Wizard1.SelectedPage Is pgConnect Then
-            localCalObject.vsCalType = Vs.RobotCalibration.CalType.CameraUpward
+            localCalObject.vsCalType = CalMode
             WzRobotCalSetup1.VsSetForm(localCalObject)
         End If
         If Wizard1.SelectedPage Is localCalObject Then

@@ -81,6 +81,7 @@ public class PatternAndCalibrationTests : IDisposable
         double[] mm = new double[2];
         cam.MMPerPixel(new double[] { 1, 1 }, mm);
         Assert.Equal(0.25, mm[0], 6);
+        Assert.Equal(0.25, mm[1], 6);
 
         string file = Path.GetTempFileName();
         Assert.Equal(0, new CalibLoadStore().SaveCalib(cam.oCamImage, file));

@@ -1,0 +1,70 @@
+Imports System.Drawing
+
+' Calibration in the running program: the camera calibration wizard.
+<Collection("Running program")>
+Public Class CalibrationTests
+    Private ReadOnly run As RunningProgram
+
+    Public Sub New(ByVal program As RunningProgram)
+        run = program
+    End Sub
+
+    <Fact>
+    Public Sub CameraOnlyCalibrationFromATargetGivesItsScale()
+        run.Click("FileBlankProjectMenuItem")
+        ' Dark squares 20 pixels wide, 40 pixels apart: with squares 5 mm wide, 10 mm apart, 0.25 mm a pixel.
+        Dim file As String = run.PicturePath("target.png")
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            For x As Integer = 150 To 470 Step 40
+                For y As Integer = 110 To 350 Step 40
+                    g.FillRectangle(Brushes.Black, x, y, 20, 20)
+                Next
+            Next
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        run.LoadPicture(file)
+        ' Tool > Calibrate Vision > Camera Only: the wizard's window over the target, its size and
+        ' spacing on the target page, then Compute on the camera page (the threshold page between
+        ' would take a new picture), which saves the calibration.
+        run.Click("CameraOnlyMenuItem")
+        Dim saved As String = Path.Combine(run.Dir, "cam1cal.dat")
+        run.Answers.Enqueue(saved)
+        run.Main.Invoke(
+            Sub()
+                Dim window As FenmeTix.ObmeRelInterface.IVisionTool = RunningProgram.GlobalValue(Of FenmeTix.ObmeRelInterface.IVisionTool)("vsCurrentTool")
+                window.xPos = 320 : window.yPos = 240 : window.width = 400 : window.height = 320
+                Dim wizard As Form = Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single()
+                ' Next to the calibration type, Next to the target page.
+                Dim nextButton As Button = RunningProgram.Controls(wizard).OfType(Of Button).First(Function(b) b.Text.StartsWith("Next"))
+                nextButton.PerformClick()
+                nextButton.PerformClick()
+                Dim target As Control = RunningProgram.Member(Of Control)(wizard, "WzCalTarget1")
+                RunningProgram.Member(Of TextBox)(target, "txtSquareSize").Text = "5"
+                RunningProgram.Member(Of TextBox)(target, "txtSquareSpacing").Text = "10"
+                RunningProgram.Member(Of TextBox)(target, "txtArea").Text = "100"
+                CallByName(RunningProgram.Member(Of Object)(wizard, "Wizard1"), "SelectedPage", CallType.Let, RunningProgram.Member(Of Object)(wizard, "pgCalCamera"))
+                RunningProgram.Member(Of Button)(wizard, "btnCalMMtoPixel").PerformClick()
+            End Sub)
+        Dim pixel As Double() = {1, 1}, mm As Double() = {0, 0}
+        Dim camera As ObmeRel.CamImage = RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI")
+        run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
+        Assert.Equal({0.25, 0.25}, mm.Select(Function(v) Math.Round(v, 6)))
+
+        ' Reset, the camera counts pixels; the saved file, chosen in the calibration configuration,
+        ' calibrates it again.
+        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single().Close())
+        Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
+        run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
+        run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
+        Assert.Equal(1.0, mm(0), 6)
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgCameraCal)(Sub(f) f.BeginInvoke(New Action(AddressOf RunningProgram.Member(Of Button)(f, "btnSelect1").PerformClick))))
+        run.Answers.Enqueue(saved)
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgCameraCal)(Sub(f) RunningProgram.Member(Of Button)(f, "btnDone").PerformClick()))
+        run.Click("FileCalibrationConfigMenuItem")
+        run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
+        Assert.Equal(0.25, mm(0), 6)
+        run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
+        run.Click("ViewLoadEditMenuItem")
+    End Sub
+End Class
