@@ -57,4 +57,35 @@ Public Class RemoteTests
         Assert.StartsWith("-4090", r(4))
         run.Click("FileBlankProjectMenuItem")
     End Sub
+
+    ' The text of the log window the menu item opens.
+    Private Function LogShown(ByVal menuItem As String) As String
+        Dim shown As String = Nothing
+        run.Answers.Enqueue(New Action(Of Form)(
+            Sub(f)
+                shown = RunningProgram.Member(Of TextBox)(f, "txtLog").Text
+                f.Close()
+            End Sub))
+        run.Click(menuItem)
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub LogWindowsShowTheServersTracedMessages()
+        ' File > Preferences: trace the servers' messages.
+        Dim trace As Action(Of Boolean) = Sub(traced)
+                                              run.Answers.Enqueue(New Action(Of FenmeTix.dlgPreferences)(
+                                                  Sub(f)
+                                                      RunningProgram.Member(Of CheckBox)(f, "chkTraceLog").Checked = traced
+                                                      RunningProgram.Member(Of Button)(f, "btnApply").PerformClick()
+                                                  End Sub))
+                                              run.Click("FilePreferencesMenuItem")
+                                          End Sub
+        trace(True)
+        Ask(1410, "run nothere")
+        Ask(1450, "run elsewhere")
+        Assert.Contains("run nothere", LogShown("DebugShowLogMenuItem"))
+        Assert.Contains("run elsewhere", LogShown("DebugShowRemoteComandMenuItem"))
+        trace(False)
+    End Sub
 End Class
