@@ -1,3 +1,14 @@
+<Assembly: TestCaseOrderer("FenmeTix.Tests.EndingTestsLast", "FenmeTix.Tests")>
+
+' Orders each class's tests as xunit does, with those that end the program's use (trait "Ends") last.
+Public Class EndingTestsLast
+    Implements Xunit.Sdk.ITestCaseOrderer
+
+    Public Function OrderTestCases(Of T As Xunit.Abstractions.ITestCase)(ByVal testCases As IEnumerable(Of T)) As IEnumerable(Of T) Implements Xunit.Sdk.ITestCaseOrderer.OrderTestCases
+        Return testCases.OrderBy(Function(c) c.Traits.ContainsKey("Ends")).ThenBy(Function(c) c.UniqueID, StringComparer.Ordinal)
+    End Function
+End Class
+
 ' The program started as Startup.Main starts it, in a folder of its own, with the camera stand-in;
 ' the tests of this collection share it and its close is checked when they are done.
 Public Class RunningProgram
@@ -249,5 +260,30 @@ Public Class StartupTests
         Assert.StartsWith("Selected Camera Information", shown)
         Assert.Contains("Selected Camera = 1", shown)
         Assert.Contains("Robot-to-vision Calibration:", shown)
+    End Sub
+
+    ' Ends the program's use, so it runs last (StartupTests is the last class of the collection).
+    <Fact, Trait("Ends", "the evaluation")>
+    Public Sub ExpiredEvaluationRefusesTheKeyAndLeavesOnlyActivation()
+        ' The first run 31 days ago, kept as the licence keeps it (the fixture puts the old one back).
+        Dim firstRun As String = ""
+        For Each c As Char In CStr(Now.AddDays(-31))
+            firstRun &= Chr(Asc(c) + 2)
+        Next
+        Registry.ClassesRoot.CreateSubKey("System.Options").SetValue("bios2", firstRun)
+        ' Help > Product Activation: a key typed and refused, then the dialog closed.
+        run.Answers.Enqueue(New Action(Of License.dlgRegister)(
+            Sub(f)
+                RunningProgram.Member(Of TextBox)(f, "txtActivateKey").Text = "2603-0005-40BB-A73D"
+                f.BeginInvoke(New Action(AddressOf RunningProgram.Member(Of Button)(f, "btnActivate").PerformClick))
+            End Sub))
+        run.Answers.Enqueue(New Action(Of License.dlgRegister)(Sub(f) f.Close()))
+        run.Click("helpProductActivationMenuItem")
+        Assert.Contains(run.Messages, Function(m) m.StartsWith("Activation Failed"))
+
+        Dim menus As Menu.MenuItemCollection = run.Get(Of MainMenu)("MainMenu1").MenuItems
+        Assert.Equal({run.Get(Of MenuItem)("helpMenuItem").Text}, CType(run.Main.Invoke(Function() menus.Cast(Of MenuItem).Where(Function(m) m.Enabled).Select(Function(m) m.Text).ToArray()), String()))
+        Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient("127.0.0.1", 1410).Dispose())
+        Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient("127.0.0.1", 1450).Dispose())
     End Sub
 End Class
