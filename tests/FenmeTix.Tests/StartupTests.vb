@@ -262,6 +262,30 @@ Public Class StartupTests
         Assert.Contains("Robot-to-vision Calibration:", shown)
     End Sub
 
+    ' Moves the brightness slider of Tool > Camera Video Properties as the user drags it, then Done.
+    Private Sub SetBrightness(ByVal value As Integer)
+        run.Answers.Enqueue(New Action(Of FenmeTix.UsbCameraSettings)(
+            Sub(f)
+                Dim bar As HScrollBar = RunningProgram.Member(Of HScrollBar)(RunningProgram.Member(Of Control)(f, "pBrightness"), "hsScroll")
+                bar.Value = value
+                GetType(ScrollBar).GetMethod("OnScroll", RunningProgram.Flags).Invoke(bar, {New ScrollEventArgs(ScrollEventType.EndScroll, value)})
+                RunningProgram.Member(Of Button)(f, "btnDone").PerformClick()
+            End Sub))
+        run.Click("ViewCameraGainOffsetMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub CameraBrightnessSetInItsSettingsReachesTheImage()
+        run.Click("SelectCamera1MenuItem")
+        ' The background's corner is alike in all of camera 1's pictures.
+        Dim corner As Func(Of Integer) = Function() CInt(run.Main.Invoke(Function() Camera().ReadPoint(2, 2)))
+        Dim before As Integer = corner()
+        SetBrightness(80)
+        Assert.True(corner() > before, $"{corner()} after {before}")
+        SetBrightness(50)
+        Assert.Equal(before, corner())
+    End Sub
+
     ' Ends the program's use, so it runs last (StartupTests is the last class of the collection).
     <Fact, Trait("Ends", "the evaluation")>
     Public Sub ExpiredEvaluationRefusesTheKeyAndLeavesOnlyActivation()
