@@ -65,7 +65,7 @@ Public Class RunningProgram
                 ' An action takes the dialog of its parameter's type; others before it are answered No.
                 Dim action As [Delegate] = Nothing
                 If Answers.TryPeek(answer) AndAlso TypeOf answer Is [Delegate] Then action = CType(answer, [Delegate])
-                If action IsNot Nothing AndAlso Not action.Method.GetParameters()(0).ParameterType.IsInstanceOfType(f) Then answer = Nothing
+                If action IsNot Nothing AndAlso Not action.GetType().GetMethod("Invoke").GetParameters()(0).ParameterType.IsInstanceOfType(f) Then answer = Nothing
                 If answer IsNot Nothing AndAlso (action IsNot Nothing OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
                     Answers.TryDequeue(answer)
                     f.Invoke(Sub()
