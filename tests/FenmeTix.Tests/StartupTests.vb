@@ -277,13 +277,12 @@ Public Class StartupTests
     <Fact>
     Public Sub CameraBrightnessSetInItsSettingsReachesTheImage()
         run.Click("SelectCamera1MenuItem")
-        ' The background's corner is alike in all of camera 1's pictures.
+        ' The background's corner is 35 or 40 in camera 1's pictures.
         Dim corner As Func(Of Integer) = Function() CInt(run.Main.Invoke(Function() Camera().ReadPoint(2, 2)))
-        Dim before As Integer = corner()
         SetBrightness(80)
-        Assert.True(corner() > before, $"{corner()} after {before}")
+        Assert.True(corner() > 40, corner().ToString())
         SetBrightness(50)
-        Assert.Equal(before, corner())
+        Assert.InRange(corner(), 35, 40)
     End Sub
 
     ' Ends the program's use, so it runs last (StartupTests is the last class of the collection).
