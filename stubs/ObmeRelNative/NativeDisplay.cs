@@ -1,6 +1,7 @@
 // Stand-in for the vision library's native core, which can't be had here (see NativeImage.cs).
 // The display: the image shown in the window the program connects (a control's handle), with the
-// graphics that the tools draw on it, scaled to the control's size.
+// graphics that the tools draw on it, scaled to the control's size; after each paint the window that
+// holds it paints too, where the program draws the tool handles.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -149,6 +150,8 @@ namespace ObmeRel
                     VsGraphics.Draw(e.Graphics, shown, sx, sy);
                 }
             }
+            // The window that holds the display paints its own overlay (the tool handles) after it.
+            if (c.Parent != null) c.Parent.Invalidate();
         }
     }
 }
