@@ -193,15 +193,10 @@ namespace ObmeRel
             if (!VsImages.IsImage(image)) return (int)FTemplate.ResultFlags.FTEMPLATE_INVALID_CAM_IMAGE;
             if (t->yTrained == 0) return (int)FTemplate.ResultFlags.FTEMPLATE_NOT_TRAINED;
             VsImage* im = (VsImage*)image;
-            VsNRect r = t->tToolRect;
+            // The template's pixels go to the image's top left corner, where the program reads them.
             for (int j = 0; j < t->iHeight; j++)
                 for (int i = 0; i < t->iWidth; i++)
-                {
-                    double x, y;
-                    r.ToImage(i - (t->iWidth - 1) / 2.0, j - (t->iHeight - 1) / 2.0, out x, out y);
-                    int px = VsImages.Px(x), py = VsImages.Px(y);
-                    if (VsImages.Inside(im, px, py) && t->pbMask[j * t->iWidth + i] != 0) VsImages.Write(im, px, py, t->pbPixels[j * t->iWidth + i]);
-                }
+                    if (VsImages.Inside(im, i, j) && t->pbMask[j * t->iWidth + i] != 0) VsImages.Write(im, i, j, t->pbPixels[j * t->iWidth + i]);
             return 0;
         }
 
