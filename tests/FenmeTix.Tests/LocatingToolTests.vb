@@ -67,6 +67,7 @@ Public Class LocatingToolTests
         run.Click("FileBlankProjectMenuItem")
         LoadImage("edge.png", 0)
         run.CreateTool("Line Fitter", "edge")
+        Assert.Equal(FenmeTix.ObmeRelInterface.ToolType.VsLineFitter, Tool("edge").Type)
         ' The box's width runs along the line it fits: at 90 degrees it fits an upright edge.
         SetProperty("edge", "angle", 90.0F)
         Assert.Empty(RunTool("edge").Results.Results)
