@@ -33,13 +33,9 @@ Partial Public Class Vs
         Private ToolName As String
         Private oResult As New ResultObject
         ''' <summary>
-        ''' One slot, indexed by oVisionTools.oRelTool (0).
+        ''' One slot: the reference tool the line fitter is placed relative to.
         ''' </summary>
         Private oVt(0) As ObmeRelInterface.IVisionTool
-
-        Enum oVisionTools
-            oRelTool
-        End Enum
 
         ''' <summary>
         ''' InspectionTest switches on these values as stored in iIns(oInsType); NONE skips the
