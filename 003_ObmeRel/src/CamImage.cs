@@ -108,32 +108,40 @@ namespace ObmeRel
         }
 
         /// <summary>
-        /// VSRECT_TO_IMRECT gives the pixel rect that holds the tool rect; IMRECT_TO_VSRECT the tool
-        /// rect of a pixel rect, whose centre is that of its middle pixel.
+        /// Between tool rects, in the camera's coordinates (mm once it is calibrated), and pixel
+        /// rects: VSRECT_TO_IMRECT gives the pixel rect that holds the tool rect; IMRECT_TO_VSRECT
+        /// the tool rect of a pixel rect, whose centre is that of its middle pixel.
         /// </summary>
         public int ConvertRect(ConvType eConvType, ref vbVsToolRect tToolRect, ref vbVsImRect tImRect)
         {
             if (eConvType == ConvType.IMRECT_TO_VSRECT)
             {
+                double[] c = { tImRect.iX + tImRect.iWidth / 2.0 - 0.5, tImRect.iY + tImRect.iHeight / 2.0 - 0.5 }, x = { c[0] + 1, c[1] }, y = { c[0], c[1] + 1 };
                 tToolRect.dCenter = new double[2];
-                tToolRect.dCenter[0] = tImRect.iX + tImRect.iWidth / 2.0 - 0.5;
-                tToolRect.dCenter[1] = tImRect.iY + tImRect.iHeight / 2.0 - 0.5;
-                tToolRect.dWidth = tImRect.iWidth;
-                tToolRect.dHeight = tImRect.iHeight;
-                tToolRect.dAngle = 0;
+                PixelToMM(c, tToolRect.dCenter);
+                PixelToMM(x, x);
+                PixelToMM(y, y);
+                tToolRect.dWidth = tImRect.iWidth * Math.Sqrt(Math.Pow(x[0] - tToolRect.dCenter[0], 2) + Math.Pow(x[1] - tToolRect.dCenter[1], 2));
+                tToolRect.dHeight = tImRect.iHeight * Math.Sqrt(Math.Pow(y[0] - tToolRect.dCenter[0], 2) + Math.Pow(y[1] - tToolRect.dCenter[1], 2));
+                tToolRect.dAngle = Math.Atan2(x[1] - tToolRect.dCenter[1], x[0] - tToolRect.dCenter[0]) * 180 / Math.PI;
                 return 0;
             }
             if (eConvType != ConvType.VSRECT_TO_IMRECT || tToolRect.dCenter == null)
             {
                 return -1;
             }
-            double a = tToolRect.dAngle * Math.PI / 180;
-            double w = Math.Abs(tToolRect.dWidth * Math.Cos(a)) + Math.Abs(tToolRect.dHeight * Math.Sin(a));
-            double h = Math.Abs(tToolRect.dWidth * Math.Sin(a)) + Math.Abs(tToolRect.dHeight * Math.Cos(a));
-            tImRect.iWidth = (int)Math.Round(w);
-            tImRect.iHeight = (int)Math.Round(h);
-            tImRect.iX = (int)Math.Round(tToolRect.dCenter[0] + 0.5 - w / 2);
-            tImRect.iY = (int)Math.Round(tToolRect.dCenter[1] + 0.5 - h / 2);
+            double a = tToolRect.dAngle * Math.PI / 180, x0 = double.MaxValue, y0 = double.MaxValue, x1 = double.MinValue, y1 = double.MinValue;
+            for (int k = 0; k < 4; k++)
+            {
+                double u = (k % 2 == 0 ? -0.5 : 0.5) * tToolRect.dWidth, v = (k < 2 ? -0.5 : 0.5) * tToolRect.dHeight;
+                double[] p = { tToolRect.dCenter[0] + u * Math.Cos(a) - v * Math.Sin(a), tToolRect.dCenter[1] + u * Math.Sin(a) + v * Math.Cos(a) };
+                MMToPixel(p, p);
+                x0 = Math.Min(x0, p[0]); y0 = Math.Min(y0, p[1]); x1 = Math.Max(x1, p[0]); y1 = Math.Max(y1, p[1]);
+            }
+            tImRect.iWidth = (int)Math.Round(x1 - x0);
+            tImRect.iHeight = (int)Math.Round(y1 - y0);
+            tImRect.iX = (int)Math.Round(x0 + 0.5);
+            tImRect.iY = (int)Math.Round(y0 + 0.5);
             return 0;
         }
 

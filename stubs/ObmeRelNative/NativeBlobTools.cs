@@ -175,7 +175,7 @@ namespace ObmeRel
                 return w != whiteBackground;
             };
             bool clipped, discarded;
-            VsBlobs b = Label(im, t->tToolRect, white, t->lMinArea, t->lMaxArea, out clipped, out discarded);
+            VsBlobs b = Label(im, t->tToolRect.Pixels(im), white, t->lMinArea, t->lMaxArea, out clipped, out discarded);
             VsBlobs state = Blobs(t);
             state.blobs.Clear();
             state.blobs.AddRange(b.blobs);
@@ -225,6 +225,7 @@ namespace ObmeRel
         public static int vsFindConnectivityBlobAtLoc(VsStConnectivityEnviron* t, double x, double y)
         {
             VsBlobs b = Blobs(t);
+            if (VsImages.IsImage(t->h.pImage)) VsCal.Point(t->h.pImage, ref x, ref y, false);
             int lx = VsImages.Px(x) - b.iX0, ly = VsImages.Px(y) - b.iY0;
             if (b.labels == null || lx < 0 || ly < 0 || lx >= b.labels.GetLength(0) || ly >= b.labels.GetLength(1)) return (int)Connectivity.ResultFlags.CONN_NO_CURRENT_BLOB;
             int label = b.labels[lx, ly] - 1;
@@ -254,31 +255,42 @@ namespace ObmeRel
             }
             double holes = 0;
             foreach (int c in b.children) holes += all.blobs[c].iArea;
+            // Positions, lengths, areas and angles go out in the camera's coordinates; the box is
+            // the one that holds the pixel box's corner pixels there.
+            void* im = t->h.pImage;
+            double k = VsCal.Scale(im, true), x0 = double.MaxValue, y0 = double.MaxValue, x1 = double.MinValue, y1 = double.MinValue;
+            foreach (var p in VsGraphics.Corners((b.iXMin + b.iXMax) / 2.0, (b.iYMin + b.iYMax) / 2.0, b.iXMax - b.iXMin, b.iYMax - b.iYMin, 0))
+            {
+                double px = p.X, py = p.Y;
+                VsCal.Point(im, ref px, ref py, true);
+                x0 = Math.Min(x0, px); y0 = Math.Min(y0, py); x1 = Math.Max(x1, px); y1 = Math.Max(y1, py);
+            }
+            VsCal.Point(im, ref mx, ref my, true);
             switch ((Connectivity.Feature)feature)
             {
-                case Connectivity.Feature.CONN_BLOB_AREA: return n;
-                case Connectivity.Feature.CONN_HOLE_AREA: return holes;
+                case Connectivity.Feature.CONN_BLOB_AREA: return n * k * k;
+                case Connectivity.Feature.CONN_HOLE_AREA: return holes * k * k;
                 case Connectivity.Feature.CONN_X_CENTROID: return mx;
                 case Connectivity.Feature.CONN_Y_CENTROID: return my;
-                case Connectivity.Feature.CONN_X_MIN: return b.iXMin;
-                case Connectivity.Feature.CONN_Y_MIN: return b.iYMin;
-                case Connectivity.Feature.CONN_X_MAX: return b.iXMax;
-                case Connectivity.Feature.CONN_Y_MAX: return b.iYMax;
-                case Connectivity.Feature.CONN_WIDTH: return b.iXMax - b.iXMin + 1;
-                case Connectivity.Feature.CONN_LENGTH: return b.iYMax - b.iYMin + 1;
-                case Connectivity.Feature.CONN_BOX_AREA: return (b.iXMax - b.iXMin + 1.0) * (b.iYMax - b.iYMin + 1.0);
-                case Connectivity.Feature.CONN_PERIM: case Connectivity.Feature.CONN_X_PERIM: case Connectivity.Feature.CONN_Y_PERIM: return b.iPerimeter;
+                case Connectivity.Feature.CONN_X_MIN: return x0;
+                case Connectivity.Feature.CONN_Y_MIN: return y0;
+                case Connectivity.Feature.CONN_X_MAX: return x1;
+                case Connectivity.Feature.CONN_Y_MAX: return y1;
+                case Connectivity.Feature.CONN_WIDTH: return x1 - x0 + k;
+                case Connectivity.Feature.CONN_LENGTH: return y1 - y0 + k;
+                case Connectivity.Feature.CONN_BOX_AREA: return (x1 - x0 + k) * (y1 - y0 + k);
+                case Connectivity.Feature.CONN_PERIM: case Connectivity.Feature.CONN_X_PERIM: case Connectivity.Feature.CONN_Y_PERIM: return b.iPerimeter * k;
                 case Connectivity.Feature.CONN_ROUNDNESS: return b.iPerimeter > 0 ? 4 * Math.PI * n / ((double)b.iPerimeter * b.iPerimeter) : 0;
-                case Connectivity.Feature.CONN_MAJ_AXIS_LEN: return 4 * Math.Sqrt(l1);
-                case Connectivity.Feature.CONN_MIN_AXIS_LEN: return 4 * Math.Sqrt(l2);
-                case Connectivity.Feature.CONN_MAJ_AXIS_ANG: return major;
-                case Connectivity.Feature.CONN_MIN_AXIS_ANG: return major + 90;
+                case Connectivity.Feature.CONN_MAJ_AXIS_LEN: return 4 * Math.Sqrt(l1) * k;
+                case Connectivity.Feature.CONN_MIN_AXIS_LEN: return 4 * Math.Sqrt(l2) * k;
+                case Connectivity.Feature.CONN_MAJ_AXIS_ANG: return VsCal.Angle(im, major, true);
+                case Connectivity.Feature.CONN_MIN_AXIS_ANG: return VsCal.Angle(im, major + 90, true);
                 case Connectivity.Feature.CONN_ECCENTRICITY: return l1 > 0 ? Math.Sqrt(1 - l2 / l1) : 0;
-                case Connectivity.Feature.CONN_MIN_RADIUS: return b.boundary.Count > 0 ? minR : 0;
-                case Connectivity.Feature.CONN_MAX_RADIUS: return maxR;
-                case Connectivity.Feature.CONN_MIN_RADIUS_ANG: return minA;
-                case Connectivity.Feature.CONN_MAX_RADIUS_ANG: return maxA;
-                case Connectivity.Feature.CONN_RMS_RADIUS: return b.boundary.Count > 0 ? Math.Sqrt(sumR2 / b.boundary.Count) : 0;
+                case Connectivity.Feature.CONN_MIN_RADIUS: return b.boundary.Count > 0 ? minR * k : 0;
+                case Connectivity.Feature.CONN_MAX_RADIUS: return maxR * k;
+                case Connectivity.Feature.CONN_MIN_RADIUS_ANG: return VsCal.Angle(im, minA, true);
+                case Connectivity.Feature.CONN_MAX_RADIUS_ANG: return VsCal.Angle(im, maxA, true);
+                case Connectivity.Feature.CONN_RMS_RADIUS: return b.boundary.Count > 0 ? Math.Sqrt(sumR2 / b.boundary.Count) * k : 0;
                 case Connectivity.Feature.CONN_SUM_X: return b.dSumX;
                 case Connectivity.Feature.CONN_SUM_Y: return b.dSumY;
                 case Connectivity.Feature.CONN_SUM_XX: return b.dSumXX;
@@ -382,7 +394,11 @@ namespace ObmeRel
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)ClearGrip.ResultFlags.CLEARGRIP_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
             var m = VsTools.State<VsGripMask>(t);
-            double a = t->dAngle * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
+            // The centre, the mask's position and the angle come in the camera's coordinates.
+            double cx = t->dCenterX, cy = t->dCenterY, mx0 = t->dMaskX, my0 = t->dMaskY;
+            VsCal.Point(im, ref cx, ref cy, false);
+            VsCal.Point(im, ref mx0, ref my0, false);
+            double a = VsCal.Angle(im, t->dAngle, false) * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
             int maskPixels = 0;
             bool clipped = false;
             var seen = new HashSet<long>();
@@ -391,8 +407,8 @@ namespace ObmeRel
                 {
                     if (m.mask[my * m.iWidth + mx] < 128) continue;
                     maskPixels++;
-                    double u = mx - t->dMaskX, v = my - t->dMaskY;
-                    int x = VsImages.Px(t->dCenterX + u * c - v * s), y = VsImages.Px(t->dCenterY + u * s + v * c);
+                    double u = mx - mx0, v = my - my0;
+                    int x = VsImages.Px(cx + u * c - v * s), y = VsImages.Px(cy + u * s + v * c);
                     if (!VsImages.Inside(im, x, y)) { clipped = true; continue; }
                     if (!seen.Add((long)y * im->iWidth + x)) continue;
                     t->iArea++;
@@ -443,9 +459,16 @@ namespace ObmeRel
         {
             t->h.iResultFlags = 0;
             if (!VsImages.IsImage(t->h.pImage) || !VsImages.IsImage(t->h.pOutImage)) { t->h.iResultFlags = (int)SelfInspectRegion.ResultFlags.INSPECT_REGION_INVALID_CAM_IMAGE; return -1; }
-            List<double[]> items = VsTools.State<VsBoundaries>(t).items;
-            if (items.Count == 0) { t->h.iResultFlags = (int)SelfInspectRegion.ResultFlags.INSPECT_REGION_INVALID_INPUT_RECT; return -1; }
             VsImage* im = (VsImage*)t->h.pImage, outIm = (VsImage*)t->h.pOutImage;
+            // The boundaries come in the camera's coordinates: each one's point, and its angle or radius, in pixels.
+            var items = VsTools.State<VsBoundaries>(t).items.ConvertAll(b =>
+            {
+                double[] p = (double[])b.Clone();
+                VsCal.Point(im, ref p[0], ref p[1], false);
+                p[2] = p[3] == 0 ? VsCal.Angle(im, p[2], false) : p[2] * VsCal.Scale(im, false);
+                return p;
+            });
+            if (items.Count == 0) { t->h.iResultFlags = (int)SelfInspectRegion.ResultFlags.INSPECT_REGION_INVALID_INPUT_RECT; return -1; }
             double mx = 0, my = 0;
             foreach (double[] b in items) { mx += b[0]; my += b[1]; }
             mx /= items.Count; my /= items.Count;
@@ -507,6 +530,7 @@ namespace ObmeRel
             if (!VsImages.IsImage(image)) return (int)TargetCalibrate.ResultFlags.TCALIB_INVALID_CAM_IMAGE;
             if (spacing <= 0) return (int)TargetCalibrate.ResultFlags.TCALIB_INVALID_PARAMETER;
             VsImage* im = (VsImage*)image;
+            r = r.Pixels(image);
             if (threshold < 0)
             {
                 var hist = new int[256];

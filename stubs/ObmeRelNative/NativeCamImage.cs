@@ -135,7 +135,7 @@ namespace ObmeRel
             if (!VsImages.IsImage(image)) return -1;
             VsImage* im = (VsImage*)image;
             if (erase) NativeMethods.vsFill(image, (uint)bg);
-            return VsTools.ForEachPixel(im, r, (x, y) => VsImages.Write(im, x, y, fg)) == 2 ? 1 : 0;
+            return VsTools.ForEachPixel(im, r.Pixels(image), (x, y) => VsImages.Write(im, x, y, fg)) == 2 ? 1 : 0;
         }
 
         /// <summary>Loads a picture file into the image; flags as LoadStoreImage.FileIOResults.</summary>
@@ -354,7 +354,7 @@ namespace ObmeRel
             VsImage* im = (VsImage*)image;
             var hist = new int[256];
             int n = 0;
-            int where = VsTools.ForEachPixel(im, r, (x, y) => { hist[VsImages.Gray(im, x, y)]++; n++; });
+            int where = VsTools.ForEachPixel(im, r.Pixels(image), (x, y) => { hist[VsImages.Gray(im, x, y)]++; n++; });
             if (where == 2) return (int)CamImage.AutoThreshold.ResultFlags.AUTOTHRESHOLD_TOOL_OUTSIDE_IMAGE;
             if (n < minArea) return (int)CamImage.AutoThreshold.ResultFlags.AUTOTHRESHOLD_TOOL_TOO_SMALL;
             thresholds[0] = Otsu(hist, 0, 255);

@@ -130,18 +130,21 @@ namespace ObmeRel
             t->iNumPixVals = t->iNumEdges = 0;
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)EdgeLocator.ResultFlags.EDGE_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            double a = t->dAngle * Math.PI / 180;
-            double ex = t->dStartX + t->dLength * Math.Cos(a), ey = t->dStartY + t->dLength * Math.Sin(a);
-            if (!VsImages.Inside(im, (int)t->dStartX, (int)t->dStartY) && !VsImages.Inside(im, (int)ex, (int)ey))
+            // The path comes in the camera's coordinates; it is read in pixels.
+            double sx = t->dStartX, sy = t->dStartY, angle = VsCal.Angle(im, t->dAngle, false), length = VsCal.Length(im, t->dLength, t->dAngle, false);
+            VsCal.Point(im, ref sx, ref sy, false);
+            double a = angle * Math.PI / 180, k = length > 0 ? t->dLength / length : 1;
+            double ex = sx + length * Math.Cos(a), ey = sy + length * Math.Sin(a);
+            if (!VsImages.Inside(im, (int)sx, (int)sy) && !VsImages.Inside(im, (int)ex, (int)ey))
             {
                 t->h.iResultFlags = (int)EdgeLocator.ResultFlags.EDGE_PATHOUTSIDERECT;
                 return -1;
             }
-            int n = VsImages.Px(t->dLength) + 1, flags = 0;
+            int n = VsImages.Px(length) + 1, flags = 0;
             if (n > t->iMaxNumPixels) { n = t->iMaxNumPixels; flags |= (int)EdgeLocator.ResultFlags.EDGE_PIXVALOVERFLOW; }
             if (n < 3) { t->h.iResultFlags = (int)EdgeLocator.ResultFlags.EDGE_CLIPPED_TOO_SHORT; return -1; }
             bool cs, ce;
-            double[] p = Profile(im, t->dStartX, t->dStartY, t->dAngle, n, t->sWideRead, out cs, out ce);
+            double[] p = Profile(im, sx, sy, angle, n, t->sWideRead, out cs, out ce);
             if (cs) flags |= (int)EdgeLocator.ResultFlags.EDGE_STARTCLIPPED;
             if (ce) flags |= (int)EdgeLocator.ResultFlags.EDGE_ENDCLIPPED;
             for (int i = 0; i < n; i++) t->psPixVals[i] = (short)Math.Round(p[i]);
@@ -165,13 +168,15 @@ namespace ObmeRel
             VsGraphics.Erase(t);
             for (int i = 0; i < edges.Count; i++)
             {
-                t->pfEdgeLocs[i] = (float)edges[i].dPos;
-                t->pdEdgeCoords[2 * i] = t->dStartX + edges[i].dPos * Math.Cos(a);
-                t->pdEdgeCoords[2 * i + 1] = t->dStartY + edges[i].dPos * Math.Sin(a);
+                double x = sx + edges[i].dPos * Math.Cos(a), y = sy + edges[i].dPos * Math.Sin(a);
+                if (t->eDisplayMode != 0) VsGraphics.Add(t, im, Color.Red, false, new PointF((float)x, (float)y));
+                VsCal.Point(im, ref x, ref y, true);
+                t->pfEdgeLocs[i] = (float)(edges[i].dPos * k);
+                t->pdEdgeCoords[2 * i] = x;
+                t->pdEdgeCoords[2 * i + 1] = y;
                 t->psEdgeMags[i] = (short)edges[i].iMag;
-                if (t->eDisplayMode != 0) VsGraphics.Add(t, im, Color.Red, false, new PointF((float)t->pdEdgeCoords[2 * i], (float)t->pdEdgeCoords[2 * i + 1]));
             }
-            if (t->eDisplayMode != 0) VsGraphics.Add(t, im, Color.Lime, false, new PointF((float)t->dStartX, (float)t->dStartY), new PointF((float)ex, (float)ey));
+            if (t->eDisplayMode != 0) VsGraphics.Add(t, im, Color.Lime, false, new PointF((float)sx, (float)sy), new PointF((float)ex, (float)ey));
             t->iNumEdges = edges.Count;
             t->dActualAngle = t->dAngle;
             t->h.iResultFlags = flags;
@@ -223,7 +228,7 @@ namespace ObmeRel
             t->h.iResultFlags = 0;
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)LineFitter.ResultFlags.FITLINE_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            VsNRect r = t->tToolRect;
+            VsNRect r = t->tToolRect.Pixels(im);
             if (r.dHeight < 3) { t->h.iResultFlags = (int)LineFitter.ResultFlags.FITLINE_WIDTH_TOO_SMALL; return -1; }
             int scans = Math.Max(2, t->sMaxEdgePoints), flags = 0;
             var pts = new List<PointF>();
@@ -275,15 +280,17 @@ namespace ObmeRel
             while (ang - r.dAngle > 90) ang -= 180;
             while (ang - r.dAngle < -90) ang += 180;
             double sa = Math.Sin(ang * Math.PI / 180), ca = Math.Cos(ang * Math.PI / 180), along = (r.dX - cx) * ca + (r.dY - cy) * sa;
-            t->dFoundX = cx + along * ca;
-            t->dFoundY = cy + along * sa;
-            t->dFoundAngle = ang;
-            t->dRMS = rms;
+            double fx = cx + along * ca, fy = cy + along * sa;
             t->sNumEdgesUsed = pts.Count;
             t->h.iResultFlags = flags;
             if (t->eDisplayMode != 0)
-                VsGraphics.Add(t, im, Color.Red, false, new PointF((float)(t->dFoundX - ca * r.dWidth / 2), (float)(t->dFoundY - sa * r.dWidth / 2)),
-                    new PointF((float)(t->dFoundX + ca * r.dWidth / 2), (float)(t->dFoundY + sa * r.dWidth / 2)));
+                VsGraphics.Add(t, im, Color.Red, false, new PointF((float)(fx - ca * r.dWidth / 2), (float)(fy - sa * r.dWidth / 2)),
+                    new PointF((float)(fx + ca * r.dWidth / 2), (float)(fy + sa * r.dWidth / 2)));
+            VsCal.Point(im, ref fx, ref fy, true);
+            t->dFoundX = fx;
+            t->dFoundY = fy;
+            t->dFoundAngle = VsCal.Angle(im, ang, true);
+            t->dRMS = rms * VsCal.Scale(im, true);
             return 0;
         }
 
@@ -330,17 +337,20 @@ namespace ObmeRel
             t->h.iResultFlags = 0;
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)ArcFitter.ResultFlags.FITARC_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            double r0 = Math.Max(0, t->dNominalRadius - t->dSearchRadiusRange / 2);
-            int n = Math.Max(3, VsImages.Px(t->dSearchRadiusRange)), scans = Math.Max(3, t->sMaxEdgePoints);
+            // The nominal circle and search angles come in the camera's coordinates; it is searched in pixels.
+            double k = VsCal.Scale(im, false), nx = t->dNominalX, ny = t->dNominalY, range = t->dSearchRadiusRange * k;
+            double minAngle = VsCal.Angle(im, t->dSearchMinAngle, false), span = VsCal.Angle(im, t->dSearchMaxAngle, false) - minAngle;
+            VsCal.Point(im, ref nx, ref ny, false);
+            double r0 = Math.Max(0, t->dNominalRadius * k - range / 2);
+            int n = Math.Max(3, VsImages.Px(range)), scans = Math.Max(3, t->sMaxEdgePoints);
             int polarity = t->yBrightCircle != 0 ? 3 : 2;
-            double span = t->dSearchMaxAngle - t->dSearchMinAngle;
             if (span <= 0) span += 360;
             var pts = new List<PointF>();
-            for (int k = 0; k < scans; k++)
+            for (int j = 0; j < scans; j++)
             {
-                double ang = t->dSearchMinAngle + span * (k + 0.5) / scans, a = ang * Math.PI / 180;
+                double ang = minAngle + span * (j + 0.5) / scans, a = ang * Math.PI / 180;
                 bool cs, ce;
-                double[] p = Profile(im, t->dNominalX + r0 * Math.Cos(a), t->dNominalY + r0 * Math.Sin(a), ang, n, 1, out cs, out ce);
+                double[] p = Profile(im, nx + r0 * Math.Cos(a), ny + r0 * Math.Sin(a), ang, n, 1, out cs, out ce);
                 List<Edge> e = Edges(p, t->sGradDiffWidth, t->sThresh, polarity);
                 if (e.Count == 0) continue;
                 Edge pick = e[0];
@@ -355,7 +365,7 @@ namespace ObmeRel
                     }
                 }
                 double rr = r0 + pick.dPos;
-                pts.Add(new PointF((float)(t->dNominalX + rr * Math.Cos(a)), (float)(t->dNominalY + rr * Math.Sin(a))));
+                pts.Add(new PointF((float)(nx + rr * Math.Cos(a)), (float)(ny + rr * Math.Sin(a))));
             }
             t->sNumEdgesFound = (short)pts.Count;
             double cx, cy, rad;
@@ -378,13 +388,12 @@ namespace ObmeRel
             }
             if (t->sFindWhat == (int)ArcFitter.FindWhat.FITARC_FIND_RADIUS)
             {
-                cx = t->dNominalX; cy = t->dNominalY;
+                cx = nx; cy = ny;
                 double s = 0;
                 foreach (var q in pts) s += Math.Sqrt((q.X - cx) * (q.X - cx) + (q.Y - cy) * (q.Y - cy));
                 rad = s / pts.Count;
                 rms = rmsOf();
             }
-            t->dFoundX = cx; t->dFoundY = cy; t->dFoundRadius = rad; t->dRMS = rms;
             t->sNumEdgesUsed = pts.Count;
             VsGraphics.Erase(t);
             if (t->eDisplayMode != 0)
@@ -394,6 +403,8 @@ namespace ObmeRel
                 VsGraphics.Add(t, im, Color.Red, true, circle);
                 VsGraphics.Add(t, im, Color.Red, false, new PointF((float)cx, (float)cy));
             }
+            VsCal.Point(im, ref cx, ref cy, true);
+            t->dFoundX = cx; t->dFoundY = cy; t->dFoundRadius = rad / k; t->dRMS = rms / k;
             return 0;
         }
     }

@@ -52,7 +52,8 @@ namespace ObmeRel
 
     internal static unsafe class VsImages
     {
-        static readonly HashSet<IntPtr> live = new HashSet<IntPtr>();
+        // The images not yet freed; its lock also keeps an image from being freed while it is written.
+        internal static readonly HashSet<IntPtr> live = new HashSet<IntPtr>();
 
         public static void* Alloc(long bytes)
         {
@@ -127,14 +128,17 @@ namespace ObmeRel
 
         public static void Free(VsImage* im)
         {
-            if (!IsImage(im)) return;
-            if (im->pColour != null)
+            lock (live)
             {
-                Free(im->pRed); Free(im->pGreen); Free(im->pBlue); Free(im->pColour);
+                if (!IsImage(im)) return;
+                if (im->pColour != null)
+                {
+                    Free(im->pRed); Free(im->pGreen); Free(im->pBlue); Free(im->pColour);
+                }
+                live.Remove((IntPtr)im);
+                if (im->yOwnsPixels != 0) Marshal.FreeHGlobal((IntPtr)im->pPixels);
+                Marshal.FreeHGlobal((IntPtr)im);
             }
-            lock (live) live.Remove((IntPtr)im);
-            if (im->yOwnsPixels != 0) Marshal.FreeHGlobal((IntPtr)im->pPixels);
-            Marshal.FreeHGlobal((IntPtr)im);
         }
 
         /// <summary>The pixel a coordinate falls in: pixel n covers n - 0.5 up to n + 0.5.</summary>

@@ -111,7 +111,9 @@ namespace ObmeRel
         static int MapArea(VsStHeader* h, VsStImageArea* a, Func<int, int, int> value)
         {
             VsImage* inIm = (VsImage*)h->pImage, outIm = (VsImage*)h->pOutImage;
-            VsNRect r = a->tToolRect;
+            VsNRect r = a->tToolRect.Pixels(inIm);
+            double outX = a->dOutX, outY = a->dOutY;
+            VsCal.Point(outIm, ref outX, ref outY, false);
             int w = Math.Max(1, VsImages.Px(r.dWidth)), ht = Math.Max(1, VsImages.Px(r.dHeight));
             var result = new int[w * ht];
             var inside = new bool[w * ht];
@@ -127,7 +129,7 @@ namespace ObmeRel
                     result[j * w + i] = value(px, py);
                 }
             if (!any) return 2;
-            int ox = VsImages.Px(a->dOutX - (w - 1) / 2.0), oy = VsImages.Px(a->dOutY - (ht - 1) / 2.0);
+            int ox = VsImages.Px(outX - (w - 1) / 2.0), oy = VsImages.Px(outY - (ht - 1) / 2.0);
             int bit = 1 << Math.Max(0, Math.Min(7, a->iOutBitPlane));
             for (int j = 0; j < ht; j++)
                 for (int i = 0; i < w; i++)
@@ -181,7 +183,7 @@ namespace ObmeRel
         public static int vsCopy(_VsStCopy* t)
         {
             VsImage* im = (VsImage*)t->h.pImage;
-            VsNRect r = t->a.tToolRect;
+            VsNRect r = t->a.tToolRect.Pixels(im);
             bool h = t->yMirrorH != 0, v = t->yMirrorV != 0;
             return Start(&t->h, &t->a, (int)Copy.ResultFlags.COPY_INVALID_CAM_IMAGE, (int)Copy.ResultFlags.COPY_INVALID_INPUT_RECT,
                 (int)Copy.ResultFlags.COPY_INPUT_RECT_CLIPPED, (x, y) =>
@@ -271,8 +273,10 @@ namespace ObmeRel
         {
             if (!VsImages.IsImage(t->pImageB)) { t->h.iResultFlags = (int)Arithmetic.ResultFlags.ARITH_INVALID_CAM_IMAGE; return -1; }
             VsImage* a = (VsImage*)t->h.pImage, b = (VsImage*)t->pImageB;
-            VsNRect r = t->a.tToolRect;
-            double dx = t->dBX - r.dX, dy = t->dBY - r.dY;
+            VsNRect r = t->a.tToolRect.Pixels(a);
+            double bx = t->dBX, by = t->dBY;
+            VsCal.Point(b, ref bx, ref by, false);
+            double dx = bx - r.dX, dy = by - r.dY;
             int op = t->eOperation, shift = t->iOutShift;
             return Start(&t->h, &t->a, (int)Arithmetic.ResultFlags.ARITH_INVALID_CAM_IMAGE, (int)Arithmetic.ResultFlags.ARITH_RECT_OUT_BOUND,
                 (int)Arithmetic.ResultFlags.ARITH_RECT_CLIPPED, (x, y) =>
@@ -358,7 +362,7 @@ namespace ObmeRel
             if (!VsImages.IsImage(t->h.pImage)) { t->h.iResultFlags = (int)AutoGainOffset.ResultFlags.AUTOGAIN_INVALID_CAM_IMAGE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
             var hist = new int[256];
-            if (VsTools.ForEachPixel(im, t->a.tToolRect, (x, y) => hist[VsImages.Gray(im, x, y)]++) == 2) { t->h.iResultFlags = (int)AutoGainOffset.ResultFlags.AUTOGAIN_TOOL_OUTSIDE_IMAGE; return -1; }
+            if (VsTools.ForEachPixel(im, t->a.tToolRect.Pixels(im), (x, y) => hist[VsImages.Gray(im, x, y)]++) == 2) { t->h.iResultFlags = (int)AutoGainOffset.ResultFlags.AUTOGAIN_TOOL_OUTSIDE_IMAGE; return -1; }
             int lo = 0, hi = 255, c = 0;
             while (lo < 255 && (c += hist[lo]) <= t->lAllowedLowSaturate) lo++;
             c = 0;

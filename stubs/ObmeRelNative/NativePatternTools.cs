@@ -98,7 +98,7 @@ namespace ObmeRel
             if (t->iDepth < 1 || t->iDepth > 8) { t->h.iResultFlags = (int)FTemplate.ResultFlags.FTEMPLATE_INVALID_DEPTH; return -1; }
             if (t->dMaxAngle < t->dMinAngle) { t->h.iResultFlags = (int)FTemplate.ResultFlags.FTEMPLATE_INVALID_ANGLES; return -1; }
             VsImage* im = (VsImage*)image;
-            VsNRect r = t->tToolRect;
+            VsNRect r = t->tToolRect.Pixels(image);
             int w = VsImages.Px(r.dWidth), h = VsImages.Px(r.dHeight);
             if (w < 8 || h < 8) { t->h.iResultFlags = (int)FTemplate.ResultFlags.FTEMPLATE_TOO_SMALL; return -1; }
             SetTemplatePixels(t, w, h);
@@ -167,7 +167,7 @@ namespace ObmeRel
                     if (w < 1 || h < 1 || w * h > 16 << 20) throw new InvalidDataException();
                     t->iDepth = r.ReadInt32();
                     t->tToolRect = new VsNRect { dX = r.ReadDouble(), dY = r.ReadDouble(), dAngle = r.ReadDouble(), dWidth = r.ReadDouble(), dHeight = r.ReadDouble() };
-                    t->tPixelRect = t->tToolRect;
+                    t->tPixelRect = t->tToolRect.Pixels(image);
                     t->dMinAngle = r.ReadDouble(); t->dMaxAngle = r.ReadDouble();
                     t->dLoResMinScore = r.ReadDouble(); t->dHiResMinScore = r.ReadDouble(); t->dTargetAngle = r.ReadDouble();
                     t->iMaxResultPoints = r.ReadInt32(); t->yCalibrated = r.ReadInt32(); t->yOriginLL = r.ReadInt32();
@@ -285,7 +285,8 @@ namespace ObmeRel
             int red = 1;
             while (red * 2 <= (1 << Math.Max(0, t->iDepth - 1)) && Math.Min(t->iWidth, t->iHeight) / (red * 2) >= 10) red *= 2;
             double[,] coarse = Reduce(im, red), fine = red == 1 ? coarse : Reduce(im, 1);
-            var corners = VsGraphics.Corners(f->tToolRect.dX, f->tToolRect.dY, f->tToolRect.dWidth, f->tToolRect.dHeight, f->tToolRect.dAngle);
+            VsNRect area = f->tToolRect.Pixels(im);
+            var corners = VsGraphics.Corners(area.dX, area.dY, area.dWidth, area.dHeight, area.dAngle);
             double x0 = double.MaxValue, y0 = double.MaxValue, x1 = double.MinValue, y1 = double.MinValue;
             foreach (var p in corners) { x0 = Math.Min(x0, p.X); y0 = Math.Min(y0, p.Y); x1 = Math.Max(x1, p.X); y1 = Math.Max(y1, p.Y); }
             if (x0 < 0 || y0 < 0 || x1 >= im->iWidth || y1 >= im->iHeight) flags |= (int)Finder.ResultFlags.FINDER_TOOL_CLIPPED_BY_IMAGE;
@@ -347,16 +348,19 @@ namespace ObmeRel
             found.Sort((a, b) => b.score.CompareTo(a.score));
             for (int i = 0; i < found.Count; i++)
             {
-                t->dResults[5 * i] = found[i].x;
-                t->dResults[5 * i + 1] = found[i].y;
-                t->dResults[5 * i + 2] = found[i].angle + t->tToolRect.dAngle;
-                t->dResults[5 * i + 3] = 1;
-                t->dResults[5 * i + 4] = found[i].score;
+                double x = found[i].x, y = found[i].y, angle = found[i].angle + t->tPixelRect.dAngle;
                 if (f->eDisplayMode != 0)
                 {
-                    VsGraphics.Add(f, im, Color.Red, true, VsGraphics.Corners(found[i].x, found[i].y, t->iWidth, t->iHeight, found[i].angle + t->tToolRect.dAngle));
-                    VsGraphics.Add(f, im, Color.Red, false, new PointF((float)found[i].x, (float)found[i].y));
+                    VsGraphics.Add(f, im, Color.Red, true, VsGraphics.Corners(x, y, t->iWidth, t->iHeight, angle));
+                    VsGraphics.Add(f, im, Color.Red, false, new PointF((float)x, (float)y));
                 }
+                // The match goes out in the camera's coordinates.
+                VsCal.Point(im, ref x, ref y, true);
+                t->dResults[5 * i] = x;
+                t->dResults[5 * i + 1] = y;
+                t->dResults[5 * i + 2] = VsCal.Angle(im, angle, true);
+                t->dResults[5 * i + 3] = 1;
+                t->dResults[5 * i + 4] = found[i].score;
             }
             t->iNumResultPoints = found.Count;
             f->dRecogTime = clock.Elapsed.TotalMilliseconds;

@@ -115,13 +115,15 @@ namespace ObmeRel
             if (t->eMode != 0 && t->eMode != 1) { t->h.iResultFlags = (int)CountPixels.ResultFlags.PIXCNTR_INVALID_MODE; return -1; }
             int bit = 1 << t->iBitPlane;
             bool white = t->yCountWhitePixels != 0, gray = t->eMode == 1;
-            int rc = Stats(&t->h, t->tToolRect, v => gray || ((v & bit) != 0) == white, ref t->tStats,
+            VsImage* im = (VsImage*)t->h.pImage;
+            VsNRect r = t->tToolRect.Pixels(im);
+            int rc = Stats(&t->h, r, v => gray || ((v & bit) != 0) == white, ref t->tStats,
                 (int)CountPixels.ResultFlags.PIXCNTR_RECT_CLIPPED, (int)CountPixels.ResultFlags.PIXCNTR_RECT_OUT_BOUND);
             if (rc != 0) return rc;
-            VsImage* im = (VsImage*)t->h.pImage;
             t->dArea = t->tStats.iPixelCount * im->info.dXPixelSize * im->info.dYPixelSize;
             if (t->tStats.iPixelCount == 0) t->h.iResultFlags |= (int)CountPixels.ResultFlags.PIXCNTR_ZERO_COUNT;
-            DrawRect(t, &t->h, t->tToolRect, t->eDisplayMode, t->tStats.dCentroidX, t->tStats.dCentroidY);
+            DrawRect(t, &t->h, r, t->eDisplayMode, t->tStats.dCentroidX, t->tStats.dCentroidY);
+            VsCal.Point(im, ref t->tStats.dCentroidX, ref t->tStats.dCentroidY, true);
             return 0;
         }
 
@@ -143,9 +145,9 @@ namespace ObmeRel
             t->h.iResultFlags = 0;
             if (Bad(&t->h, (int)CountRotPixels.ResultFlags.PIXCNT_ROT_INVALID_CAM_IMAGE)) return -1;
             if (t->eMode < 0 || t->eMode > 2) { t->h.iResultFlags = (int)CountRotPixels.ResultFlags.PIXCNT_ROT_INVALID_MODE; return -1; }
-            if (t->tToolRect.dWidth < 1 || t->tToolRect.dHeight < 1) { t->h.iResultFlags = (int)CountRotPixels.ResultFlags.PIXCNT_ROT_EMPTY_RECT; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            VsNRect r = t->tToolRect;
+            VsNRect r = t->tToolRect.Pixels(im);
+            if (r.dWidth < 1 || r.dHeight < 1) { t->h.iResultFlags = (int)CountRotPixels.ResultFlags.PIXCNT_ROT_EMPTY_RECT; return -1; }
             bool circular = t->yCircular != 0, white = t->yCountWhitePixels != 0;
             int mask = 0, binary = 0, edges = 0;
             var s = new VsStPixelStats();
@@ -185,6 +187,7 @@ namespace ObmeRel
             t->tStats = s;
             t->iMaskPixelCount = mask; t->iBinaryCount = binary; t->iEdgeCount = edges;
             DrawRect(t, &t->h, r, t->eDisplayMode, s.dCentroidX, s.dCentroidY);
+            VsCal.Point(im, ref t->tStats.dCentroidX, ref t->tStats.dCentroidY, true);
             return 0;
         }
 
@@ -205,7 +208,7 @@ namespace ObmeRel
             if (t->iBitDepth < 1 || t->iBitDepth > 8 || t->iBitDepth > t->iInMSB + 1) { t->h.iResultFlags = (int)Histogram.ResultFlags.HISTOGRAM_INVALID_BITDEPTH; return -1; }
             if (t->eROIType != 0 && t->eROIType != 1) { t->h.iResultFlags = (int)Histogram.ResultFlags.HISTOGRAM_INVALID_ROITYPE; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            VsNRect r = t->tToolRect;
+            VsNRect r = t->tToolRect.Pixels(im);
             int shift = t->iInMSB + 1 - t->iBitDepth, bins = (1 << t->iBitDepth) - 1, sum = 0;
             int* data = t->plData;
             for (int i = 0; i < 256; i++) data[i] = 0;
@@ -246,7 +249,7 @@ namespace ObmeRel
             if (Bad(&t->h, (int)Projection.ResultFlags.PROJ_INVALID_CAM_IMAGE)) return -1;
             if (t->iShift < 0 || t->iShift > 16) { t->h.iResultFlags = (int)Projection.ResultFlags.PROJ_INVALID_SHIFT; return -1; }
             VsImage* im = (VsImage*)t->h.pImage;
-            VsNRect r = t->tToolRect;
+            VsNRect r = t->tToolRect.Pixels(im);
             int nx = Math.Min(4096, Math.Max(1, VsImages.Px(r.dWidth))), ny = Math.Min(4096, Math.Max(1, VsImages.Px(r.dHeight)));
             var xs = new long[nx];
             var ys = new long[ny];

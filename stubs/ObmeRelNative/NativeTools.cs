@@ -7,7 +7,10 @@ using System.Runtime.InteropServices;
 
 namespace ObmeRel
 {
-    /// <summary>A tool rect: centre, angle in degrees (clockwise on screen), width and height, in pixels.</summary>
+    /// <summary>
+    /// A tool rect: centre, angle in degrees (clockwise on screen), width and height, in the
+    /// camera's coordinates (mm once it is calibrated); Pixels gives it in the image's pixels.
+    /// </summary>
     [StructLayout(LayoutKind.Sequential)]
     public struct VsNRect
     {
@@ -26,6 +29,19 @@ namespace ObmeRel
             r.dCenter[0] = dX; r.dCenter[1] = dY; r.dAngle = dAngle; r.dWidth = dWidth; r.dHeight = dHeight;
         }
 
+        /// <summary>The rect in the image's pixels, from the camera's coordinates through its calibration.</summary>
+        public unsafe VsNRect Pixels(void* image)
+        {
+            if (!VsImages.IsImage(image)) return this;
+            var r = new VsNRect
+            {
+                dX = dX, dY = dY, dAngle = VsCal.Angle(image, dAngle, false),
+                dWidth = VsCal.Length(image, dWidth, dAngle, false), dHeight = VsCal.Length(image, dHeight, dAngle + 90, false)
+            };
+            VsCal.Point(image, ref r.dX, ref r.dY, false);
+            return r;
+        }
+
         /// <summary>The image point at (u, v) in the rect's own frame, whose origin is its centre.</summary>
         public void ToImage(double u, double v, out double x, out double y)
         {
@@ -39,6 +55,52 @@ namespace ObmeRel
             double a = dAngle * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
             u = (x - dX) * c + (y - dY) * s;
             v = -(x - dX) * s + (y - dY) * c;
+        }
+    }
+
+    /// <summary>
+    /// The image's calibration: tools take and give camera coordinates (mm once the camera is
+    /// calibrated, else pixels) and work in pixels. toMM goes from pixels to mm, else back.
+    /// </summary>
+    internal static unsafe class VsCal
+    {
+        static double* Matrix(void* image, bool toMM)
+        {
+            return toMM ? ((VsImage*)image)->info.dPixelToMM : ((VsImage*)image)->info.dMMToPixel;
+        }
+
+        public static void Point(void* image, ref double x, ref double y, bool toMM)
+        {
+            Module1.Transform(Matrix(image, toMM), x, y, out x, out y);
+        }
+
+        // The direction (degrees) through the matrix: the angle it turns to, keeping its turns, and its scale.
+        static double Direction(void* image, ref double angle, bool toMM)
+        {
+            double* m = Matrix(image, toMM);
+            double a = angle * Math.PI / 180, x = Math.Cos(a), y = Math.Sin(a), tx = m[0] * x + m[1] * y, ty = m[3] * x + m[4] * y;
+            double d = Math.Atan2(ty, tx) * 180 / Math.PI - angle;
+            angle += d - 360 * Math.Round(d / 360);
+            return Math.Sqrt(tx * tx + ty * ty);
+        }
+
+        public static double Angle(void* image, double angle, bool toMM)
+        {
+            Direction(image, ref angle, toMM);
+            return angle;
+        }
+
+        /// <summary>A length along the direction at the angle.</summary>
+        public static double Length(void* image, double length, double angle, bool toMM)
+        {
+            return length * Direction(image, ref angle, toMM);
+        }
+
+        /// <summary>The mean scale, for lengths without a direction (radii, perimeters); squared for areas.</summary>
+        public static double Scale(void* image, bool toMM)
+        {
+            double* m = Matrix(image, toMM);
+            return Math.Sqrt(Math.Abs(m[0] * m[4] - m[1] * m[3]));
         }
     }
 

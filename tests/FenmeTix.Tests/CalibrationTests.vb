@@ -24,6 +24,11 @@ Public Class CalibrationTests
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
         run.LoadPicture(file)
+        run.CreateTool("Connectivity", "squares")
+        Dim tools As New LocatingToolTests(run)
+        tools.SetProperty("squares", "maxResults", 100)
+        Dim dark As String = "dark_object"
+        run.Main.Invoke(Sub() LocatingToolTests.Tool("squares").PropertyQuery(PVCOMM.VisionServer.PropertyAcess.SetValue, "objectcolor", dark))
         ' Tool > Calibrate Vision > Camera Only: the wizard's window over the target, its size and
         ' spacing on the target page, then Compute on the camera page (the threshold page between
         ' would take a new picture), which saves the calibration.
@@ -50,10 +55,20 @@ Public Class CalibrationTests
         Dim camera As ObmeRel.CamImage = RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI")
         run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
         Assert.Equal({0.25, 0.25}, mm.Select(Function(v) Math.Round(v, 6)))
+        ' The tools then work in mm, from the first square's centre: the blob tool, set over the
+        ' target, finds its squares 10 mm apart.
+        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single().Close())
+        run.Main.Invoke(Sub()
+                            Dim blob As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("squares")
+                            blob.xPos = 40 : blob.yPos = 30 : blob.width = 120 : blob.height = 100
+                        End Sub)
+        Dim squares As FenmeTix.Vs.VisionResult() = tools.RunTool("squares").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).OrderBy(Function(r) r.Xpos).ToArray()
+        Assert.Equal(63, squares.Length)
+        Assert.Equal(80.0, squares.Last().Xpos - squares.First().Xpos, 3)
+        run.Click("FileBlankProjectMenuItem")
 
         ' Reset, the camera counts pixels; the saved file, chosen in the calibration configuration,
         ' calibrates it again.
-        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single().Close())
         Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))

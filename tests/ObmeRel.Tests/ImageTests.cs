@@ -119,7 +119,8 @@ public class ImageTests : IDisposable
         var tool = new vbVsToolRect();
         var im = new vbVsImRect { iX = 10, iY = 4, iWidth = 20, iHeight = 8 };
         cam.ConvertRect(CamImage.ConvType.USER_TO_TOOL, ref tool, ref im);
-        Assert.Equal(19.5, tool.dCenter[0]);
+        Assert.Equal(109.75, tool.dCenter[0], 6);
+        Assert.Equal(10, tool.dWidth, 6);
         var back = new vbVsImRect();
         cam.ConvertRect(CamImage.ConvType.TOOL_TO_USER, ref tool, ref back);
         Assert.Equal(im, back);
