@@ -653,9 +653,10 @@ Public Class VisionWindow
         Else
             Me.vsPanel.Refresh()
             ' DoEvents lets pending paint messages run so the current tool's edit drawing lands on
-            ' top of the repainted image. Other queued handlers may also run at this point.
+            ' top of the repainted image. Other queued handlers may also run at this point, and one
+            ' may leave no current tool.
             Application.DoEvents()
-            vsCurrentTool.Draw(FenmeTix.ObmeRelInterface.OperationMode.VsEditMode, False)
+            If vsCurrentTool IsNot Nothing Then vsCurrentTool.Draw(FenmeTix.ObmeRelInterface.OperationMode.VsEditMode, False)
         End If
     End Sub
 

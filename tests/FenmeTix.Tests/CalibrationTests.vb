@@ -65,7 +65,6 @@ Public Class CalibrationTests
         Dim squares As FenmeTix.Vs.VisionResult() = tools.RunTool("squares").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).OrderBy(Function(r) r.Xpos).ToArray()
         Assert.Equal(63, squares.Length)
         Assert.Equal(80.0, squares.Last().Xpos - squares.First().Xpos, 3)
-        run.Click("FileBlankProjectMenuItem")
 
         ' Reset, the camera counts pixels; the saved file, chosen in the calibration configuration,
         ' calibrates it again.
