@@ -81,4 +81,39 @@ Public Class CalibrationTests
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Click("ViewLoadEditMenuItem")
     End Sub
+
+    <Fact>
+    Public Sub RobotSetupUploadsTheControllersCommandServerByFtp()
+        ' The controller's command-server project (GPL\Pv_cmd_server beside the program, not in the
+        ' repository) stands here as files of its names; Debian's FTP server stands for the controller's.
+        Dim names As String() = {"Functions.gpl", "Iofunctions.gpl", "Moduleglobal.gpl", "Webcmd.gpl", "Gplcmd.gpl", "Main.gpl", "Lib_camcal.gpl", "Project.gpr"}
+        Dim source As String = Path.Combine(run.Dir, "GPL", "Pv_cmd_server"), root As String = Path.Combine(run.Dir, "controller")
+        Directory.CreateDirectory(source)
+        Directory.CreateDirectory(Path.Combine(root, "GPL"))
+        For Each name As String In names
+            File.WriteAllText(Path.Combine(source, name), name)
+        Next
+        ' The program logs in as "Anonymous", a name the server's own anonymous user doesn't take.
+        Dim serve As String = "from pyftpdlib import authorizers, handlers, servers; a = authorizers.DummyAuthorizer(); " &
+            $"a.add_user('Anonymous', '', '{root}', perm='elradfmw'); handlers.FTPHandler.authorizer = a; " &
+            "servers.FTPServer(('127.0.0.1', 21), handlers.FTPHandler).serve_forever()"
+        Using server As Diagnostics.Process = Diagnostics.Process.Start("/usr/bin/python3", $"-c ""{serve}""")
+            Try
+                Dim ftp As Type = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModuleFTP")
+                Dim started As Integer = -1
+                For i As Integer = 1 To 50
+                    started = CInt(run.Main.Invoke(Function() ftp.GetMethod("FTPInitialize").Invoke(Nothing, {"127.0.0.1"})))
+                    If started = 0 Then Exit For
+                    Thread.Sleep(200)
+                Next
+                Assert.Equal(0, started)
+                ' As the robot setup's Connect does once the controller answers.
+                Dim copy As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModulePvCmdServer").GetMethod("PvCopyCmdServer")
+                Assert.Equal(0, CInt(run.Main.Invoke(Function() copy.Invoke(Nothing, {run.Main}))))
+                Assert.Equal(names, names.Where(Function(n) File.ReadAllText(Path.Combine(root, "GPL", "Pv_cmd_server", n)) = n))
+            Finally
+                server.Kill()
+            End Try
+        End Using
+    End Sub
 End Class
