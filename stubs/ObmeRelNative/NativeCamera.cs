@@ -153,13 +153,8 @@ namespace ObmeRel
             {
                 while (true)
                 {
-                    lock (live) if (!live.ContainsKey(key)) return;
-                    // The image isn't freed while the frame is written into it.
-                    lock (VsImages.live)
-                    {
-                        if (!VsImages.IsImage((void*)key)) return;
-                        Acquire((VsImage*)key);
-                    }
+                    lock (live) if (!live.ContainsKey(key) || !VsImages.IsImage((void*)key)) return;
+                    Acquire((VsImage*)key);
                     VsDisplay.Redraw();
                     Thread.Sleep(100);
                 }

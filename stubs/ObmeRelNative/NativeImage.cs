@@ -52,8 +52,7 @@ namespace ObmeRel
 
     internal static unsafe class VsImages
     {
-        // The images not yet freed; its lock also keeps an image from being freed while it is written.
-        internal static readonly HashSet<IntPtr> live = new HashSet<IntPtr>();
+        static readonly HashSet<IntPtr> live = new HashSet<IntPtr>();
 
         public static void* Alloc(long bytes)
         {
@@ -128,17 +127,14 @@ namespace ObmeRel
 
         public static void Free(VsImage* im)
         {
-            lock (live)
+            if (!IsImage(im)) return;
+            if (im->pColour != null)
             {
-                if (!IsImage(im)) return;
-                if (im->pColour != null)
-                {
-                    Free(im->pRed); Free(im->pGreen); Free(im->pBlue); Free(im->pColour);
-                }
-                live.Remove((IntPtr)im);
-                if (im->yOwnsPixels != 0) Marshal.FreeHGlobal((IntPtr)im->pPixels);
-                Marshal.FreeHGlobal((IntPtr)im);
+                Free(im->pRed); Free(im->pGreen); Free(im->pBlue); Free(im->pColour);
             }
+            lock (live) live.Remove((IntPtr)im);
+            if (im->yOwnsPixels != 0) Marshal.FreeHGlobal((IntPtr)im->pPixels);
+            Marshal.FreeHGlobal((IntPtr)im);
         }
 
         /// <summary>The pixel a coordinate falls in: pixel n covers n - 0.5 up to n + 0.5.</summary>
