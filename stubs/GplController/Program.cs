@@ -6,10 +6,18 @@
 //   COMPILE p, Start p [-switches], Stop p|-a, UNLOAD p  manage a project
 // Each reply is the DATA line, then <STATUS>code,"text"</STATUS> on its own line (negative code =
 // error). Empty keep-alive lines get no reply. Start values come from dataids.txt beside it.
+// While the project Pv_cmd_server runs, it answers the command mailbox as that project does on a
+// controller: a command written to 1810 (its arguments in 1811 and 1812 before it) is taken, 1810
+// is cleared, and the reply code is left in 1869 and the reply text in 1815 (see Command). One
+// robot: its position (3506 of robot 1, "x,y,z,yaw,pitch,roll", whatever unit 2) is changed by the
+// commands' moves and by jogging: each trigger (624) written while a jog mode (621) and a speed
+// (623) are set moves the selected axis (622) by a tenth of the speed. Power (241) sets the state (234).
 // Usage: mono GplController.exe [commandPort [eventPort [dataFile]]]
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -23,6 +31,9 @@ namespace GplController
         static readonly Dictionary<int, string> names = new Dictionary<int, string>();
         static readonly Dictionary<string, bool> projects = new Dictionary<string, bool>(StringComparer.OrdinalIgnoreCase);
         static readonly List<NetworkStream> eventClients = new List<NetworkStream>();
+        // Each camera's picture point as getpicture answers it: "camera,robot,x,y,z,yaw,pitch,roll|type,link".
+        static readonly Dictionary<string, string> pictures = new Dictionary<string, string>();
+        const string Robot = "3506,1,0,0";
 
         static void Main(string[] args)
         {
@@ -98,6 +109,7 @@ namespace GplController
                             string key = close < 0 || rest.IndexOf('=') != close + 1 ? null : Key(rest.Substring(1, close - 1));
                             if (key == null) return Reply("", -1009, "*Invalid data ID*");
                             values[key] = rest.Substring(close + 2);
+                            Written(key);
                             return Reply("", 0, "Success");
                         }
                     case "COMPILE":
@@ -140,7 +152,102 @@ namespace GplController
             if (parts.Length != 4) return null;
             for (int i = 0; i < 4; i++)
                 if (!int.TryParse(parts[i].Trim(), out n[i])) return null;
+            if (n[0] == 3506) n[2] = 0; // one position, whatever unit 2 asks
             return names.ContainsKey(n[0]) ? string.Join(",", n) : null;
+        }
+
+        // A data id's value without the quotes of a string.
+        static string Text(string key)
+        {
+            string value;
+            return values.TryGetValue(key, out value) ? value.Trim('"') : "";
+        }
+
+        static double[] Position()
+        {
+            return Text(Robot).Split(',').Select(v => double.Parse(v, CultureInfo.InvariantCulture)).ToArray();
+        }
+
+        static string Join(IEnumerable<double> p)
+        {
+            return string.Join(",", p.Select(v => v.ToString(CultureInfo.InvariantCulture)));
+        }
+
+        // What the controller does when a data id is written: the mailbox, jogging and power.
+        static void Written(string key)
+        {
+            bool served;
+            if (key == "1810,0,0,0" && Text(key).Length > 0 && projects.TryGetValue("Pv_cmd_server", out served) && served)
+            {
+                string text;
+                int code = Command(Text(key).ToLowerInvariant(), Text("1811,0,0,0"), out text);
+                values["1815,0,0,0"] = "\"" + text + "\"";
+                values["1869,0,0,0"] = code.ToString();
+                values[key] = "\"\"";
+            }
+            else if (key == "624,0,0,0" && Text("621,0,0,0") != "0" && Text("623,0,0,0") != "0")
+            {
+                double[] p = Position();
+                int axis = int.Parse(Text("622,0,0,0"));
+                if (axis >= 1 && axis <= p.Length) p[axis - 1] += double.Parse(Text("623,0,0,0"), CultureInfo.InvariantCulture) / 10;
+                values[Robot] = Join(p);
+            }
+            else if (key == "241,0,0,0")
+                values["234,1,0,0"] = Text(key) == "1" ? "20" : "7";
+        }
+
+        // A camera's picture point as getpicture answers it; zeros until one is recorded.
+        static string Picture(string camera)
+        {
+            string point;
+            return pictures.TryGetValue(camera, out point) ? point : camera + ",1," + Join(new double[6]) + "|0,0";
+        }
+
+        // Runs a command of the mailbox with its first argument; returns the reply code (negative = error).
+        static int Command(string command, string arg, out string text)
+        {
+            text = "";
+            double[] p = Position();
+            string[] move = arg.Split('|');
+            switch (command)
+            {
+                case "getpicture":
+                    text = Picture(arg);
+                    return 0;
+                case "recordpicture":
+                    {
+                        // camera[,robot,type,link]
+                        string[] a = (arg + ",1,0,0").Split(',');
+                        pictures[a[0]] = a[0] + "," + a[1] + "," + Join(p) + "|" + a[2] + "," + a[3];
+                        return 0;
+                    }
+                case "movepicture":
+                    values[Robot] = string.Join(",", Picture(arg).Split('|')[0].Split(',').Skip(2));
+                    return 0;
+                case "moveloc":
+                case "moveappro":
+                    {
+                        // robot|x|y|z|yaw|pitch|roll|zclearance; the approach stands zclearance above.
+                        if (move.Length < 8) { text = "*Invalid location*"; return -1; }
+                        double[] to = move.Skip(1).Select(v => double.Parse(v, CultureInfo.InvariantCulture)).ToArray();
+                        if (command == "moveappro") to[2] += to[6];
+                        values[Robot] = Join(to.Take(6));
+                        return 0;
+                    }
+                case "retract": // rises 50 mm
+                    p[2] += 50;
+                    values[Robot] = Join(p);
+                    return 0;
+                case "free":
+                case "comp":
+                case "signal":
+                case "setbelt":
+                case "recbeltstart":
+                    return 0;
+                default:
+                    text = "*Unknown command*";
+                    return -702;
+            }
         }
 
         // Sends a thread state event <E>code,thread<STATUS>state,text</STATUS></E> to every event client.
