@@ -1259,7 +1259,19 @@ Public Class dlgCamCalUpward
         End If
         vsRobTransI(vsCamNum) = RobTrans
         vsRobotCalibI(vsCamNum) = RobCal
-        VsCalType(vsCamNum) = VsCalTypes.VsUpward
+        ' The camera's calibration type is the kind of calibration the wizard makes.
+        Select Case localCalObject.vsCalType
+            Case Vs.RobotCalibration.CalType.CameraAboveRobot
+                VsCalType(vsCamNum) = VsCalTypes.VsArea
+            Case Vs.RobotCalibration.CalType.CameraOnRobot
+                VsCalType(vsCamNum) = VsCalTypes.VsArm
+            Case Vs.RobotCalibration.CalType.CameraUpstream
+                VsCalType(vsCamNum) = VsCalTypes.VsUpStream
+            Case Vs.RobotCalibration.CalType.CameraManual
+                VsCalType(vsCamNum) = VsCalTypes.VsManual
+            Case Else
+                VsCalType(vsCamNum) = VsCalTypes.VsUpward
+        End Select
         txtResults.AppendText("RMS = " & RobCal.RMS & vbNewLine)
         txtResults.AppendText("MaxError = " & RobCal.MaxError & vbNewLine)
         Return 0
