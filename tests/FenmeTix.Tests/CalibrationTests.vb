@@ -39,7 +39,7 @@ Public Class CalibrationTests
             Sub()
                 Dim window As FenmeTix.ObmeRelInterface.IVisionTool = RunningProgram.GlobalValue(Of FenmeTix.ObmeRelInterface.IVisionTool)("vsCurrentTool")
                 window.xPos = 320 : window.yPos = 240 : window.width = 400 : window.height = 320
-                Dim wizard As Form = Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single()
+                Dim wizard As Form = run.Get(Of FenmeTix.dlgCamCalUpward)("calWizard")
                 ' Next to the calibration type, Next to the target page.
                 Dim nextButton As Button = RunningProgram.Controls(wizard).OfType(Of Button).First(Function(b) b.Text.StartsWith("Next"))
                 nextButton.PerformClick()
@@ -57,7 +57,7 @@ Public Class CalibrationTests
         Assert.Equal({0.25, 0.25}, mm.Select(Function(v) Math.Round(v, 6)))
         ' The tools then work in mm, from the first square's centre: the blob tool, set over the
         ' target, finds its squares 10 mm apart.
-        run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgCamCalUpward).Single().Close())
+        run.Main.Invoke(Sub() run.Get(Of FenmeTix.dlgCamCalUpward)("calWizard").Close())
         run.Main.Invoke(Sub()
                             Dim blob As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("squares")
                             blob.xPos = 40 : blob.yPos = 30 : blob.width = 120 : blob.height = 100
@@ -82,38 +82,154 @@ Public Class CalibrationTests
         run.Click("ViewLoadEditMenuItem")
     End Sub
 
-    <Fact>
-    Public Sub RobotSetupUploadsTheControllersCommandServerByFtp()
-        ' The controller's command-server project (GPL\Pv_cmd_server beside the program, not in the
-        ' repository) stands here as files of its names; Debian's FTP server stands for the controller's.
-        Dim names As String() = {"Functions.gpl", "Iofunctions.gpl", "Moduleglobal.gpl", "Webcmd.gpl", "Gplcmd.gpl", "Main.gpl", "Lib_camcal.gpl", "Project.gpr"}
-        Dim source As String = Path.Combine(run.Dir, "GPL", "Pv_cmd_server"), root As String = Path.Combine(run.Dir, "controller")
-        Directory.CreateDirectory(source)
+    ' The pictures of camera 3: a black one, then the disc on the robot's tooling at each picture a
+    ' robot calibration takes from picture point 0,0 with a 400 x 320 window (80 mm each way, the
+    ' second at each point after half a turn). The disc stands 10 mm from the tool's axis, and a
+    ' robot mm is 1.5 pixels: pixel (320,240) at robot (0,0), robot Y upwards in the picture.
+    Public Shared Sub DrawDiscPictures(ByVal folder As String)
+        Using b As New Bitmap(640, 480), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Black)
+            b.Save(Path.Combine(folder, "0.png"), Imaging.ImageFormat.Png)
+            For i As Integer = 0 To 7
+                Dim x As Double = {-80, 80, -80, 80}(i \ 2) + If(i Mod 2 = 0, 10, -10), y As Double = {-80, -80, 80, 80}(i \ 2)
+                g.Clear(Color.White)
+                g.FillEllipse(Brushes.Black, CSng(320 + 1.5 * x - 11.5), CSng(240 - 1.5 * y - 11.5), 24, 24)
+                b.Save(Path.Combine(folder, (i + 1) & ".png"), Imaging.ImageFormat.Png)
+            Next
+        End Using
+    End Sub
+
+    Private controller, ftp As Diagnostics.Process
+    Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "controller" & Guid.NewGuid().ToString("N"))
+
+    ' Starts the controller stand-in and Debian's FTP server for its files as the README does, opens
+    ' the calibration wizard of the menu item at its robot setup page and connects it to 127.0.0.1.
+    Private Function Connected(ByVal menuItem As String) As FenmeTix.dlgCamCalUpward
+        controller = Diagnostics.Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GplController.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        controller.StandardOutput.ReadLine()
         Directory.CreateDirectory(Path.Combine(root, "GPL"))
-        For Each name As String In names
-            File.WriteAllText(Path.Combine(source, name), name)
-        Next
         ' The program logs in as "Anonymous", a name the server's own anonymous user doesn't take.
         Dim serve As String = "from pyftpdlib import authorizers, handlers, servers; a = authorizers.DummyAuthorizer(); " &
             $"a.add_user('Anonymous', '', '{root}', perm='elradfmw'); handlers.FTPHandler.authorizer = a; " &
             "servers.FTPServer(('127.0.0.1', 21), handlers.FTPHandler).serve_forever()"
-        Using server As Diagnostics.Process = Diagnostics.Process.Start("/usr/bin/python3", $"-c ""{serve}""")
+        ftp = Diagnostics.Process.Start("/usr/bin/python3", $"-c ""{serve}""")
+        For i As Integer = 1 To 50
             Try
-                Dim ftp As Type = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModuleFTP")
-                Dim started As Integer = -1
-                For i As Integer = 1 To 50
-                    started = CInt(run.Main.Invoke(Function() ftp.GetMethod("FTPInitialize").Invoke(Nothing, {"127.0.0.1"})))
-                    If started = 0 Then Exit For
-                    Thread.Sleep(200)
-                Next
-                Assert.Equal(0, started)
-                ' As the robot setup's Connect does once the controller answers.
-                Dim copy As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModulePvCmdServer").GetMethod("PvCopyCmdServer")
-                Assert.Equal(0, CInt(run.Main.Invoke(Function() copy.Invoke(Nothing, {run.Main}))))
-                Assert.Equal(names, names.Where(Function(n) File.ReadAllText(Path.Combine(root, "GPL", "Pv_cmd_server", n)) = n))
-            Finally
-                server.Kill()
+                Call New Net.Sockets.TcpClient("127.0.0.1", 21).Dispose()
+                Exit For
+            Catch ex As Net.Sockets.SocketException
+                Thread.Sleep(200)
             End Try
-        End Using
+        Next
+        run.Click(menuItem)
+        Dim wizard As FenmeTix.dlgCamCalUpward = run.Get(Of FenmeTix.dlgCamCalUpward)("calWizard")
+        run.Main.Invoke(Sub()
+                            CallByName(RunningProgram.Member(Of Object)(wizard, "Wizard1"), "SelectedPage", CallType.Let, RunningProgram.Member(Of Object)(wizard, "pgConnect"))
+                            Dim setup As Control = RunningProgram.Member(Of Control)(wizard, "WzRobotCalSetup1")
+                            RunningProgram.Member(Of TextBox)(setup, "txtIP").Text = "127.0.0.1"
+                            RunningProgram.Member(Of Button)(setup, "btnConnect").PerformClick()
+                        End Sub)
+        Return wizard
+    End Function
+
+    ' Closes the wizard, which unloads the command server and disconnects, and ends both servers.
+    Private Sub Disconnect(ByVal wizard As Form)
+        run.Main.Invoke(Sub() wizard.Close())
+        controller.Kill()
+        ftp.Kill()
+        controller.WaitForExit()
+        ftp.WaitForExit()
+    End Sub
+
+    ' Clicks a button of the wizard's robot setup page and answers Yes to its question.
+    Private Sub ClickYes(ByVal wizard As Form, ByVal button As String)
+        run.Answers.Enqueue(New Action(Of Form)(Sub(f) f.DialogResult = DialogResult.Yes))
+        run.Main.Invoke(Sub() RunningProgram.Member(Of Button)(RunningProgram.Member(Of Control)(wizard, "WzRobotCalSetup1"), button).PerformClick())
+    End Sub
+
+    ' Jogs the robot in X as the jog window does while its + button is held for one heartbeat (its
+    ' buttons' handlers are raised as the mouse raises them: the window may be a tab not in front).
+    Private Sub JogX()
+        Dim jog As Control = run.Get(Of Control)("vsJog")
+        Dim axes As ListBox = RunningProgram.Member(Of ListBox)(jog, "lbSelectAxis")
+        Dim press As Action(Of String, String, EventArgs) = Sub(button, handler, e) GetType(Control).GetMethod(handler, RunningProgram.Flags).Invoke(RunningProgram.Member(Of Button)(jog, button), {e})
+        run.Main.Invoke(Sub() press("btnWorld", "OnClick", EventArgs.Empty))
+        For i As Integer = 1 To 50
+            If CBool(run.Main.Invoke(Function() axes.Items.Contains("X motion"))) Then Exit For
+            Thread.Sleep(100)
+        Next
+        run.Main.Invoke(Sub()
+                            axes.SelectedIndex = 0
+                            press("btnJogPlus", "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                            press("btnJogPlus", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RobotSetupConnectsThenRecordsAndMovesToThePicturePoint()
+        Dim wizard As FenmeTix.dlgCamCalUpward = Connected("RobotAreaMountedMenuItem")
+        Try
+            ' Connect put the command server's project in the controller's GPL folder and started it.
+            Dim files As String() = Directory.GetFiles(Path.Combine(run.Dir, "GPL", "Pv_cmd_server"))
+            Assert.Equal(8, files.Length)
+            Assert.All(files, Sub(f) Assert.Equal(File.ReadAllText(f), File.ReadAllText(Path.Combine(root, "GPL", "Pv_cmd_server", Path.GetFileName(f)))))
+            Dim point As TextBox = RunningProgram.Member(Of TextBox)(RunningProgram.Member(Of Control)(wizard, "WzRobotCalSetup1"), "txtPicturePoint")
+            Dim robotX As Func(Of Double) = Function() CType(run.Main.Invoke(Function() wizard.GetRobotLoc(1)), FenmeTix.GplLoc).X
+            Assert.Equal("0,0,0,0,0,0", point.Text)
+            JogX()
+            Dim recorded As Double = robotX()
+            Assert.True(recorded > 0)
+            ClickYes(wizard, "btnRecord")
+            Assert.Equal(recorded & ",0,0,0,0,0", point.Text)
+            JogX()
+            Assert.True(robotX() > recorded)
+            ClickYes(wizard, "btnMove")
+            Assert.Equal(recorded, robotX())
+        Finally
+            Disconnect(wizard)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RobotCalibrationOfTheDiscGivesTheVisionToRobotTransform()
+        run.Click("SelectCamera3MenuItem")
+        Dim wizard As FenmeTix.dlgCamCalUpward = Connected("RobotAreaMountedMenuItem")
+        Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
+        Try
+            Dim camera As ObmeRel.CamImage = RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI")
+            run.Main.Invoke(Sub()
+                                Dim window As FenmeTix.ObmeRelInterface.IVisionTool = RunningProgram.GlobalValue(Of FenmeTix.ObmeRelInterface.IVisionTool)("vsCurrentTool")
+                                window.xPos = 320 : window.yPos = 240 : window.width = 400 : window.height = 320
+                                CallByName(RunningProgram.Member(Of Object)(wizard, "Wizard1"), "SelectedPage", CallType.Let, RunningProgram.Member(Of Object)(wizard, "pgVacuum3"))
+                            End Sub)
+            ' The camera reads its pictures in turn: the calibration's come after the black one.
+            Do
+                run.Click("FileAquireMenuItem")
+            Loop Until CInt(run.Main.Invoke(Function() camera.ReadPoint(2, 2))) = 0
+            run.Main.Invoke(Sub() RunningProgram.Member(Of Button)(wizard, "btnAutoCal").PerformClick())
+            Assert.Contains("All four points are set", RunningProgram.Member(Of TextBox)(wizard, "txtAutoCalStatus").Text)
+            ' Compute saves it; reset, the calibration configuration loads it again for camera 3.
+            Dim saved As String = Path.Combine(run.Dir, "robotcal.dat")
+            run.Answers.Enqueue(saved)
+            run.Main.Invoke(Sub()
+                                CallByName(RunningProgram.Member(Of Object)(wizard, "Wizard1"), "SelectedPage", CallType.Let, RunningProgram.Member(Of Object)(wizard, "pgComputeRob"))
+                                RunningProgram.Member(Of Button)(wizard, "btnComputeRobCal").PerformClick()
+                            End Sub)
+            run.Main.Invoke(Sub() reset.Invoke(Nothing, {3}))
+            run.Answers.Enqueue(New Action(Of FenmeTix.dlgCameraCal)(Sub(f) f.BeginInvoke(New Action(AddressOf RunningProgram.Member(Of Button)(f, "btnSelect3").PerformClick))))
+            run.Answers.Enqueue(saved)
+            run.Answers.Enqueue(New Action(Of FenmeTix.dlgCameraCal)(Sub(f) RunningProgram.Member(Of Button)(f, "btnDone").PerformClick()))
+            run.Click("FileCalibrationConfigMenuItem")
+            Assert.Equal(1, CInt(RunningProgram.GlobalValue(Of Array)("VsCalType").GetValue(3)))
+            Dim calibration As ObmeRel.RobotVisionCalib = RunningProgram.GlobalValue(Of ObmeRel.RobotVisionCalib())("vsRobotCalibI")(3)
+            Dim robot(2) As Double
+            calibration.TransPt(calibration.VisionToRobotTrans, {400.0, 200.0, 0.0}, robot)
+            Assert.Equal((400 - 320) / 1.5, robot(0), 0.1)
+            Assert.Equal((240 - 200) / 1.5, robot(1), 0.1)
+        Finally
+            Disconnect(wizard)
+            run.Main.Invoke(Sub() reset.Invoke(Nothing, {3}))
+            run.Click("SelectCamera1MenuItem")
+        End Try
     End Sub
 End Class

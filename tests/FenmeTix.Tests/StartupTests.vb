@@ -33,6 +33,12 @@ Public Class RunningProgram
             File.Copy(f, Path.Combine(Dir, "layouts", Path.GetFileName(f)))
         Next
         File.WriteAllText(Path.Combine(Dir, "Preferences.vpr"), "*cameratype," & CInt(ObmeRel.VisionEnviron.AcquireHardware.ACQUIRE_DIRECT_SHOW) & vbCrLf)
+        ' Beside the program: the controller's command-server project, and the camera stand-in's
+        ' pictures with a third camera that shows a robot calibration's disc.
+        FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GPL"), Path.Combine(Dir, "GPL"))
+        FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "camera"), Path.Combine(Dir, "camera"))
+        CalibrationTests.DrawDiscPictures(Directory.CreateDirectory(Path.Combine(Dir, "camera", "cam3")).FullName)
+        Environment.SetEnvironmentVariable("OBMEREL_CAMERA_FOLDER", Path.Combine(Dir, "camera"))
         Directory.SetCurrentDirectory(Dir)
         program = New Thread(Sub() GetType(FenmeTix.a).Assembly.EntryPoint.Invoke(Nothing, Nothing))
         program.SetApartmentState(ApartmentState.STA)
