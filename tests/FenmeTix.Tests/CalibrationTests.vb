@@ -148,7 +148,7 @@ Public Class CalibrationTests
     End Sub
 
     ' Jogs the robot in X as the jog window does while its + button is held for one heartbeat (its
-    ' buttons' handlers are raised as the mouse raises them: the window may be a tab not in front).
+    ' buttons' events are raised as the mouse raises them).
     Private Sub JogX()
         Dim jog As Control = run.Get(Of Control)("vsJog")
         Dim axes As ListBox = RunningProgram.Member(Of ListBox)(jog, "lbSelectAxis")
