@@ -95,7 +95,8 @@ namespace ObmeRel
 
         /// <summary>
         /// A location (x, y, z and yaw, pitch, roll in degrees) through the transform: the point as
-        /// TransPt maps it, the yaw turned by the transform's rotation.
+        /// TransPt maps it; the vision angle (index 0), turned by the transform's rotation, comes out
+        /// as the robot's roll (index 2).
         /// </summary>
         public int TransLoc(double[,] dTrans, double[] dInXyz, double[] dInTheta, double[] dOutXyz, double[] dOutTheta)
         {
@@ -109,7 +110,7 @@ namespace ObmeRel
             {
                 dOutTheta[i] = dInTheta[i];
             }
-            dOutTheta[0] = dInTheta[0] + dTurn;
+            dOutTheta[2] = dInTheta[0] + dTurn;
             return 0;
         }
 

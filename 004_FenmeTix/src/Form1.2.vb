@@ -284,7 +284,7 @@ Partial Public Class a
                     status = rCal.SaveStatus
                     'save robot transformation if it exists
                     Dim fn As String = rCal.FileName
-                    Dim sa() As String = fn.Split("\")
+                    Dim sa() As String = fn.Split("\"c, "/"c)
                     Dim lsa As String = sa(sa.Length - 1)
                     Dim sb() As String = lsa.Split(".")
                     Dim TRfn = ""

@@ -813,7 +813,7 @@ Module ModuleGlobal
         Dim i As Integer
 
         Try
-            Parse = Path.Split("\")
+            Parse = Path.Split("\"c, "/"c)
             'this should be a filename dir1.dir2..\filename.txt
             parsefile = Parse(Parse.Length - 1).Split(".")
             'In the example we have  Parse(Parse.Length-1) = test.bmp
@@ -825,7 +825,7 @@ Module ModuleGlobal
 
             strExt = parsefile(1)
 
-            ' Stops before the last element, which is the file name. A path without a backslash
+            ' Stops before the last element, which is the file name. A path without a separator
             ' gives PathOnly "".
             For i = 0 To Parse.Length - 2
                 retpath = retpath & Parse(i) & "\"

@@ -252,7 +252,7 @@ Partial Public Class a
             Case InStr(SystemObject.ToLower, "project") = 1
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
                     If vsCurrentProject.Length <> 0 Then
-                        directories = vsCurrentProject.Split("\"c)
+                        directories = vsCurrentProject.Split("\"c, "/"c)
                         value = directories((directories.Length - 1))
                     Else
                         value = "*Untitled*"

@@ -169,11 +169,11 @@ Partial Public Class Vs
         End Function
 
         ''' <summary>
-        ''' Splits on backslash only. "C:\img\a.png" gives "a.png", a path ending in "\" gives
-        ''' "", and a path without backslashes comes back whole.
+        ''' Splits on backslash or slash. "C:\img\a.png" gives "a.png", a path ending in "\" gives
+        ''' "", and a path without either comes back whole.
         ''' </summary>
         Private Function GetFileFromPath(ByVal Path As String) As String
-            Dim pathArray As String() = Path.Split("\")
+            Dim pathArray As String() = Path.Split("\"c, "/"c)
             If pathArray.Length > 0 Then
                 Return pathArray(pathArray.Length - 1)
             Else

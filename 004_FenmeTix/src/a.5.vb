@@ -682,6 +682,7 @@ Partial Public Class a
                 ' resolved by name at run time. The Double values are converted to the
                 ' property types during that call.
                 Dim mCal As Object
+                vsGraphics = vsWindow1.vsPanel.CreateGraphics()
                 If TType = ObmeRelInterface.ToolType.VsAreaCalibration Then
                     mCal = New Vs.AreaCalibration(vsCamI, vsGraphics)
                 Else

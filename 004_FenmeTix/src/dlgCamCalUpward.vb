@@ -620,7 +620,7 @@ Public Class dlgCamCalUpward
                 PVCalibLoadStore = New CalibLoadStore
 
                 'Split the path into its directory and the base file name
-                TCString = fName.Split("\"c)
+                TCString = fName.Split("\"c, "/"c)
                 ' The file name is cut at its first dot. For example, "C:\Cal\cam1.v2.dat" gives
                 ' the directory "C:\Cal\" and the base name "cam1", and is saved as
                 ' "C:\Cal\cam1.dat" and "C:\Cal\cam1.tmx".

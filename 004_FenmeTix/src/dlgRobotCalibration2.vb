@@ -358,7 +358,7 @@ Public Class dlgRobotCalibration2
       Dim fplit() As String
       ' Example: "C:\cal\cam1.dat" gives fPath "C:\cal\" and fName "cam1". A name with extra dots,
       ' such as "cam1.v2.dat", keeps only "cam1". The extension is always forced to .dat.
-      fplit = filenamePath.Split("\"c)
+      fplit = filenamePath.Split("\"c, "/"c)
       Dim fNameExt() As String = fplit(fplit.Length - 1).Split("."c)
       Dim fPath As String = ""
       Dim fName As String = fNameExt(0)

@@ -92,14 +92,16 @@ Public Class RemoteTests
     <Fact>
     Public Sub RemoteArmCalibrationFromFourPointPairsGivesRobotCoordinates()
         OpenSample()
-        ' Four image points and the robot's positions there: 0.1 mm a pixel, pixel (100,100) at (10,20).
+        ' Four image points and the robot's positions there: 0.2 mm a pixel, pixel (100,100) at (10,20),
+        ' the image turned a quarter turn.
         Dim r As String() = Ask(1450, "property set camcal.camera 1", "property set camcal.robcalvispos 100,100,500,100,500,400,100,400",
-                                "property set camcal.robcalpos 10,20,0,50,20,0,50,50,0,10,50,0", "property get camcal.executearmcal", "run inspect", "getresults inspect 1")
+                                "property set camcal.robcalpos 10,20,0,10,100,0,-50,100,0,-50,20,0", "property get camcal.executearmcal", "run inspect", "getresults inspect 1")
         Assert.Equal("0 ", r(3))
         Dim part As FenmeTix.Vs.VisionResult = Found()(0)
-        Dim robot As Single() = r(5).Split(" "c).Skip(1).Take(2).Select(Function(v) CSng(v)).ToArray()
-        Assert.Equal(10 + (part.Xpos - 100) * 0.1, robot(0), 3)
-        Assert.Equal(20 + (part.Ypos - 100) * 0.1, robot(1), 3)
+        Dim robot As Single() = r(5).Split(" "c).Select(Function(v) CSng(Val(v))).ToArray()
+        Assert.Equal(10 - (part.Ypos - 100) * 0.2, robot(1), 3)
+        Assert.Equal(20 + (part.Xpos - 100) * 0.2, robot(2), 3)
+        Assert.Equal(part.Theta + 90, robot(6), 3)
         Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Click("FileBlankProjectMenuItem")

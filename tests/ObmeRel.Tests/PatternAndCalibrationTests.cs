@@ -116,7 +116,7 @@ public class PatternAndCalibrationTests : IDisposable
         Assert.Equal(0, calib.TransLoc(calib.VisionToRobotTrans, new double[] { 4, 6, 0 }, new double[] { 5, 0, 0 }, xyz, theta));
         Assert.Equal(294, xyz[0], 6);
         Assert.Equal(54, xyz[1], 6);
-        Assert.Equal(95, theta[0], 6);
+        Assert.Equal(95, theta[2], 6);
         double[] back = new double[3];
         calib.TransPt(calib.RobotToVisionTrans, xyz, ref back);
         Assert.Equal(4, back[0], 6);
