@@ -33,6 +33,21 @@ Public Class CalibrationTests
         ' spacing on the target page, then Compute on the camera page (the threshold page between
         ' would take a new picture), which saves the calibration.
         run.Click("CameraOnlyMenuItem")
+        ' The wizard's window is drawn on the picture: with the wizard moved off it, a point of its
+        ' top edge is red on the screen.
+        run.Main.Invoke(Sub() run.Get(Of Form)("calWizard").Location = New Point(0, Screen.PrimaryScreen.Bounds.Bottom - 50))
+        Thread.Sleep(1000)
+        Dim panel As Control = RunningProgram.Member(Of Control)(RunningProgram.GlobalValue(Of Object)("vsWindow1"), "vsPanel")
+        Dim edge As Integer() = CType(run.Main.Invoke(
+            Function()
+                Dim cal As FenmeTix.ObmeRelInterface.IVisionTool = RunningProgram.GlobalValue(Of FenmeTix.ObmeRelInterface.IVisionTool)("vsCurrentTool")
+                Dim outline As Rectangle = CType(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("RectangleVis2PC").Invoke(Nothing, {CDbl(cal.xPos), CDbl(cal.yPos), CDbl(cal.width), CDbl(cal.height)}), Rectangle)
+                Using shot As New Bitmap(1, 5), g As Graphics = Graphics.FromImage(shot)
+                    g.CopyFromScreen(panel.PointToScreen(New Point(outline.X + outline.Width \ 4, outline.Y - 2)), Point.Empty, shot.Size)
+                    Return Enumerable.Range(0, 5).Select(Function(y) shot.GetPixel(0, y).ToArgb()).ToArray()
+                End Using
+            End Function), Integer())
+        Assert.Contains(Color.Red.ToArgb(), edge)
         Dim saved As String = Path.Combine(run.Dir, "cam1cal.dat")
         run.Answers.Enqueue(saved)
         run.Main.Invoke(
@@ -215,6 +230,7 @@ Public Class CalibrationTests
                                 CallByName(RunningProgram.Member(Of Object)(wizard, "Wizard1"), "SelectedPage", CallType.Let, RunningProgram.Member(Of Object)(wizard, "pgComputeRob"))
                                 RunningProgram.Member(Of Button)(wizard, "btnComputeRobCal").PerformClick()
                             End Sub)
+            Assert.True(File.Exists(Path.ChangeExtension(saved, "tmx")))
             run.Main.Invoke(Sub() reset.Invoke(Nothing, {3}))
             run.Answers.Enqueue(New Action(Of FenmeTix.dlgCameraCal)(Sub(f) f.BeginInvoke(New Action(AddressOf RunningProgram.Member(Of Button)(f, "btnSelect3").PerformClick))))
             run.Answers.Enqueue(saved)

@@ -14,7 +14,8 @@ End Class
 Public Class RunningProgram
     Implements IDisposable
     Public Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fenmetix" & Guid.NewGuid().ToString("N"))
+    ' A dot in the folder's name, as in a temporary folder's, which the program's path splits pass.
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fenmetix." & Guid.NewGuid().ToString("N"))
     Public Main As Form
     ' What the user gives the next dialogs that ask for text, in turn: a string typed into their
     ' text boxes before OK (Open, Save, Protect), or an action done on a dialog of its type. Others are answered No.
