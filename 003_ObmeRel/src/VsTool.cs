@@ -1,6 +1,7 @@
 namespace ObmeRel
 {
     // VsTool Rect Structure
+    [System.Serializable]
     public struct vbVsToolRect
     {
         /// <summary>

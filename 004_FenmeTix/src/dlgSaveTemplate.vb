@@ -12,7 +12,7 @@ Public Class dlgSaveTemplate
         MyBase.New()
         Me.Text = "Save Application Template"
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.ClientSize = New Size(440, 300)
+        Me.ClientSize = New Size(440, 320)
         Dim y As Integer = 8
         For Each pair As Object() In New Object()() {New Object() {"File:", txtFile, 22}, New Object() {"Description:", txtDescription, 60}, New Object() {"Wizard steps, one a line (title|type|tool|description):", txtSteps, 120}}
             Dim lbl As New Label
@@ -33,11 +33,11 @@ Public Class dlgSaveTemplate
         Dim btnOK As New Button
         btnOK.Text = "OK"
         btnOK.DialogResult = DialogResult.OK
-        btnOK.SetBounds(270, 268, 75, 24)
+        btnOK.SetBounds(270, 288, 75, 24)
         Dim btnCancel As New Button
         btnCancel.Text = "Cancel"
         btnCancel.DialogResult = DialogResult.Cancel
-        btnCancel.SetBounds(355, 268, 75, 24)
+        btnCancel.SetBounds(355, 288, 75, 24)
         Me.Controls.AddRange(New Control() {btnBrowse, btnOK, btnCancel})
         Me.CancelButton = btnCancel
     End Sub

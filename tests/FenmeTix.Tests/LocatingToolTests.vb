@@ -140,6 +140,16 @@ Public Class LocatingToolTests
         Assert.Equal(80.0, moved.Xpos - at.Xpos, 0)
         Assert.Equal(40.0, moved.Ypos - at.Ypos, 0)
         Assert.Equal(0.0, moved.Theta, 0)
+        ' Saved with its project and opened again, the trained finder finds the part as before.
+        Dim file As String = Path.Combine(run.Dir, "finder.pvp")
+        run.Answers.Enqueue(file)
+        run.Click("FileSaveAsMenuItem")
+        run.Click("FileBlankProjectMenuItem")
+        run.Answers.Enqueue(file)
+        run.Click("FileLoadVisionToolsMenuItem")
+        Dim again As FenmeTix.Vs.VisionResult = RunTool("loc").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
+        Assert.Equal(moved.Xpos, again.Xpos, 1)
+        Assert.Equal(moved.Ypos, again.Ypos, 1)
         run.Click("FileBlankProjectMenuItem")
     End Sub
     <Fact>
