@@ -377,6 +377,31 @@ Public Class dlgCamCalUpward
         End If
     End Function
     ''' <summary>
+    ''' The camera's calibration type is the kind of calibration the wizard makes (Upward otherwise).
+    ''' </summary>
+    Private Sub SetCamCalType()
+        Select Case localCalObject.vsCalType
+            Case Vs.RobotCalibration.CalType.CameraAboveRobot
+                VsCalType(vsCamNum) = VsCalTypes.VsArea
+
+            Case Vs.RobotCalibration.CalType.CameraOnly
+                VsCalType(vsCamNum) = VsCalTypes.VsCameraOnly
+
+            Case Vs.RobotCalibration.CalType.CameraOnRobot
+                VsCalType(vsCamNum) = VsCalTypes.VsArm
+
+            Case Vs.RobotCalibration.CalType.CameraUpstream
+                VsCalType(vsCamNum) = VsCalTypes.VsUpStream
+
+            Case Vs.RobotCalibration.CalType.CameraManual
+                VsCalType(vsCamNum) = VsCalTypes.VsManual
+
+            Case Else
+                VsCalType(vsCamNum) = VsCalTypes.VsUpward
+        End Select
+    End Sub
+
+    ''' <summary>
     ''' Only the CameraOnly type saves here. After a successful save it jumps to pgFinal, and if the
     ''' save dialog is cancelled the wizard stays on this page.
     ''' </summary>
@@ -386,23 +411,7 @@ Public Class dlgCamCalUpward
         Err = CamCalMMtoPixel()
         If Err = False Then
             If localCalObject.vsCalType = Vs.RobotCalibration.CalType.CameraOnly Then
-                Select Case localCalObject.vsCalType
-                    Case Vs.RobotCalibration.CalType.CameraAboveRobot
-                        VsCalType(vsCamNum) = VsCalTypes.VsArea
-
-                    Case Vs.RobotCalibration.CalType.CameraOnly
-                        VsCalType(vsCamNum) = VsCalTypes.VsCameraOnly
-
-                    Case Vs.RobotCalibration.CalType.CameraOnRobot
-                        VsCalType(vsCamNum) = VsCalTypes.VsArm
-
-                    Case Vs.RobotCalibration.CalType.CameraUpstream
-                        VsCalType(vsCamNum) = VsCalTypes.VsUpStream
-
-                    Case Vs.RobotCalibration.CalType.CameraManual
-                        VsCalType(vsCamNum) = VsCalTypes.VsManual
-
-                End Select
+                SetCamCalType()
                 ' FileSave returns True when the user cancels or the save throws.
                 Dim ret As Boolean = FileSave()
                 RaiseEvent vsToolChanged()
@@ -1259,19 +1268,7 @@ Public Class dlgCamCalUpward
         End If
         vsRobTransI(vsCamNum) = RobTrans
         vsRobotCalibI(vsCamNum) = RobCal
-        ' The camera's calibration type is the kind of calibration the wizard makes.
-        Select Case localCalObject.vsCalType
-            Case Vs.RobotCalibration.CalType.CameraAboveRobot
-                VsCalType(vsCamNum) = VsCalTypes.VsArea
-            Case Vs.RobotCalibration.CalType.CameraOnRobot
-                VsCalType(vsCamNum) = VsCalTypes.VsArm
-            Case Vs.RobotCalibration.CalType.CameraUpstream
-                VsCalType(vsCamNum) = VsCalTypes.VsUpStream
-            Case Vs.RobotCalibration.CalType.CameraManual
-                VsCalType(vsCamNum) = VsCalTypes.VsManual
-            Case Else
-                VsCalType(vsCamNum) = VsCalTypes.VsUpward
-        End Select
+        SetCamCalType()
         txtResults.AppendText("RMS = " & RobCal.RMS & vbNewLine)
         txtResults.AppendText("MaxError = " & RobCal.MaxError & vbNewLine)
         Return 0
