@@ -9,7 +9,13 @@ status=0
 # The main program reads a first argument without a dash as its instance number, so the tests are
 # reached through a path that has one.
 ln -sfn "$PWD" /tmp/vision-tests
+# Mono's runner can hang as it unloads the tests' domain after they ran (its timer thread, aborted
+# while sorting, ends the process from inside the unload): a run that hangs is run once more.
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
-  xvfb-run -a mono "$runner" "/tmp/vision-tests/$dll" -noshadow || status=1
+  for try in 1 2; do
+    rc=0; timeout 900 xvfb-run -a mono "$runner" "/tmp/vision-tests/$dll" -noshadow || rc=$?
+    [ $rc -ne 124 ] && break
+  done
+  [ $rc -eq 0 ] || status=1
 done
 exit $status

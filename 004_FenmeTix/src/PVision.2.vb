@@ -312,7 +312,7 @@ Partial Public Class a
                                     Me.NotifyIcon1_MouseDown(New Object, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
                                 End If
                             End If
-                            Me.FormBorderStyle = FormBorderStyle.Sizable
+                            If Me.FormBorderStyle <> FormBorderStyle.Sizable Then Me.FormBorderStyle = FormBorderStyle.Sizable
                             Me.tbMain.Visible = True
                             Me.StatusBarMain.Visible = True
                             Me.Menu = MainMenu1

@@ -220,7 +220,7 @@ Module VsGlobal
         Dim admin As String
         Dim count As Integer
 
-        delim(0) = "\"c
+        delim = New Char() {"\"c, "/"c}
 
         strArr = tString.Split(delim)
 
@@ -238,7 +238,7 @@ Module VsGlobal
         Dim delim() As Char = New Char(0) {}
         Dim admin As String
 
-        delim(0) = "\"c
+        delim = New Char() {"\"c, "/"c}
 
         strArr = tString.Split(delim)
 
@@ -919,7 +919,7 @@ TryCalibAgain:
 
         Try
 
-            delim(0) = "\"c
+            delim = New Char() {"\"c, "/"c}
 
             Dim strs As String() = inputStr.Split(delim)
             Dim i As Integer

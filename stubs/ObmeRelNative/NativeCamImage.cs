@@ -15,7 +15,7 @@ namespace ObmeRel
         /// <summary>A file name as the program writes it (backslashes) on this machine.</summary>
         public static string LocalPath(string file)
         {
-            if (file == null || Path.DirectorySeparatorChar == '\\' || File.Exists(file)) return file;
+            if (file == null || Path.DirectorySeparatorChar == '\\') return file;
             return file.Replace('\\', '/');
         }
 

@@ -144,12 +144,23 @@ Public Class LocatingToolTests
         Dim file As String = Path.Combine(run.Dir, "finder.pvp")
         run.Answers.Enqueue(file)
         run.Click("FileSaveAsMenuItem")
+        ' The finder's template and its picture stand beside the project.
+        Assert.True(IO.File.Exists(Path.Combine(run.Dir, "finder_loc_1.tp")))
+        Assert.True(IO.File.Exists(Path.Combine(run.Dir, "finder_loc_1.bmp")))
         run.Click("FileBlankProjectMenuItem")
         run.Answers.Enqueue(file)
         run.Click("FileLoadVisionToolsMenuItem")
         Dim again As FenmeTix.Vs.VisionResult = RunTool("loc").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
         Assert.Equal(moved.Xpos, again.Xpos, 1)
         Assert.Equal(moved.Ypos, again.Ypos, 1)
+        ' Taught again on the moved part (its accuracy set in the grid), the template keeps that
+        ' picture as its original, which its Original button loads.
+        Dim template As FenmeTix.Vs.FinderTemplate = CType(Tool("loc"), FenmeTix.Vs.Finder).Templates(0)
+        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(template)("Accuracy").SetValue(template, template.Accuracy))
+        RunTool("loc")
+        LoadL(New Point(290, 270))
+        run.Main.Invoke(Sub() template.SetToolButton(run.Main, 1))
+        Assert.InRange(CInt(run.Main.Invoke(Function() RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI").ReadPoint(375, 280))), 200, 255)
         run.Click("FileBlankProjectMenuItem")
     End Sub
     <Fact>

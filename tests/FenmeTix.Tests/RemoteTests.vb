@@ -47,6 +47,7 @@ Public Class RemoteTests
     <Fact>
     Public Sub RemoteServerRunsAProcessAndAnswersAllItsResultsAndAProperty()
         OpenSample()
+        Dim height As Integer = CInt(run.Main.Invoke(Function() run.Main.Height))
         Dim r As String() = Ask(1450, "run inspect", "getallresults inspect", "property set parts.xpos 310", "property get parts.xpos", "jump")
         Dim parts As FenmeTix.Vs.VisionResult() = Found()
         Assert.Equal($"0 {parts.Length}", r(0))
@@ -55,6 +56,10 @@ Public Class RemoteTests
         Assert.StartsWith($"0 1 0 {CSng(parts(0).Xpos)} {CSng(parts(0).Ypos)} ", r(1))
         Assert.Equal("0 310", r(3))
         Assert.StartsWith("-4090", r(4))
+        ' Each closed connection ends a full-screen display; the window keeps its size.
+        Ask(1450, "help")
+        Thread.Sleep(1000)
+        Assert.Equal(height, CInt(run.Main.Invoke(Function() run.Main.Height)))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 

@@ -75,6 +75,7 @@ Public Class RunningProgram
                 If action IsNot Nothing AndAlso Not action.GetType().GetMethod("Invoke").GetParameters()(0).ParameterType.IsInstanceOfType(f) Then answer = Nothing
                 If answer IsNot Nothing AndAlso (action IsNot Nothing OrElse (ok IsNot Nothing AndAlso boxes.Length > 0)) Then
                     Answers.TryDequeue(answer)
+                    Dim thumbnails As Object = Nothing
                     f.Invoke(Sub()
                                  If action IsNot Nothing Then
                                      action.DynamicInvoke(f)
@@ -83,8 +84,16 @@ Public Class RunningProgram
                                  For Each box As Control In boxes
                                      box.Text = CStr(answer)
                                  Next
+                                 ' The dialog's thumbnail thread hands each thumbnail over holding
+                                 ' the lock with which the dialog's close stops it: taken from the
+                                 ' dialog, it is stopped from here instead.
+                                 For Each view As Control In Controls(f).Where(Function(c) c.GetType().Name = "MWFFileView")
+                                     thumbnails = view.GetType().GetField("thumbCreator", Flags).GetValue(view)
+                                     view.GetType().GetField("thumbCreator", Flags).SetValue(view, Nothing)
+                                 Next
                                  ok.PerformClick()
                              End Sub)
+                    If thumbnails IsNot Nothing Then thumbnails.GetType().GetMethod("Stop").Invoke(thumbnails, Nothing)
                 ElseIf answer Is Nothing OrElse boxes.Length = 0 Then
                     f.BeginInvoke(Sub()
                                       Messages.Add(f.Text & ": " & String.Join(" ", Controls(f).Select(Function(c) c.Text)))
