@@ -18,7 +18,8 @@ Public Class PropertyControl
             Dim bColor() As System.Drawing.Color = Nothing
             Dim bFont() As System.Drawing.Color = Nothing
             vsCurrentTool.GetToolButtons(sLabels, bEnabled, bColor, bFont)
-            If sLabels Is Nothing Then Exit Sub
+            ' A tool with no buttons shows none, and still goes into the grid and name box.
+            If sLabels Is Nothing Then sLabels = New String() {}
 
             ' Docking runs from the back of the z-order to the front. This order stacks the name
             ' box first, then panels 1 to 5 from the top down, and leaves the grid to fill

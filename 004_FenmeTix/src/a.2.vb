@@ -296,8 +296,10 @@ Partial Public Class a
         '
         'tbAcquire
         '
+        Me.tbAcquire.DropDownMenu = Me.cmGainOffset
         Me.tbAcquire.ImageIndex = 5
         Me.tbAcquire.Name = "tbAcquire"
+        Me.tbAcquire.Style = System.Windows.Forms.ToolBarButtonStyle.DropDownButton
         Me.tbAcquire.Tag = "FileAcquireImage"
         Me.tbAcquire.ToolTipText = "Take a new picture with currently selected camera"
         '

@@ -1,12 +1,11 @@
 ''' <summary>
-''' Lists the application templates of a folder; the chosen file and the prefix for the names of
-''' the tools the wizard builds are read after OK.
+''' Lists the application templates of a folder; the chosen file is read after OK. The wizard's
+''' tools keep the template's names, so the prefix is empty.
 ''' </summary>
 Public Class dlgLoadTemplate
     Inherits System.Windows.Forms.Form
 
     Private lstFiles As New ListBox
-    Private txtPrefix As New TextBox
     Public VsFolder As String = ""
 
     Public Sub New()
@@ -14,11 +13,7 @@ Public Class dlgLoadTemplate
         Me.Text = "Build Application Using Wizard"
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.ClientSize = New Size(360, 300)
-        lstFiles.SetBounds(10, 10, 340, 210)
-        Dim lbl As New Label
-        lbl.Text = "Tool name prefix:"
-        lbl.SetBounds(10, 232, 110, 16)
-        txtPrefix.SetBounds(125, 229, 225, 22)
+        lstFiles.SetBounds(10, 10, 340, 245)
         Dim btnOK As New Button
         btnOK.Text = "OK"
         btnOK.DialogResult = DialogResult.OK
@@ -27,7 +22,7 @@ Public Class dlgLoadTemplate
         btnCancel.Text = "Cancel"
         btnCancel.DialogResult = DialogResult.Cancel
         btnCancel.SetBounds(275, 266, 75, 24)
-        Me.Controls.AddRange(New Control() {lstFiles, lbl, txtPrefix, btnOK, btnCancel})
+        Me.Controls.AddRange(New Control() {lstFiles, btnOK, btnCancel})
         Me.AcceptButton = btnOK
         Me.CancelButton = btnCancel
     End Sub
@@ -51,7 +46,7 @@ Public Class dlgLoadTemplate
 
     Public ReadOnly Property vsGetPrefix() As String
         Get
-            Return txtPrefix.Text
+            Return ""
         End Get
     End Property
 End Class

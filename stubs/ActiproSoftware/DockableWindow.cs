@@ -59,8 +59,8 @@ namespace ActiproSoftware.DockableWindow
         }
 
         public string Key { get; }
-        // Shown, and the selected tab of its group.
-        public bool Active => manager.ShownOn(Side) == this;
+        // Open in its group, whether or not its tab is in front.
+        public bool Active => Page.Parent != null;
         public void Activate() => manager.Place(this, Side, true, true);
         public void Hide() => manager.Place(this, Side, false, false);
     }
@@ -240,7 +240,7 @@ namespace ActiproSoftware.DockableWindow
         {
             var lines = new List<string> { Header };
             // The selected window of each side comes last, so that a load selects it again.
-            foreach (var w in ToolWindows.Cast<DWToolWindow>().OrderBy(t => t.Active))
+            foreach (var w in ToolWindows.Cast<DWToolWindow>().OrderBy(t => ShownOn(t.Side) == t))
             {
                 var panel = groups[w.Side].Panel;
                 int size = w.Side == DockStyle.Left || w.Side == DockStyle.Right ? panel.Width : panel.Height;

@@ -92,7 +92,7 @@ Public Class ProjectTests
         Assert.Equal("127.0.0.1", RunningProgram.GlobalValue(Of String)("IpAddress"))
 
         Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
-        Dim shown As Func(Of String()) = Function() CType(run.Main.Invoke(Function() dwm.ToolWindows.Cast(Of ActiproSoftware.DockableWindow.DWToolWindow).Where(Function(w) w.Active).Select(Function(w) w.Key).ToArray()), String())
+        Dim shown As Func(Of String()) = Function() CType(run.Main.Invoke(Function() dwm.ToolWindows.Cast(Of ActiproSoftware.DockableWindow.DWToolWindow).Where(Function(w) w.Active).Select(Function(w) w.Key).OrderBy(Function(k) k).ToArray()), String())
         Dim edit As String() = shown()
         Dim layout As String = Path.Combine(run.Dir, "mine.lyt")
         run.Answers.Enqueue(layout)

@@ -239,6 +239,32 @@ Public Class StartupTests
         File.Delete(stored)
     End Sub
 
+    ' The camera buffer as the image window paints it, at the middle of the picture.
+    Private Function Painted() As Integer
+        Dim panel As Control = RunningProgram.Member(Of Control)(RunningProgram.GlobalValue(Of Object)("vsWindow1"), "vsPanel")
+        Return CInt(run.Main.Invoke(Function()
+                                        Using b As New System.Drawing.Bitmap(panel.Width, panel.Height)
+                                            panel.DrawToBitmap(b, New System.Drawing.Rectangle(0, 0, b.Width, b.Height))
+                                            Return b.GetPixel(b.Width \ 2, b.Height \ 2).R
+                                        End Using
+                                    End Function))
+    End Function
+
+    <Fact>
+    Public Sub AcquireButtonsMenuShowsTheCameraBufferAgain()
+        run.Click("SelectCamera1MenuItem")
+        Dim other As ObmeRel.CamImage = RunningProgram.GlobalValue(Of ObmeRel.CamImage())("vsCamBuffer")(2)
+        run.Main.Invoke(Sub()
+                            Camera().Fill(255)
+                            other.Fill(0)
+                            RunningProgram.GlobalValue(Of ObmeRel.VisionEnviron)("vsEnv").Display(other.oCamImage, 0, -1)
+                        End Sub)
+        Assert.Equal(0, Painted())
+        Dim menu As Menu = run.Get(Of ToolBarButton)("tbAcquire").DropDownMenu
+        run.Main.Invoke(Sub() menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Refresh Camera Buffer").PerformClick())
+        Assert.Equal(255, Painted())
+    End Sub
+
     <Fact>
     Public Sub SelectedCameraAcquiresItsOwnImage()
         run.Click("SelectCamera2MenuItem")
