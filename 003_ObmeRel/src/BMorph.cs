@@ -118,16 +118,22 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose(bool p)
         {
+            if (ptBMorph == null)
+            {
+                return;
+            }
             if (p == true)
             {
                 // vsDispose must precede free, because it still uses the struct.
                 vsDispose(ptBMorph);
                 free(ptBMorph);
+                ptBMorph = null;
             }
             else
             {
                 // The false path only frees the struct memory.
                 FreeBMorph();
+                ptBMorph = null;
             }
         }
 
