@@ -134,8 +134,10 @@ namespace ObmeRel
             }
             else // real dispose
             {
+                if (ptClearGrip == null) return;
                 Module1.vsDispose(ptClearGrip);
                 Module1.free(ptClearGrip);
+                ptClearGrip = null;
             }
         }
 
