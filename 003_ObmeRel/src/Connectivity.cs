@@ -270,8 +270,12 @@ namespace ObmeRel
             }
             else // real dispose
             {
-                Module1.vsDispose(ptConnEnv);
-                Module1.free(ptConnEnv);
+                if (ptConnEnv != null)
+                {
+                    Module1.vsDispose(ptConnEnv);
+                    Module1.free(ptConnEnv);
+                    ptConnEnv = null;
+                }
             }
         }
 
