@@ -161,10 +161,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (ptConvolve != null) // real dispose
             {
                 Module1.vsDispose(ptConvolve);
                 Module1.free(ptConvolve);
+                ptConvolve = null;
             }
         }
 
