@@ -134,10 +134,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (ptCopy != null) // real dispose
             {
                 Module1.vsDispose(ptCopy);
                 Module1.free(ptCopy);
+                ptCopy = null;
             }
         }
 
