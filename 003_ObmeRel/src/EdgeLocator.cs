@@ -188,12 +188,17 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptLocEdge == null)
+            {
+                return;
+            }
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
                 // finalizer path frees the block only.
                 Module1.vsDispose(ptLocEdge);
                 Module1.free(ptLocEdge);
+                ptLocEdge = null;
             }
             else
             {
