@@ -333,6 +333,10 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptFTemplate_priv == null)
+            {
+                return;
+            }
             if (disposing)
             {
                 Module1.vsDispose(ptFTemplate_priv);
@@ -342,6 +346,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptFTemplate_priv = null;
         }
 
         public void Dispose()
