@@ -182,6 +182,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptFitLine == null)
+                return;
             if (disposing)
             {
                 // vsDispose is given the struct before free releases it; the reverse order would
@@ -193,6 +195,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptFitLine = null;
         }
 
         public void Dispose()
