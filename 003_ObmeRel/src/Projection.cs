@@ -124,12 +124,14 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptProjection == null) return;
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
                 // finalizer path frees the block only.
                 Module1.vsDispose(ptProjection);
                 Module1.free(ptProjection);
+                ptProjection = null;
             }
             else
             {
