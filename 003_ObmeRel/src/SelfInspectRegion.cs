@@ -135,6 +135,10 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptSelfInspect == null)
+            {
+                return;
+            }
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
@@ -146,6 +150,7 @@ namespace ObmeRel
             {
                 this.FreeStructure();
             }
+            ptSelfInspect = null;
         }
         public void Dispose()
         {
