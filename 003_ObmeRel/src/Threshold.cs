@@ -110,12 +110,15 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptThreshold == null)
+                return;
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
                 // finalizer path frees the block only.
                 Module1.vsDispose(ptThreshold);
                 Module1.free(ptThreshold);
+                ptThreshold = null;
             }
             else
             {
