@@ -100,12 +100,15 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptTransform == null)
+                return;
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
                 // finalizer path frees the block only.
                 Module1.vsDispose(ptTransform);
                 Module1.free(ptTransform);
+                ptTransform = null;
             }
             else
             {
