@@ -186,6 +186,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptFitArc == null)
+                return;
             if (disposing)
             {
                 // vsDispose must run while the block is still allocated, so it comes before free.
@@ -196,6 +198,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptFitArc = null;
         }
 
         public void Dispose()

@@ -136,6 +136,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose(bool p)
         {
+            if (ptArithmetic == null)
+                return;
             if (p == true)
             {
                 // vsDispose reads the struct, so it must run before free releases that memory.
@@ -147,6 +149,7 @@ namespace ObmeRel
                 // The false path only frees the struct memory.
                 FreeArithmetic();
             }
+            ptArithmetic = null;
         }
 
         public void Dispose()

@@ -96,6 +96,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose(bool p)
         {
+            if (ptAutoGainOffset == null)
+                return;
             if (p == true)
             {
                 // vsDispose must precede free, because it still uses the struct.
@@ -107,6 +109,7 @@ namespace ObmeRel
                 // The false path only frees the struct memory.
                 FreeAutoGainOffset();
             }
+            ptAutoGainOffset = null;
         }
 
         public void Dispose()

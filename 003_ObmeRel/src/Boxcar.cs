@@ -101,10 +101,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (ptBoxcar != null) // real dispose
             {
                 Module1.vsDispose(ptBoxcar);
                 Module1.free(ptBoxcar);
+                ptBoxcar = null;
             }
         }
 

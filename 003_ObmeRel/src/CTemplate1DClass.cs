@@ -122,10 +122,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (pt1DTemplate != null) // real dispose
             {
                 Module1.vsDispose(pt1DTemplate);
                 Module1.free(pt1DTemplate);
+                pt1DTemplate = null;
             }
         }
 

@@ -125,10 +125,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (pt2DTemplate != null) // real dispose
             {
                 Module1.vsDispose(pt2DTemplate);
                 Module1.free(pt2DTemplate);
+                pt2DTemplate = null;
             }
         }
 

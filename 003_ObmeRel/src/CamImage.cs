@@ -348,9 +348,10 @@ namespace ObmeRel
         /// </summary>
         protected virtual unsafe void Dispose(bool p)
         {
-            if (p == true)
+            if (p == true && _oCamImage != null)
             {
                 vsDispose(_oCamImage);
+                _oCamImage = null;
             }
         }
 

@@ -97,10 +97,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (ptCorrelate != null) // real dispose
             {
                 Module1.vsDispose(ptCorrelate);
                 Module1.free(ptCorrelate);
+                ptCorrelate = null;
             }
         }
 

@@ -91,10 +91,11 @@ namespace ObmeRel
             {
                 ReleaseUnmanagedObject();
             }
-            else // real dispose
+            else if (ptCorrelate != null) // real dispose
             {
                 Module1.vsDispose(ptCorrelate);
                 Module1.free(ptCorrelate);
+                ptCorrelate = null;
             }
         }
 

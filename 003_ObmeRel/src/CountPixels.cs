@@ -137,6 +137,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptPixCntr == null)
+                return;
             if (disposing)
             {
                 // vsDispose must see the struct before free releases it; swapping the two would
@@ -148,6 +150,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptPixCntr = null;
         }
 
         public void Dispose()

@@ -160,6 +160,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptPixCntRot == null)
+                return;
             if (disposing)
             {
                 // vsDispose must run while the block is still allocated, so it comes before free.
@@ -170,6 +172,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptPixCntRot = null;
         }
 
         public void Dispose()

@@ -118,6 +118,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptEdgeFilter == null)
+                return;
             if (disposing)
             {
                 // vsDispose is given the struct before free releases it; the reverse order would
@@ -129,6 +131,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptEdgeFilter = null;
         }
 
         public void Dispose()

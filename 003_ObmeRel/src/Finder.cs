@@ -167,6 +167,8 @@ namespace ObmeRel
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions()]
         protected virtual unsafe void Dispose([MarshalAsAttribute(UnmanagedType.U1)] bool disposing)
         {
+            if (ptFinder == null)
+                return;
             if (disposing)
             {
                 // vsDispose is given the struct before free releases it; the reverse order would
@@ -178,6 +180,7 @@ namespace ObmeRel
             {
                 FreeNative();
             }
+            ptFinder = null;
         }
 
         public void Dispose()

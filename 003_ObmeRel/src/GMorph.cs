@@ -105,12 +105,15 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptGMorph == null)
+                return;
             // An explicit Dispose first lets the native side release what the structure holds,
             // then frees the block itself.
             if (disposing)
             {
                 Module1.vsDispose(ptGMorph);
                 Module1.free(ptGMorph);
+                ptGMorph = null;
             }
             else
             {

@@ -136,12 +136,15 @@ namespace ObmeRel
         [HandleProcessCorruptedStateExceptions]
         protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
+            if (ptHistogram == null)
+                return;
             if (disposing)
             {
                 // An explicit Dispose releases native internals before freeing the block. The
                 // finalizer path frees the block only.
                 Module1.vsDispose(ptHistogram);
                 Module1.free(ptHistogram);
+                ptHistogram = null;
             }
             else
             {

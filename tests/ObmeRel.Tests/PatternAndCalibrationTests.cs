@@ -66,6 +66,7 @@ public class PatternAndCalibrationTests : IDisposable
         finder = new Finder(blank.oCamImage, Rect(160, 120, 320, 240), 1, ref templates);
         finder.Find(1, templates);
         Assert.Equal(0, loaded.iNumResultPoints);
+        ToolTests.DisposeTwice(finder, template);
     }
 
     [Fact]

@@ -30,6 +30,16 @@ public class ToolTests : IDisposable
         return new vbVsToolRect { dCenter = new double[] { x, y }, dWidth = w, dHeight = h, dAngle = angle };
     }
 
+    // A second Dispose, as a using block after an explicit call makes, leaves the freed native block alone.
+    internal static void DisposeTwice(params IDisposable[] tools)
+    {
+        foreach (IDisposable tool in tools)
+        {
+            tool.Dispose();
+            tool.Dispose();
+        }
+    }
+
     [Fact]
     public void PixelStatisticsCountTheRectangle()
     {
@@ -53,6 +63,7 @@ public class ToolTests : IDisposable
         Assert.Equal(0, proj.DoIt());
         Assert.Equal(100, proj.iNumXData);
         Assert.Equal(60 * 220 + 20 * 30, proj.pwXProjData[50]);
+        DisposeTwice(count, rot, hist, proj);
     }
 
     [Fact]
@@ -89,6 +100,7 @@ public class ToolTests : IDisposable
         var smooth = new Convolve(cam.oCamImage, 7, Rect(100, 75, 200, 150), output.oCamImage);
         Assert.Equal(0, smooth.DoIt());
         Assert.Equal((220 * 6 + 30 * 3) / 9, output.ReadPoint(40, 60));
+        DisposeTwice(threshold, erode, diff, edges, copy, smooth, output);
     }
 
     [Fact]
@@ -118,6 +130,7 @@ public class ToolTests : IDisposable
         var missing = new LineFitter(cam.oCamImage) { tToolRect = Rect(160, 20, 30, 20) };
         Assert.NotEqual(0, missing.FitLine());
         Assert.Equal(LineFitter.ResultFlags.FITLINE_TOO_FEW_POINTS_FOR_FIT, missing.iResultFlags & LineFitter.ResultFlags.FITLINE_ERROR_MASK);
+        DisposeTwice(locator, line, arc);
     }
 
     [Fact]
@@ -149,6 +162,7 @@ public class ToolTests : IDisposable
         grip.dCenterX = 40;
         Assert.Equal(0, grip.DoIt());
         Assert.True(grip.iEdgeCount > 0);
+        DisposeTwice(blobs, grip);
 
         var geometry = new Geometry();
         double[] foot = new double[2];
