@@ -490,9 +490,12 @@ UpdateBar:
                         End Try
                         vsToolList.Remove(Tool)
                         Tool.Dispose()
+                        Dim ParentNode As TreeNode = Item.Parent
                         ' Removes every node with this name and type anywhere in the tree,
                         ' including entries listed under other tools as related tools.
                         tvRemoveAllNodesOf(Item.Text, Item.Tag)
+                        ' Mono selects no node when the last child goes; its parent is rebuilt then.
+                        If tvToolBox.SelectedNode Is Nothing Then tvToolBox.SelectedNode = ParentNode
                         UpdateTreeNode(tvToolBox.SelectedNode)
                         RaiseEvent VsToolSelected(tvToolBox.SelectedNode, False)
                         UpdateToolBarConditionals()

@@ -51,6 +51,22 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub ToolRemovedFromItsMenuLeavesTheProjectAndTakesItsEmptyFolder()
+        run.Click("FileBlankProjectMenuItem")
+        run.CreateTool("Connectivity", "parts")
+        run.CreateTool("Pixel Windows", "window")
+        Dim toolDef As Control = run.Get(Of Control)("vsToolDef")
+        Dim tree As TreeView = RunningProgram.Member(Of TreeView)(toolDef, "tvToolBox")
+        run.Answers.Enqueue(New Action(Of Form)(Sub(f) f.DialogResult = DialogResult.Yes))
+        run.Main.Invoke(Sub()
+                            CallByName(toolDef, "VsSelectNode", CallType.Method, "window", LocatingToolTests.Tool("window").Type)
+                            RunningProgram.Member(Of MenuItem)(toolDef, "FileRemoveToolMenuItem").PerformClick()
+                        End Sub)
+        Assert.Equal({"parts"}, Tools().Cast(Of FenmeTix.ObmeRelInterface.IVisionTool).Select(Function(t) t.Name))
+        Assert.DoesNotContain("Pixel Windows", CType(run.Main.Invoke(Function() tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()), String()))
+    End Sub
+
+    <Fact>
     Public Sub ProtectedProjectOpensProtectedAndOnlyItsPasswordUnprotectsIt()
         run.Click("FileBlankProjectMenuItem")
         run.CreateTool("Connectivity", "parts")
