@@ -10,11 +10,12 @@ status=0
 # reached through a path that has one.
 ln -sfn "$PWD" /tmp/vision-tests
 # Mono's runner can hang as it unloads the tests' domain after they ran (its timer thread, aborted
-# while sorting, ends the process from inside the unload): a run that hangs is run once more.
+# while sorting, ends the process from inside the unload): a run that hangs is run once more. So is
+# one that aborts, as libgdiplus can when the finalizer thread frees a font while a form draws.
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   for try in 1 2; do
     rc=0; timeout 900 xvfb-run -a mono "$runner" "/tmp/vision-tests/$dll" -noshadow || rc=$?
-    [ $rc -ne 124 ] && break
+    [ $rc -ne 124 ] && [ $rc -ne 134 ] && break
   done
   [ $rc -eq 0 ] || status=1
 done
