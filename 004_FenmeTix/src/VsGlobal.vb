@@ -216,11 +216,9 @@ Module VsGlobal
     Public Function GetPathFromFile(ByVal FileWithPath As String) As String
         Dim tString As String = FileWithPath
         Dim strArr() As String
-        Dim delim() As Char = New Char(0) {}
+        Dim delim() As Char = {"\"c, "/"c}
         Dim admin As String
         Dim count As Integer
-
-        delim = New Char() {"\"c, "/"c}
 
         strArr = tString.Split(delim)
 
@@ -235,10 +233,8 @@ Module VsGlobal
     Public Function GetProjectPrefixFromFile(ByVal FileWithPath As String) As String
         Dim tString As String = FileWithPath
         Dim strArr() As String
-        Dim delim() As Char = New Char(0) {}
+        Dim delim() As Char = {"\"c, "/"c}
         Dim admin As String
-
-        delim = New Char() {"\"c, "/"c}
 
         strArr = tString.Split(delim)
 
@@ -914,12 +910,10 @@ TryCalibAgain:
     End Function
 
     Public Function getFileNamePath(ByVal inputStr As String) As String
-        Dim delim() As Char = New Char(0) {}
+        Dim delim() As Char = {"\"c, "/"c}
         Dim reStr As String = ""
 
         Try
-
-            delim = New Char() {"\"c, "/"c}
 
             Dim strs As String() = inputStr.Split(delim)
             Dim i As Integer
