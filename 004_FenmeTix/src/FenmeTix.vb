@@ -115,7 +115,7 @@ Partial Public Class a
             Dim Elapsed As Double
             Dim start As Double
             start = Microsoft.VisualBasic.DateAndTime.Timer
-            Elapsed = Microsoft.VisualBasic.DateAndTime.Timer - start
+            Elapsed = (Microsoft.VisualBasic.DateAndTime.Timer - start + 86400) Mod 86400
             ' The wait ends on whichever comes first: the time runs out or the dialog reports it
             ' is done. For example, with a wait of 30, it ends 30 seconds after start at the
             ' latest.
@@ -123,7 +123,7 @@ Partial Public Class a
                 ' Without DoEvents here, the dialog could not update GplStatusDone, and the loop
                 ' would always run the full wait.
                 Application.DoEvents()
-                Elapsed = Microsoft.VisualBasic.DateAndTime.Timer - start
+                Elapsed = (Microsoft.VisualBasic.DateAndTime.Timer - start + 86400) Mod 86400
             Loop
             dStatus.Hide()
         End If

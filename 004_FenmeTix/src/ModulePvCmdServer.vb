@@ -68,7 +68,7 @@ Module ModulePvCmdServer
   Public Sub WaitFor(ByVal timeSec As Double)
     Dim tmpTime As Double
     tmpTime = DateAndTime.Timer
-    While DateAndTime.Timer - tmpTime < timeSec
+    While (DateAndTime.Timer - tmpTime + 86400) Mod 86400 < timeSec
       Application.DoEvents()
     End While
   End Sub

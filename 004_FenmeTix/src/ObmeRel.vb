@@ -391,9 +391,9 @@ Partial Public Class RobotCalibration
                 Return oResultSelected
             End Get
             Set(ByVal Value As Integer)
-                ' Values are zero-based and must lie between 1 and Count-1. Anything else is
+                ' Values are zero-based and must lie between 0 and Count-1. Anything else is
                 ' ignored silently and the previous selection stays.
-                If Value < oResults.Count And Value > 0 Then oResultSelected = Value
+                If Value < oResults.Count And Value >= 0 Then oResultSelected = Value
 
             End Set
         End Property

@@ -30,7 +30,7 @@ Partial Public Class a
 
 
     Private Sub CreateWebBrowserDocument(URL As String)
-        If Me.lastURL.ToLower = URL.ToLower AndAlso DateAndTime.Timer - lastURLTime < 10 Then
+        If Me.lastURL.ToLower = URL.ToLower AndAlso (DateAndTime.Timer - lastURLTime + 86400) Mod 86400 < 10 Then
             Exit Sub
         End If
         Me.lastURL = URL

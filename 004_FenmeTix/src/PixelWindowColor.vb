@@ -67,13 +67,13 @@ Partial Public Class Vs
             tNew.InspectNominalBlue = InspectNominalBlue
             tNew.InspectNominalGreen = InspectNominalGreen
             tNew.InspectNominalRed = InspectNominalRed
+            tNew.PixelMode = PixelMode
             ' Threshold must be copied after PixelMode. Changing the mode to BINARY_STATS or
             ' EDGE_LEVEL resets Threshold to 128 or 30, and this line puts the copied value back.
             tNew.Threshold = Threshold
             tNew.ToleranceBlue = ToleranceBlue
             tNew.ToleranceGreen = ToleranceGreen
             tNew.ToleranceRed = ToleranceRed
-            tNew.PixelMode = PixelMode
             ' Set last: for SQUARE or ROUND the setter copies sSize(3) into sSize(2), so a square
             ' or round copy ends with those two sizes equal whatever was copied above.
             tNew.ToolShapeType = ToolShapeType

@@ -49,8 +49,8 @@ Public Class Process
         node.SelectedImageIndex = 8
         node.Tag = ToolType.VsProcess
         tvProcess.Nodes.Add(node)
-        If Not p Is Nothing Then
-            For Each tool In p.VisionToolList
+        If Not Process Is Nothing Then
+            For Each tool In Process.VisionToolList
                 Dim newNode As New TreeNode
                 Dim Alpha As ToolType = tool.Type
                 newNode.Text = Alpha.ToString

@@ -324,6 +324,8 @@ UpdateBar:
                 Node.Text = "Line Fitters"
             Case ToolType.VsFinder
                 Node.Text = "Finders"
+            Case ToolType.VsFinderTemplate
+                Node.Text = "Finder Templates"
             Case ToolType.VsPixelWindow
                 Node.Text = "Pixel Windows"
             Case ToolType.VsImageProcess

@@ -101,10 +101,11 @@ Public Class UsbCameraSelect
         '************************************************************************
         'get the latest information about cameras
         err = vsEnvInfo.Inq()
-        ' The camera index goes straight into the camera arrays, so a camera must be selected
-        ' first.
+        ' The camera index goes straight into the camera arrays, so with no camera selected the
+        ' mode list is left empty.
         selectedcamera = ListBox1.SelectedIndex
         ListView1.Items.Clear()
+        If selectedcamera < 0 Then Exit Sub
         If isUeye = False Then
             ' variables for populating listview list of resolutions
             Dim TheListviewItem As System.Windows.Forms.ListViewItem

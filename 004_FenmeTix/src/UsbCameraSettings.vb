@@ -176,7 +176,7 @@ Partial Public Class UsbCameraSettings
 
     Private Sub pBacklight_GplScrollBarRelease() Handles pContrast.GplScrollBarRelease, _
     pHue.GplScrollBarRelease, pSaturation.GplScrollBarRelease, pSharpness.GplScrollBarRelease, pGamma.GplScrollBarRelease, _
-    pColorEnable.GplScrollBarRelease, pWhiteBalance.GplScrollBarRelease, pBacklight.GplScrollBarRelease, pBacklight.GplScrollBarRelease, _
+    pColorEnable.GplScrollBarRelease, pWhiteBalance.GplScrollBarRelease, pBacklight.GplScrollBarRelease, pBrightness.GplScrollBarRelease, _
     pGain.GplScrollBarRelease, pExposure.GplScrollBarRelease, pPixelClock.GplScrollBarRelease
         pBrightness.GplUpdateValue()
         pContrast.GplUpdateValue()

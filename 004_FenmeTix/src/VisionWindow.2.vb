@@ -90,7 +90,7 @@ Partial Public Class a
 				' loopStartTime only moves after a failed pass, so the first pass gives 0 and
 				' shows the "Detecting" text. For example, with vsWaitTime 30 and 12 seconds gone,
 				' the text reads "Timout in: 18 seconds."
-				iTimerCount = CInt((loopStartTime - startTime))
+				iTimerCount = CInt((loopStartTime - startTime + 86400) Mod 86400)
 				If iTimerCount < 1 Then
 					'first time displays modal dialog box
 					fStartupform.SetStatus = "Detecting camera hardware " & vbNewLine & " Please Stand By ..."
@@ -173,8 +173,10 @@ Partial Public Class a
 					loopStartTime = DateAndTime.Timer
 					' The wait gives up when the elapsed time reaches vsWaitTime or the user has
 					' clicked Abort. The environment from the last attempt is not disposed on this
-					' path, and it is used after the loop.
+					' path, and it is used after the loop; if that attempt built none, leaving none
+					' or the one disposed after the attempt before it, a demo environment is.
 					If iTimerCount >= RequestedTime Or fStartupform.GplStatusDone Then
+						If vsEnv Is Nothing OrElse vsEnv.oVisionEnv = 0 Then vsEnv = New VisionEnviron(VisionEnviron.AcquireHardware.ACQUIRE_DEMO, "")
 						'close the startup form
 						fStartupform.Close()
 						fStartupform.Dispose()
@@ -578,11 +580,11 @@ Partial Public Class a
 		Dim fDeltaTime As Double
 		Dim StartTime As Double
 		StartTime = DateAndTime.Timer
-		fDeltaTime = (DateAndTime.Timer - StartTime) * 1000
+		fDeltaTime = ((DateAndTime.Timer - StartTime + 86400) Mod 86400) * 1000
 
 		While fDeltaTime < TimeInmsec
 			System.Windows.Forms.Application.DoEvents()
-			fDeltaTime = (DateAndTime.Timer - StartTime) * 1000
+			fDeltaTime = ((DateAndTime.Timer - StartTime + 86400) Mod 86400) * 1000
 		End While
 
 	End Sub

@@ -589,14 +589,13 @@ Public Class VisionWindow
                 
                     If Not isFound Then
 
-                        Dim m As New Drawing2D.Matrix()
-                        ' Translate to rotation origin
-                        m.RotateAt(-vsTool.angle, New PointF(vsTool.xPos, vsTool.yPos), Drawing2D.MatrixOrder.Append)
-                        Dim rp As PointF() = {vsPoint}
-                        m.TransformPoints(rp)
-
                         For Each vsTool In vsCurrentDisplayList
 
+                            Dim m As New Drawing2D.Matrix()
+                            ' Translate to rotation origin
+                            m.RotateAt(-vsTool.angle, New PointF(vsTool.xPos, vsTool.yPos), Drawing2D.MatrixOrder.Append)
+                            Dim rp As PointF() = {vsPoint}
+                            m.TransformPoints(rp)
                             If vsTool.Contains(rp(0)) Then
                                 'check if the new ta is smaller then the current ta
                                 Dim newta As Integer = CInt(vsTool.width * vsTool.height)

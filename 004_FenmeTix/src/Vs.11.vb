@@ -555,7 +555,7 @@ Partial Public Class Vs
                 ' Results are rebuilt on each unlinked run, so at most one result is produced.
                 Results.Results.Clear()
 
-                If oLastResult = 0 Or oLastResult And &HFFFF = 0 Then
+                If oLastResult = 0 Or (oLastResult And &HFFFF) = 0 Then
                     Dim oResult As VisionResult = New VisionResult
                     oResult.InspectActual = CSng(InspectActual)
                     If sSize(8) <> 0 Or sSize(9) <> 0 Or sSize(10) <> 0 Then

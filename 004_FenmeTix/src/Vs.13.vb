@@ -482,7 +482,7 @@ Partial Public Class Vs
                     CurrentImage = 1
                     ' With Mode 1 the timeout is ignored. The continuous test ends only on an
                     ' abort or a failed acquire, because detections in that mode are only logged.
-                    While ((Microsoft.VisualBasic.DateAndTime.Timer - Start) < MaximumTimeout Or Mode = 1)
+                    While ((Microsoft.VisualBasic.DateAndTime.Timer - Start + 86400) Mod 86400 < MaximumTimeout Or Mode = 1)
                         Console.Write("p.")
                         ' CurrentImage starts at 1, so the first pass fills buffer 1 while buffer
                         ' 0 still holds the frame taken before the loop. After that the passes
@@ -575,7 +575,7 @@ Partial Public Class Vs
 ' Every path lands here, including acquire failures, timeout, abort and the Mode 2 preview. rc
 ' decides which branch runs below.
 CreateResult:
-                dElapsed = Microsoft.VisualBasic.DateAndTime.Timer - Start
+                dElapsed = (Microsoft.VisualBasic.DateAndTime.Timer - Start + 86400) Mod 86400
                 oRes = New VisionResult
                 oRes.sData = New Single(1) {}
                 oRes.Xpos = xPos
@@ -598,7 +598,7 @@ CreateResult:
                             Dim DelayStart As Double = Microsoft.VisualBasic.DateAndTime.Timer
                             vsMotionInfo = "Waiting " & DelayAfterComplete & " seconds." & vbCrLf & _
                                           "Please Stand By ..."
-                            While (Microsoft.VisualBasic.DateAndTime.Timer - DelayStart) < DelayAfterComplete
+                            While (Microsoft.VisualBasic.DateAndTime.Timer - DelayStart + 86400) Mod 86400 < DelayAfterComplete
                                 If vsToolAbort Then
                                     Exit While
                                 End If

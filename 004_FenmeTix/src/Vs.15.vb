@@ -493,9 +493,11 @@ Partial Public Class Vs
                         End If
                     Next
                     ' Only X is averaged. Y is taken from the tool centre, and the per-hit Xres
-                    ' and Yres values set in the loop are replaced here.
-                    Xres = sumX / found
-                    Yres = yPos
+                    ' and Yres values set in the loop are replaced here when any line found an edge.
+                    If found > 0 Then
+                        Xres = sumX / found
+                        Yres = yPos
+                    End If
                 Case tOperationMode.NearestEdge
                     For nearOffset = 0 To height / 2 Step stepSize
                         setToolPosition(CSng(Angle), tP, nearOffset)

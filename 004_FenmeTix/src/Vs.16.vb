@@ -129,11 +129,11 @@ Partial Public Class Vs
             Set(ByVal Value As Single)
                 If oVt(0) Is Nothing Then
                 Else
-                    ' The absolute angle is kept only as a relative angle against oVt(0); sSize(4)
-                    ' is cleared below and rebuilt on the next read.
+                    ' The absolute angle is kept as a relative angle against oVt(0); sSize(4) is
+                    ' rebuilt from it on the next read.
                     sSize(7) = vsGetRelativeAngle(oVt(0), Value)
                 End If
-                sSize(4) = 0
+                sSize(4) = Value
                 setToolHandles()
             End Set
         End Property

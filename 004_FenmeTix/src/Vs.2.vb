@@ -654,10 +654,13 @@ MaskChecked:
 
                     ' The last remaining template is never removed.
                     If iOpr(1) > 1 Then
+                        Dim idx As Integer = Templates.IndexOf(tmp)
                         Templates.Remove(tmp)
                         iOpr(1) -= 1
                         If iOpr(1) > 0 Then
-                            ' ReDim Preserve keeps the first iOpr(1) entries of pvTemplates.
+                            ' The entries after the removed one move down a slot, then ReDim
+                            ' Preserve keeps the first iOpr(1) entries of pvTemplates.
+                            Array.Copy(pvTemplates, idx + 1, pvTemplates, idx, iOpr(1) - idx)
                             ReDim Preserve pvTemplates(iOpr(1) - 1)
                         Else
                             Dim tmp1(0) As ObmeRel.FTemplate

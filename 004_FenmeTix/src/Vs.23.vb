@@ -249,7 +249,7 @@ Partial Public Class Vs
                             tmpr = Nothing
                             Dim tmpCount As Integer = 0
                             While (Me.Results.Results.Count > 0)
-                                Dim tmpx As Single = -1.0!
+                                Dim tmpx As Single = -1.0E+38!
                                 For Each searchr As VisionResult In Me.Results.Results
                                     ' Each pass takes the largest remaining X, so SORTFORMRIGHT
                                     ' orders by descending X. Ties keep their filtered order.
@@ -271,7 +271,7 @@ Partial Public Class Vs
                             tmpr = Nothing
                             Dim tmpCount As Integer = 0
                             While (Me.Results.Results.Count > 0)
-                                Dim tmpy As Single = -1.0!
+                                Dim tmpy As Single = -1.0E+38!
                                 For Each searchr As VisionResult In Me.Results.Results
                                     ' Each pass takes the largest remaining Y, so SORTFROMTOP
                                     ' orders by descending Y. Ties keep their filtered order.

@@ -235,7 +235,7 @@ Partial Public Class Vs
                             sIns(Vs.InspectFrame.sInspect.oInsActual) = oActual
                             oInspectEval = "(" & oInsSources(Vs.InspectFrame.oString.InspectName).Results.ResultXPos & ")" & " / " & "(" & oInsSources(2).Results.ResultXPos & ")"
 
-                            If oActual < InspectMin Or oActual > InspectMax Then
+                            If Not (oActual >= InspectMin And oActual <= InspectMax) Then
                                 'Tested Failed
                                 InspectionResult = -1
                             Else
@@ -303,7 +303,7 @@ Partial Public Class Vs
                             sIns(Vs.InspectFrame.sInspect.oInsActual) = oActual
                             oInspectEval = "(" & oInsSources(Vs.InspectFrame.oString.InspectName).Results.ResultYPos & ")" & " / " & "(" & oInsSources(2).Results.ResultYPos & ")"
 
-                            If oActual < InspectMin Or oActual > InspectMax Then
+                            If Not (oActual >= InspectMin And oActual <= InspectMax) Then
                                 'Tested Failed
                                 InspectionResult = -1
                             Else
@@ -326,7 +326,8 @@ Partial Public Class Vs
                         oInspectEval = "(" & oInsSources(Vs.InspectFrame.oString.InspectName).Results.ResultAngle & ")" & " / " & "(" & oInsSources(2).Results.ResultAngle & ")"
 
 
-                        If oActual < InspectMin Or oActual > InspectMax Then
+                        ' Written as "not within" so that NaN, which 0 / 0 gives, fails as well.
+                        If Not (oActual >= InspectMin And oActual <= InspectMax) Then
                             'Tested Failed
                             InspectionResult = -1
                         Else

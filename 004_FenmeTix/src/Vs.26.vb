@@ -361,10 +361,10 @@ Err_Handler:
                         If rMode = ObmeRelInterface.ReturnMode.VsReturnOne Then Exit For
                     Next
                 Else
-                    ' No parts found leaves oLastResult as an earlier run stored it, and that
-                    ' value is returned.
+                    ' No parts found stores -1 in oLastResult, and that value is returned.
                     sTemp = 0
                     iTemp = -1
+                    oLastResult = iTemp
                     Results.Results.Clear()
                 End If
             Else

@@ -396,11 +396,11 @@ Partial Public Class Vs
             End If
 
             If IsCameraColor(VsCamI) Then
-                arOP = New ObmeRel.Arithmetic(VsCamI.oRedImage, vsCamFlatField.oCamImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oRedImage)
+                arOP = New ObmeRel.Arithmetic(VsCamI.oRedImage, vsCamFlatField.oRedImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oRedImage)
                 arOP.DoIt()
-                arOP = New ObmeRel.Arithmetic(VsCamI.oGreenImage, vsCamFlatField.oCamImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oGreenImage)
+                arOP = New ObmeRel.Arithmetic(VsCamI.oGreenImage, vsCamFlatField.oGreenImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oGreenImage)
                 arOP.DoIt()
-                arOP = New ObmeRel.Arithmetic(VsCamI.oBlueImage, vsCamFlatField.oCamImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oBlueImage)
+                arOP = New ObmeRel.Arithmetic(VsCamI.oBlueImage, vsCamFlatField.oBlueImage, rectST, ObmeRel.Arithmetic.Operation.addition, VsCamI.oBlueImage)
                 arOP.DoIt()
             End If
             arOP.Dispose()

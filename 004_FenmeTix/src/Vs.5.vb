@@ -46,8 +46,8 @@ Partial Public Class Vs
                     arcFitter.dSearchMaxAngle = 0
                     arcFitter.dSearchMinAngle = 0
                 Else
-                    arcFitter.dSearchMinAngle = sSize(4) + sSize(4)
-                    arcFitter.dSearchMaxAngle = sSize(4) + sSize(3)
+                    arcFitter.dSearchMinAngle = sSize(4) + sOpr(4)
+                    arcFitter.dSearchMaxAngle = sSize(4) + sOpr(3)
                 End If
 
                 ' -1 is taken as "never set" and defaults to drawing the edge points.

@@ -1597,7 +1597,7 @@ Partial Public Class dlgPreferences
         'txtPassword
         '
         Me.txtPassword.Location = New System.Drawing.Point(112, 72)
-        Me.txtPassword.Multiline = True
+        Me.txtPassword.Multiline = False
         Me.txtPassword.Name = "txtPassword"
         Me.txtPassword.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtPassword.Size = New System.Drawing.Size(200, 20)

@@ -157,6 +157,60 @@ Public Class InspectionToolTests
         Assert.Equal({0, 0}, {inspect().InspectStatus, CInt(inspect().InspectActual)})
         LoadPart(True)
         Assert.Equal({-1, 1}, {inspect().InspectStatus, CInt(inspect().InspectActual)})
+        ' With no part in the image, the region run as a process runs it reports a failure.
+        steps.LoadImage("empty.png", 0)
+        Dim region As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("region")
+        Assert.NotEqual(0, CInt(run.Main.Invoke(Function()
+                                                    region.ClearLinks(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode)
+                                                    Return region.Doit(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode, FenmeTix.ObmeRelInterface.ReturnMode.VsReturnAll, False)
+                                                End Function)))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub InspectFramePassesOnlyARatioOfItsSourcesAnglesWithinTheLimits()
+        run.Click("FileBlankProjectMenuItem")
+        run.CreateTool("Fixed Frame", "a")
+        run.CreateTool("Fixed Frame", "b")
+        run.CreateTool("Inspect Frame", "ratio")
+        steps.SetProperty("ratio", "FrameSource", LocatingToolTests.PropertyName("a"))
+        steps.SetProperty("ratio", "InspectTool1", LocatingToolTests.PropertyName("a"))
+        steps.SetProperty("ratio", "InspectTool2", LocatingToolTests.PropertyName("b"))
+        steps.SetProperty("ratio", "InspectType", FenmeTix.Vs.InspectFrame.FInspectType.INSPECT_ANG1_DIV_ANG2)
+        steps.SetProperty("ratio", "InspectMin", 1.0F)
+        steps.SetProperty("ratio", "InspectMax", 2.0F)
+        Dim status As Func(Of Integer) = Function() steps.RunTool("ratio").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().InspectStatus
+        steps.SetProperty("a", "angle", 30.0F)
+        steps.SetProperty("b", "angle", 20.0F)
+        Assert.Equal(0, status())
+        steps.SetProperty("b", "angle", 10.0F)
+        Assert.Equal(-1, status())
+        ' Both at 0 degrees give no ratio, which fails.
+        steps.SetProperty("a", "angle", 0.0F)
+        steps.SetProperty("b", "angle", 0.0F)
+        Assert.Equal(-1, status())
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    ' Copied with the tool definition's Copy Tool, a tool keeps what was set in its grid.
+    <Fact>
+    Public Sub CopiedToolKeepsItsSettings()
+        run.Click("FileBlankProjectMenuItem")
+        run.CreateTool("Pixel Color Windows", "color")
+        steps.SetProperty("color", "PixelMode", FenmeTix.Vs.PixelWindowColor.iPixelMode.BINARY_STATS)
+        steps.SetProperty("color", "Threshold", 77)
+        run.CreateTool("Image Process", "turned")
+        steps.SetProperty("turned", "angle", 30.0F)
+        Dim toolDef As Object = run.Get(Of Control)("vsToolDef")
+        For Each name As String In {"color", "turned"}
+            run.Answers.Enqueue(name & "2")
+            run.Main.Invoke(Sub()
+                                CallByName(toolDef, "VsSelectNode", CallType.Method, name, LocatingToolTests.Tool(name).Type)
+                                RunningProgram.Member(Of MenuItem)(toolDef, "FileCopyToolMenuItem").PerformClick()
+                            End Sub)
+        Next
+        Assert.Equal(77, CType(LocatingToolTests.Tool("color2"), FenmeTix.Vs.PixelWindowColor).Threshold)
+        Assert.Equal(30.0F, LocatingToolTests.Tool("turned2").angle)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class

@@ -161,6 +161,16 @@ Public Class LocatingToolTests
         LoadL(New Point(290, 270))
         run.Main.Invoke(Sub() template.SetToolButton(run.Main, 1))
         Assert.InRange(CInt(run.Main.Invoke(Function() RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI").ReadPoint(375, 280))), 200, 255)
+        ' Run with its template turned, a click in the finder's corner, away from the template, picks the finder.
+        Dim finder As FenmeTix.ObmeRelInterface.IVisionTool = Tool("loc")
+        Dim window As Object = RunningProgram.GlobalValue(Of Object)("vsWindow1")
+        run.Main.Invoke(Sub() ComponentModel.TypeDescriptor.GetProperties(template)("angle").SetValue(template, 30.0F))
+        RunTool("loc")
+        run.Main.Invoke(Sub()
+                            Dim click As New MouseEventArgs(MouseButtons.Left, 1, CInt(finder.xPos + finder.width * 0.45), CInt(finder.yPos - finder.height * 0.45), 0)
+                            window.GetType().GetMethod("vsPanel_MouseDown", RunningProgram.Flags).Invoke(window, {Nothing, click})
+                        End Sub)
+        Assert.Same(finder, RunningProgram.GlobalValue(Of Object)("vsCurrentTool"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
     <Fact>
@@ -252,6 +262,10 @@ Public Class LocatingToolTests
         SetProperty("pick", "SourceToolName", PropertyName("spots"))
         SetProperty("pick", "SortResults", FenmeTix.Vs.ResultFilter.oSortOperation.SORTFORMRIGHT)
         Assert.Equal({520, 320, 120}, RunTool("pick").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) CInt(Math.Ceiling(r.Xpos))))
+        ' Moved left by the filter's own offset, below zero, they keep that order.
+        SetProperty("pick", "ZeroAngle", True)
+        SetProperty("pick", "xOffset", -600.0F)
+        Assert.Equal({-80, -280, -480}, RunTool("pick").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) CInt(Math.Ceiling(r.Xpos))))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class

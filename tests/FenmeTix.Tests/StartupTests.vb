@@ -304,27 +304,37 @@ Public Class StartupTests
         Assert.Contains("Robot-to-vision Calibration:", shown)
     End Sub
 
-    ' Moves the brightness slider of Tool > Camera Video Properties as the user drags it, then Done.
-    Private Sub SetBrightness(ByVal value As Integer)
+    ' Moves the brightness slider of Tool > Camera Video Properties as the user drags it, then Done;
+    ' returns the dialog's histogram, updated automatically, before and after the move.
+    Private Function SetBrightness(ByVal value As Integer) As Single()()
+        Dim histograms As New List(Of Single())
         run.Answers.Enqueue(New Action(Of FenmeTix.UsbCameraSettings)(
             Sub(f)
+                Dim graph As Control = RunningProgram.Member(Of Control)(f, "pGraph2")
+                Dim shown As Func(Of Single()) = Function() CType(GetType(PreciseGraph.GraphBase).GetField("rows", RunningProgram.Flags).GetValue(graph), Single()())(0)
+                RunningProgram.Member(Of CheckBox)(f, "chkHistogram").Checked = True
+                histograms.Add(shown())
                 Dim bar As HScrollBar = RunningProgram.Member(Of HScrollBar)(RunningProgram.Member(Of Control)(f, "pBrightness"), "hsScroll")
                 bar.Value = value
                 GetType(ScrollBar).GetMethod("OnScroll", RunningProgram.Flags).Invoke(bar, {New ScrollEventArgs(ScrollEventType.EndScroll, value)})
+                histograms.Add(shown())
                 RunningProgram.Member(Of Button)(f, "btnDone").PerformClick()
             End Sub))
         run.Click("ViewCameraGainOffsetMenuItem")
-    End Sub
+        Return histograms.ToArray()
+    End Function
 
     <Fact>
     Public Sub CameraBrightnessSetInItsSettingsReachesTheImage()
         run.Click("SelectCamera1MenuItem")
         ' The background's corner is 35 or 40 in camera 1's pictures.
         Dim corner As Func(Of Integer) = Function() CInt(run.Main.Invoke(Function() Camera().ReadPoint(2, 2)))
-        SetBrightness(80)
+        Dim histograms As Single()() = SetBrightness(80)
         Assert.True(corner() > 40, corner().ToString())
         SetBrightness(50)
         Assert.InRange(corner(), 35, 40)
+        ' The dialog's histogram followed the first move.
+        Assert.NotEqual(histograms(0), histograms(1))
     End Sub
 
     ' Ends the program's use, so it runs last (StartupTests is the last class of the collection).
