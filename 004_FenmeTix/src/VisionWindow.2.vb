@@ -173,8 +173,9 @@ Partial Public Class a
 					loopStartTime = DateAndTime.Timer
 					' The wait gives up when the elapsed time reaches vsWaitTime or the user has
 					' clicked Abort. The environment from the last attempt is not disposed on this
-					' path, and it is used after the loop; if that attempt built none, leaving none
-					' or the one disposed after the attempt before it, a demo environment is.
+					' path, and it is used after the loop. If that attempt built none, vsEnv is
+					' Nothing or the one disposed after the attempt before, and a demo environment
+					' takes its place.
 					If iTimerCount >= RequestedTime Or fStartupform.GplStatusDone Then
 						If vsEnv Is Nothing OrElse vsEnv.oVisionEnv = 0 Then vsEnv = New VisionEnviron(VisionEnviron.AcquireHardware.ACQUIRE_DEMO, "")
 						'close the startup form

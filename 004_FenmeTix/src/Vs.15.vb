@@ -493,7 +493,8 @@ Partial Public Class Vs
                         End If
                     Next
                     ' Only X is averaged. Y is taken from the tool centre, and the per-hit Xres
-                    ' and Yres values set in the loop are replaced here when any line found an edge.
+                    ' and Yres values set in the loop are replaced here. With no edge found they
+                    ' keep 1000, 1000.
                     If found > 0 Then
                         Xres = sumX / found
                         Yres = yPos
