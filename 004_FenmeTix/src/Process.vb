@@ -49,7 +49,7 @@ Public Class Process
         node.SelectedImageIndex = 8
         node.Tag = ToolType.VsProcess
         tvProcess.Nodes.Add(node)
-        If Not Process Is Nothing Then
+        If Not p Is Nothing Then
             For Each tool In Process.VisionToolList
                 Dim newNode As New TreeNode
                 Dim Alpha As ToolType = tool.Type
