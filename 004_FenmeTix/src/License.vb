@@ -715,6 +715,8 @@ Partial Public Class FinderTemplate
             lastLoadedProject = ModuleGlobal.VsCurrentProject
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
+            ' Without its template the finder can't be built, so the failure is passed on.
+            Throw
         End Try
         ' Overrides the template's own depth so that the Depth setter below reads back 5.
         d.iDepth = 5

@@ -100,6 +100,7 @@ Public Class UeyeUsbCameraSettings
                     For i = 0 To 255
                         Distribution(3, i) = Hist.plData(i)
                     Next
+                    Hist.Dispose()
                     'Draw the Color Graph
                     pGraph1.gplDrawGraph(Mono, Distribution, 255)
                 End If

@@ -255,7 +255,7 @@ Partial Public Class Vs
             Description("Result Error Code"), _
             Browsable(False), _
             DefaultValue(0)> _
-        Public ReadOnly Property ResultErrorCode() As ObmeRel.LineFitter.ResultFlags
+        Public ReadOnly Property ResultErrorCode() As String
             Get
                 If Results.ResultCount <> 0 Then
                     If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VS_nonType Then

@@ -299,7 +299,8 @@ Partial Public Class Vs
                     'Error none of the search elements have been found
                     tempAngle = 0
                     tempFlag = -4015
-                    ' With no related parts found, the result list is emptied.
+                    oLastResult = tempFlag
+                    ' With no related parts found, the result list is emptied and -4015 is returned.
                     Results.Results.Clear()
                 End If
             Else

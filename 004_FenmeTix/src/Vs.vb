@@ -631,14 +631,14 @@ Partial Public Class Vs
                             For i As Integer = 0 To (edgeLocator.iNumPixVals - 1)
                                 PixelSum = PixelSum + edgeLocator.psPixVals(i)
                             Next
-                            ' The sum over iNumPixVals values is divided by one less than the
-                            ' length of psEdgeMags. Example: four values summing to 400 with
-                            ' psEdgeMags of length 5 give 100.
-                            PixelSum = PixelSum / (edgeLocator.psEdgeMags.Length - 1)
+                            ' The sum over iNumPixVals values is divided by their number. Example:
+                            ' four values summing to 400 give 100. With no value read the average
+                            ' is NaN, which is not within the limits.
+                            PixelSum = PixelSum / edgeLocator.iNumPixVals
 
                             sIns(eAsize.oWidth) = CSng(PixelSum)
 
-                            If (sIns(eAsize.oWidth) < CSng(InspectMin)) Or (sIns(eAsize.oWidth) > CSng(InspectMax)) Then
+                            If Not ((sIns(eAsize.oWidth) >= CSng(InspectMin)) And (sIns(eAsize.oWidth) <= CSng(InspectMax))) Then
                                 InspectionResult = -1
                             Else
                                 InspectionResult = 0

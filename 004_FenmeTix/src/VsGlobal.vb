@@ -1944,7 +1944,8 @@ TopU:
 
                         result = GenieLoadMap(CameraMapFileName)
                         If result Then
-
+                            ' A nonzero return is a map that failed to load.
+                            result = False
                             Exit Try
                         End If
                         ' Check if all the configured cameras listed in the camera map were discovered.

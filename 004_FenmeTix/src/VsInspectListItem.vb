@@ -88,7 +88,7 @@ Public Class VsInspectListItem
             End If
         End If
 
-        If Not iTool.oInsSources(tIdx) Is Nothing Then
+        If Not iTool Is Nothing AndAlso Not iTool.oInsSources(tIdx) Is Nothing Then
             cbToolName.Text = vsGlobal.vsGetPropertyName(iTool.oInsSources(tIdx))
             chkEnabled.Checked = iTool.ilResultEnable(tIdx)
             Select Case iTool.ilResultIndex(tIdx)

@@ -477,6 +477,7 @@ Partial Public Class Vs
             RIndex(2) = CInt(ResultIndex.sLineThickness)
             ResultNames(3) = "ResultRMS"
             RIndex(3) = CInt(ResultIndex.sRMS)
+            Count = ResultNames.Length
 
             Return Count
         End Function

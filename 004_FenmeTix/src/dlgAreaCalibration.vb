@@ -114,7 +114,7 @@ Public Class dlgAreaCalibration
         rectVs.dHeight = PcRect.Height
 
         targcal.iThreshold = Thresh
-        targcal.yDarkSquares = -1
+        targcal.yDarkSquares = CInt(Me.chkDarkObject.Checked)
         targcal.iMinBlobArea = robTarget.SquarePixelArea
         targcal.tToolRect = rectVs
         targcal.dSquareSize = robTarget.SquareSize

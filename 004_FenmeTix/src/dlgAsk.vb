@@ -33,8 +33,8 @@ Public Class dlgAsk
     End Property
 
     Private Sub txtPrompt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPrompt.KeyPress
-        ' Enter takes the same path as clicking OK.
-        If e.KeyChar = Chr(13) Then btnOK_Click(sender, e)
+        ' Enter takes the same path as clicking OK, and only while OK is enabled.
+        If e.KeyChar = Chr(13) AndAlso btnOK.Enabled Then btnOK_Click(sender, e)
         ' Space and dot become an underscore added at the end of the text. Dot is tested before
         ' the punctuation list because the list also holds it.
         If e.KeyChar = Chr(32) Then

@@ -781,6 +781,7 @@ Public Class dlgCamCalUpward
             End If
         Catch ex As Exception
             System.Console.WriteLine("TimerThreshold " & ex.Message)
+            isThreshBusy = False
         End Try
     End Sub
 

@@ -38,6 +38,7 @@ Public Class dlgGainOffset
             Dim nRC As Integer
             nRC = vsCamI.Acquire(ObmeRel.CamImage.Wait.AcquisitionAndCameraState)
             nRC = vsEnv.Display(vsCamI.oCamImage, 0, -1)
+            If CamRun Then LiveVideo(True)
 
         Catch
         End Try

@@ -12,8 +12,12 @@ Partial Public Class dlgPreferences
     Private Sub txtTimestampFormat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTimestampFormat.TextChanged, txtTimestampExample.TextChanged
         vsTimeStampFormat = txtTimestampFormat.Text
         ' Each edit stores the pattern and renders the current time with it, so the sample
-        ' always matches what was typed.
-        txtTimestampExample.Text = Now.ToString(vsTimeStampFormat)
+        ' always matches what was typed. A pattern that is not a date format leaves it blank.
+        Try
+            txtTimestampExample.Text = Now.ToString(vsTimeStampFormat)
+        Catch ex As FormatException
+            txtTimestampExample.Text = ""
+        End Try
     End Sub
 
 

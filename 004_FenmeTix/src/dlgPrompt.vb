@@ -44,8 +44,9 @@ Public Class dlgPrompt
     End Sub
 
     Private Sub txtPrompt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPrompt.KeyPress
-        ' The dialog sets no AcceptButton, so Enter is routed to the OK handler here.
-        If e.KeyChar = vbCr Then
+        ' The dialog sets no AcceptButton, so Enter is routed to the OK handler here while OK is
+        ' enabled.
+        If e.KeyChar = vbCr AndAlso btnOK.Enabled Then
             btnOK_Click(sender, e)
         End If
 

@@ -133,7 +133,7 @@ Public Class dlgRobotCalibration
         toolPARectTemp.dHeight = toolPCrect.Height
 
         oTargetCalibrate.iThreshold = Thresh
-        oTargetCalibrate.yDarkSquares = -1
+        oTargetCalibrate.yDarkSquares = CInt(chkDarkObject.Checked)
         oTargetCalibrate.iMinBlobArea = robTarget.SquarePixelArea
         oTargetCalibrate.tToolRect = toolPARectTemp
         oTargetCalibrate.dSquareSize = robTarget.SquareSize

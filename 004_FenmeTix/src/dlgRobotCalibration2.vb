@@ -133,7 +133,7 @@ Public Class dlgRobotCalibration2
         tool.dHeight = rect.Height
         '--- Now do the target calibration
         Tcal.iThreshold = Thresh
-        Tcal.yDarkSquares = -1 ' (D/B squares) booleon
+        Tcal.yDarkSquares = CInt(chkDarkObject.Checked) ' (D/B squares) booleon
         Tcal.iMinBlobArea = robTarget.SquarePixelArea
         Tcal.tToolRect = tool
         Tcal.dSquareSize = robTarget.SquareSize

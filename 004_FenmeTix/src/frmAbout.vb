@@ -47,7 +47,9 @@ Public Class frmAbout
             For i = 0 To assemblyToken.Length - 1
                 sAssemblies &= assemblyToken(i) & vbCrLf
             Next i
-            Dim assemblyBuildDate As String = FileVersionInfo.GetVersionInfo(currentAssembly.Location).LegalTrademarks
+            ' An assembly with no file (a dynamic or in-memory one) has no build date to read.
+            Dim assemblyBuildDate As String = ""
+            If Not currentAssembly.IsDynamic AndAlso currentAssembly.Location <> "" Then assemblyBuildDate = FileVersionInfo.GetVersionInfo(currentAssembly.Location).LegalTrademarks
             assemblyBuildDate = assemblyBuildDate.Trim()
             ' Assemblies with a blank trademark field get no build date line.
             If assemblyBuildDate <> "" Then

@@ -119,7 +119,7 @@ Public Class wzRecordLocate
         Dim i As Integer = position - 1
         Try
             If (i >= 0 And i <= 3) And (txtX.Text.Length > 0 And _
-                txtY.Text.Length > 0 And txtZ.Text.Length > 0) Then
+                txtY.Text.Length > 0 And (txtZ.Text.Length > 0 Or Not localCalObject.vsUseZ)) Then
                 If setRobot = False Then
                     Dim pv As PointF = New Point
                     pv = VisionToPC(localCalObject.VisionLocations(i, 0), _

@@ -120,7 +120,7 @@ Public Class wzRecordUpstreamLocate
             position -= 1
 
             If position > -1 And position < 4 Then
-                If txtX.Text.Length > 0 And txtY.Text.Length > 0 And txtZ.Text.Length > 0 Then
+                If txtX.Text.Length > 0 And txtY.Text.Length > 0 And (txtZ.Text.Length > 0 Or Not localCalObject.vsUseZ) Then
                     If Not setRobot Then
                         pt = New PointF
                         pt = VsGlobal.VisionToPC(localCalObject.VisionLocations(position, 0), localCalObject.VisionLocations(position, 1), 0.0, 0.0)

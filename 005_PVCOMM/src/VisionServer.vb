@@ -359,6 +359,11 @@ Public Class VisionServer
                     RaiseEvent ProcessLoad(cmd(1), Tmp4)
                     Call pvEncodeResponse("", Tmp4.Status, "", "", Response)
 
+                Case "unload"
+                    Tmp4 = New PvResults
+                    RaiseEvent ProcessUnload(cmd(1), Tmp4)
+                    Call pvEncodeResponse("", Tmp4.Status, "", "", Response)
+
                 Case Else
                     Call pvEncodeResponse("", ErrorCodes.UnknownCommand, "", "", Response)
 

@@ -350,8 +350,10 @@ Public Class Communications
             Do
                 ' Lines read before the one holding the data tag are discarded. ReadLine drops the
                 ' line terminator, so CRLF is appended back; the list parsers split the decoded
-                ' data on these line breaks.
-                inData = RdStrm.ReadLine & vbCrLf
+                ' data on these line breaks. Nothing means the controller closed the connection.
+                inData = RdStrm.ReadLine
+                If inData Is Nothing Then Throw New IO.EndOfStreamException()
+                inData &= vbCrLf
                 ' The search here is case-insensitive, but DecodeMessage needs the upper-case
                 ' tags.
                 DataStartAt = InStr(inData.ToLower, "<data>")
@@ -364,7 +366,9 @@ Public Class Communications
             Do
                 ' ReadLine blocks until each further line arrives, so this waits for the closing
                 ' status tag.
-                inData = inData & RdStrm.ReadLine & vbCrLf
+                Dim line As String = RdStrm.ReadLine
+                If line Is Nothing Then Throw New IO.EndOfStreamException()
+                inData = inData & line & vbCrLf
 
             Loop Until InStr(inData.ToLower, "</status>") <> 0
 

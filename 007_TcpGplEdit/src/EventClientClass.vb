@@ -317,8 +317,11 @@ FOUNDERR:
                         If len < 0 Then
                             Continue Do
                         End If
-                        ' Zero bytes means the peer closed the connection.
+                        ' Zero bytes means the peer closed the connection: it is closed here too, so
+                        ' ConnectEvents opens a new one.
                         If len = 0 Then
+                            DisConnect()
+                            isEvents = False
                             Exit Do
                         End If
                         ' obuff holds bytes not yet parsed; appending lets a frame split across

@@ -192,6 +192,38 @@ Public Class InspectionToolTests
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
+    <Fact>
+    Public Sub EdgeLocatorInspectsTheAverageGrayAlongItsPath()
+        run.Click("FileBlankProjectMenuItem")
+        ' Black left of x = 320, white from there; the path crosses it halfway along.
+        steps.LoadImage("half.png", 480, New Point(560, 240))
+        run.CreateTool("Edge Locator", "edge")
+        steps.SetProperty("edge", "xPos", 320.0F)
+        steps.SetProperty("edge", "yPos", 240.0F)
+        steps.SetProperty("edge", "angle", 0.0F)
+        steps.SetProperty("edge", "width", 100.0F)
+        steps.SetProperty("edge", "InspectType", FenmeTix.Vs.EdgeFinder.EFInspectType.GRAY_AVERAGE)
+        Assert.InRange(steps.RunTool("edge").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).First().InspectActual, 110.0F, 145.0F)
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    ' Run as the process runs it, a light recorder on a part that is not found fails.
+    <Fact>
+    Public Sub LightRecorderOnAPartThatIsNotFoundFails()
+        run.Click("FileBlankProjectMenuItem")
+        steps.LoadImage("empty.png", 0)
+        run.CreateTool("Connectivity", "part")
+        steps.SetProperty("part", "maxResults", 1)
+        run.CreateTool("Light Recorder", "light")
+        steps.SetProperty("light", "RelativeToolName", LocatingToolTests.PropertyName("part"))
+        Dim light As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("light")
+        Assert.Equal(-4015, CInt(run.Main.Invoke(Function()
+                                                     light.ClearLinks(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode)
+                                                     Return light.Doit(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode, FenmeTix.ObmeRelInterface.ReturnMode.VsReturnAll, False)
+                                                 End Function)))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
     ' Copied with the tool definition's Copy Tool, a tool keeps what was set in its grid.
     <Fact>
     Public Sub CopiedToolKeepsItsSettings()

@@ -52,7 +52,18 @@ Public Class LocatingToolTests
     Public Sub BlobToolFindsEachSpotAndListsItInTheResults()
         run.Click("FileBlankProjectMenuItem")
         LoadImage("spots.png", 40, New Point(120, 120), New Point(320, 220), New Point(520, 370))
-        run.CreateTool("Connectivity", "spots")
+        ' Enter in the name box while it is empty leaves the prompt open; the name typed is taken.
+        Dim openAfterEnter As Boolean
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgPrompt)(
+            Sub(f)
+                Dim box As TextBox = RunningProgram.Member(Of TextBox)(f, "txtPrompt")
+                GetType(Control).GetMethod("OnKeyPress", RunningProgram.Flags).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+                openAfterEnter = f.DialogResult = DialogResult.None
+                box.Text = "spots"
+                RunningProgram.Member(Of Button)(f, "btnOK").PerformClick()
+            End Sub))
+        run.CreateTool("Connectivity", Nothing)
+        Assert.True(openAfterEnter)
         ' A new blob tool asks for no results until its maximum is set in the property grid.
         SetProperty("spots", "maxResults", 10)
         Dim found As FenmeTix.ObmeRelInterface.IVisionTool = RunTool("spots")
@@ -237,6 +248,7 @@ Public Class LocatingToolTests
         Assert.Equal(200.0, foot.Ypos, 0)
         Dim diagonal As FenmeTix.Vs.VisionResult = RunTool("diagonal").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single()
         Assert.Equal({300.0, 200.0, 45.0}, {diagonal.Xpos, diagonal.Ypos, diagonal.Theta})
+        Assert.Equal("OK", CStr(CallByName(Tool("diagonal"), "ResultErrorCode", CallType.Get)))
         run.Click("FileBlankProjectMenuItem")
     End Sub
     <Fact>

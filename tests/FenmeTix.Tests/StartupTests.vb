@@ -140,12 +140,13 @@ Public Class RunningProgram
         IO.File.Delete(file)
     End Sub
 
-    ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name.
+    ' Creates a tool as the toolbox's Create menu does; dlgPrompt gets its name (Nothing: the test
+    ' has queued its own answer).
     Public Sub CreateTool(ByVal kind As String, ByVal name As String)
         Click("ViewUserToolsMenuItem")
         Dim box As Control = [Get](Of Control)("vsToolbox")
         Dim tree As TreeView = Member(Of TreeView)(box, "tvToolBox")
-        Answers.Enqueue(name)
+        If name IsNot Nothing Then Answers.Enqueue(name)
         Main.Invoke(Sub()
                         tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = kind)
                         Member(Of MenuItem)(box, "createMenuItem").PerformClick()
@@ -335,6 +336,37 @@ Public Class StartupTests
         Assert.InRange(corner(), 35, 40)
         ' The dialog's histogram followed the first move.
         Assert.NotEqual(histograms(0), histograms(1))
+    End Sub
+
+    ' Tool > Camera Gain/Offset: a gain typed and entered reaches the image, with the live video
+    ' running on.
+    Private Sub SetGain(ByVal gain As String)
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgGainOffset)(
+            Sub(f)
+                Dim box As TextBox = RunningProgram.Member(Of TextBox)(f, "txtGain")
+                box.Text = gain
+                GetType(Control).GetMethod("OnKeyPress", RunningProgram.Flags).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+                f.Close()
+            End Sub))
+        run.Click("CameraGainOffsetMenuItem")
+    End Sub
+
+    <Fact>
+    Public Sub CameraGainSetWhileLiveReachesTheImageAndTheVideoRunsOn()
+        run.Click("SelectCamera1MenuItem")
+        Dim live As ToolBarButton = run.Get(Of ToolBarButton)("tbLiveVideo")
+        Dim toggleLive As Action = Sub() run.Main.Invoke(Sub() GetType(ToolBar).GetMethod("OnButtonClick", RunningProgram.Flags).Invoke(live.Parent, {New ToolBarButtonClickEventArgs(live)}))
+        toggleLive()
+        Dim corner As Func(Of Integer) = Function() CInt(run.Main.Invoke(Function() Camera().ReadPoint(2, 2)))
+        Dim before As Integer = corner()
+        SetGain("2")
+        Try
+            Assert.True(RunningProgram.GlobalValue(Of Boolean)("isLiveVideo"))
+            Assert.True(corner() > before, before & " " & corner())
+        Finally
+            SetGain("1")
+            If RunningProgram.GlobalValue(Of Boolean)("isLiveVideo") Then toggleLive()
+        End Try
     End Sub
 
     ' Ends the program's use, so it runs last (StartupTests is the last class of the collection).

@@ -24,6 +24,12 @@ Public Class VisionServerTests
         Results.KeyNumber = ResultIndex
     End Sub
 
+    Private unloaded As String
+
+    Private Sub pvComms_ProcessUnload(ByVal ProcessName As String, ByRef Results As VisionServer.PvResults) Handles pvComms.ProcessUnload
+        unloaded = ProcessName
+    End Sub
+
     Friend Shared Function Ask(ByVal port As Integer, ByVal ParamArray lines() As String) As String()
         Using c As New TcpClient("127.0.0.1", port)
             Dim rd As New StreamReader(c.GetStream)
@@ -38,15 +44,17 @@ Public Class VisionServerTests
     End Function
 
     <Fact>
-    Public Sub AnswersRunGetresultsAndUnknownCommand()
+    Public Sub AnswersRunGetresultsUnloadAndUnknownCommand()
         pvComms = New VisionServer(7)
         pvComms.pvComm.StartServer()
         Try
-            Dim r As String() = Ask(1417, "run locate", "RUN nothere", "getresults locate 1 5 6 0 0 0 90", "jump")
+            Dim r As String() = Ask(1417, "run locate", "RUN nothere", "getresults locate 1 5 6 0 0 0 90", "jump", "unload locate")
             Assert.StartsWith("<DATA>2</DATA><STATUS>0,", r(0))
             Assert.Equal("<DATA>0</DATA><STATUS>-4012,UnknownProcessName</STATUS>", r(1))
             Assert.Equal("<DATA>1.5 6 0 0 0 90 0 -1 0 (4 7)</DATA><KEY>1</KEY><STATUS>0," & VisionServer.ErrorCodes.Success.ToString & "</STATUS>", r(2))
             Assert.Equal("<DATA></DATA><STATUS>-4090,UnknownCommand</STATUS>", r(3))
+            Assert.Equal("<DATA></DATA><STATUS>0," & VisionServer.ErrorCodes.Success.ToString & "</STATUS>", r(4))
+            Assert.Equal("locate", unloaded)
         Finally
             pvComms.Dispose(True)
         End Try

@@ -40,4 +40,41 @@ Public Class CommunicationsTests
             ctl.Kill()
         End Try
     End Sub
+
+    ' The controller closing its connections: a command waiting for its reply ends as a
+    ' communication error, and the event client connects again.
+    <Fact>
+    Public Sub ClosedConnectionEndsTheWaitForAReplyAndTheEventsConnectAgain()
+        Dim commands As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 15414)
+        commands.Start()
+        Dim comm As New Communications
+        Try
+            Assert.True(comm.Connect("127.0.0.1", 15414))
+            Dim d As New Communications.DataIDObj With {.objDataID = 601}
+            Dim asked As Task = Task.Run(Sub() comm.DataIdGet(d))
+            Using controller As Net.Sockets.TcpClient = commands.AcceptTcpClient()
+                Call New IO.StreamReader(controller.GetStream()).ReadLine()
+                controller.Client.Shutdown(Net.Sockets.SocketShutdown.Send)
+                Assert.True(asked.Wait(10000))
+            End Using
+            Assert.Equal(-999, d.objStatusCode)
+        Finally
+            comm.DisConnect()
+            commands.Stop()
+        End Try
+
+        Dim events As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 1403)
+        events.Start()
+        Dim client As New EventClientClass("127.0.0.1", Nothing)
+        client.StartClientThread()
+        Try
+            events.AcceptTcpClient().Close()
+            Dim again As Task(Of Net.Sockets.TcpClient) = events.AcceptTcpClientAsync()
+            Assert.True(again.Wait(5000))
+            again.Result.Close()
+        Finally
+            client.StopClientThread()
+            events.Stop()
+        End Try
+    End Sub
 End Class
