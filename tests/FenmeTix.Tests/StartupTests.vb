@@ -356,16 +356,18 @@ Public Class StartupTests
         run.Click("SelectCamera1MenuItem")
         Dim live As ToolBarButton = run.Get(Of ToolBarButton)("tbLiveVideo")
         Dim toggleLive As Action = Sub() run.Main.Invoke(Sub() GetType(ToolBar).GetMethod("OnButtonClick", RunningProgram.Flags).Invoke(live.Parent, {New ToolBarButtonClickEventArgs(live)}))
-        toggleLive()
         Dim corner As Func(Of Integer) = Function() CInt(run.Main.Invoke(Function() Camera().ReadPoint(2, 2)))
         Dim before As Integer = corner()
+        toggleLive()
         SetGain("2")
+        ' The image is read with the video stopped, as each live frame is copied in before its gain.
+        Dim liveAfter As Boolean = RunningProgram.GlobalValue(Of Boolean)("isLiveVideo")
+        If liveAfter Then toggleLive()
         Try
-            Assert.True(RunningProgram.GlobalValue(Of Boolean)("isLiveVideo"))
+            Assert.True(liveAfter)
             Assert.True(corner() > before, before & " " & corner())
         Finally
             SetGain("1")
-            If RunningProgram.GlobalValue(Of Boolean)("isLiveVideo") Then toggleLive()
         End Try
     End Sub
 
