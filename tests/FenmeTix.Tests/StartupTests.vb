@@ -85,15 +85,17 @@ Public Class RunningProgram
                                      box.Text = CStr(answer)
                                  Next
                                  ' The dialog's thumbnail thread hands each thumbnail over holding
-                                 ' the lock with which the dialog's close stops it: taken from the
-                                 ' dialog, it is stopped from here instead.
+                                 ' the lock with which the dialog's close stops it, and one handed
+                                 ' over after the close ends the process: taken from the dialog, its
+                                 ' lock is held from here for good before the close, so no thumbnail
+                                 ' follows.
                                  For Each view As Control In Controls(f).Where(Function(c) c.GetType().Name = "MWFFileView")
                                      thumbnails = view.GetType().GetField("thumbCreator", Flags).GetValue(view)
                                      view.GetType().GetField("thumbCreator", Flags).SetValue(view, Nothing)
                                  Next
-                                 ok.PerformClick()
                              End Sub)
-                    If thumbnails IsNot Nothing Then thumbnails.GetType().GetMethod("Stop").Invoke(thumbnails, Nothing)
+                    If thumbnails IsNot Nothing Then Monitor.Enter(thumbnails.GetType().GetField("lockobject", Flags).GetValue(thumbnails))
+                    If action Is Nothing Then f.Invoke(Sub() ok.PerformClick())
                 ElseIf answer Is Nothing OrElse boxes.Length = 0 Then
                     f.BeginInvoke(Sub()
                                       Messages.Add(f.Text & ": " & String.Join(" ", Controls(f).Select(Function(c) c.Text)))
