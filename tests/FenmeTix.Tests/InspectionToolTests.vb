@@ -159,11 +159,7 @@ Public Class InspectionToolTests
         Assert.Equal({-1, 1}, {inspect().InspectStatus, CInt(inspect().InspectActual)})
         ' With no part in the image, the region run as a process runs it reports a failure.
         steps.LoadImage("empty.png", 0)
-        Dim region As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("region")
-        Assert.NotEqual(0, CInt(run.Main.Invoke(Function()
-                                                    region.ClearLinks(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode)
-                                                    Return region.Doit(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode, FenmeTix.ObmeRelInterface.ReturnMode.VsReturnAll, False)
-                                                End Function)))
+        Assert.NotEqual(0, steps.RunAsProcess("region"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
@@ -216,11 +212,7 @@ Public Class InspectionToolTests
         steps.SetProperty("part", "maxResults", 1)
         run.CreateTool("Light Recorder", "light")
         steps.SetProperty("light", "RelativeToolName", LocatingToolTests.PropertyName("part"))
-        Dim light As FenmeTix.ObmeRelInterface.IVisionTool = LocatingToolTests.Tool("light")
-        Assert.Equal(-4015, CInt(run.Main.Invoke(Function()
-                                                     light.ClearLinks(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode)
-                                                     Return light.Doit(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode, FenmeTix.ObmeRelInterface.ReturnMode.VsReturnAll, False)
-                                                 End Function)))
+        Assert.Equal(-4015, steps.RunAsProcess("light"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 

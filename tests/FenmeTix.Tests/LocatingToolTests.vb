@@ -38,6 +38,15 @@ Public Class LocatingToolTests
         Return Tool(name)
     End Function
 
+    ' Runs the tool as a process runs it (its links cleared first) and returns what it returns.
+    Friend Function RunAsProcess(ByVal name As String) As Integer
+        Dim vt As FenmeTix.ObmeRelInterface.IVisionTool = Tool(name)
+        Return CInt(run.Main.Invoke(Function()
+                                        vt.ClearLinks(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode)
+                                        Return vt.Doit(FenmeTix.ObmeRelInterface.OperationMode.VsRunMode, FenmeTix.ObmeRelInterface.ReturnMode.VsReturnAll, False)
+                                    End Function))
+    End Function
+
     ' The name the property grid lists a tool under, as in "part (Connectivity)".
     Friend Shared Function PropertyName(ByVal name As String) As String
         Return CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(name)}))
