@@ -82,7 +82,9 @@ Partial Public Class JogControl
             For ctr As Integer = 1 To i
                 cbRobotSelect.Items.Add("Robot " & ctr)
             Next
-            cbRobotSelect.SelectedIndex = 0
+            If cbRobotSelect.Items.Count > 0 Then
+                cbRobotSelect.SelectedIndex = 0
+            End If
             gplRob = 1
 
             ' The system speed slider is loaded from the device each time the form is rebuilt.

@@ -382,9 +382,10 @@ Partial Public Class Vs
                 acqPrefix = GetFileFromPath(NameToCheck)
                 ' The index is the second-to-last part after splitting on "_" and ".".
                 ' "Img_00012.bmp" splits into "Img", "00012" and "bmp", which gives 12, so the
-                ' function returns 13. Names with fewer than three parts are skipped.
+                ' function returns 13. Names with fewer than three parts, or whose index part is
+                ' not a number, are skipped.
                 Dim StringParts() As String = acqPrefix.Split(DelimChar)
-                If StringParts.Length() > 2 Then
+                If StringParts.Length() > 2 AndAlso IsNumeric(StringParts(StringParts.Length - 2)) Then
                     If CurrentIndex < CInt(StringParts(StringParts.Length - 2)) Then
                         CurrentIndex = CInt(StringParts(StringParts.Length - 2))
                     End If

@@ -173,8 +173,8 @@ Module ModuleFTP
 
         Dim delimiters(1) As Char
         ' remove trailing slashes
-        PathOrFile.TrimEnd("\"c)
-        PathOrFile.TrimEnd("/"c)
+        PathOrFile = PathOrFile.TrimEnd("\"c)
+        PathOrFile = PathOrFile.TrimEnd("/"c)
         delimiters(0) = "\"c
         delimiters(1) = "/"c
         Dim paths() As String = PathOrFile.Split(delimiters)

@@ -329,7 +329,7 @@ endLoad:
             End If
 
             If saveCalibrationData Then
-                newProject.CalFileNameList = vsCurrentCalFile
+                newProject.CalFileNameList = CType(vsCurrentCalFile.Clone(), String())
                 'Copy the calibration files in the export directory
                 Dim projectDirectory As String = getFileNamePath(newVsProjectName)
                 'Copy also the calibration files if requested, so the except project points directly to the base calibration data

@@ -881,10 +881,10 @@ Partial Public Class Vs
                         End If
                     Next
                 Else ' no instance found in previous tool
-                    ' With no parent result, Results is emptied and oLastResult keeps its previous
-                    ' value.
+                    ' With no parent result, Results is emptied and -4015 is returned.
                     angle = 0
                     errorCode = -4015
+                    oLastResult = errorCode
                     Results.Results.Clear()
                 End If
             Else

@@ -220,6 +220,14 @@ Partial Public Class Vs
             vt.relYpos = relYpos
             vt.ShowResults = ShowResults
             vt.toolShape = toolShape
+            vt.SenseMode = SenseMode
+            vt.PixelChangeAmount = PixelChangeAmount
+            vt.EdgeThreshold = EdgeThreshold
+            vt.MaximumTimeout = MaximumTimeout
+            vt.DelayAfterComplete = DelayAfterComplete
+            vt.ExposureTime = ExposureTime
+            vt.VideoGain = VideoGain
+            vt.VideoOffset = VideoOffset
 
 
             vt.width = width

@@ -505,6 +505,7 @@ Partial Public Class Vs
                 Else
                     toolAngle = 0
                     errCode = -1
+                    oLastResult = errCode
                     Results.Results.Clear()
                 End If
             Else

@@ -876,7 +876,7 @@ Partial Public Class Vs
                 ' Doit reads ilResultEnable up to index 23. Extending to 25 entries keeps the
                 ' existing flags and sets the new ones False, which leaves strict error
                 ' checking off for those slots.
-                If ilResultEnable.Length < 21 Then
+                If ilResultEnable.Length < 25 Then
                     ReDim Preserve ilResultEnable(24)
                 End If
                 InitButtons()

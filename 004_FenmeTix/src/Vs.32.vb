@@ -192,7 +192,7 @@ Partial Public Class Vs
                     'Determine if we are at the desired sample rate.
                     If DesiredSampleRate <> 0 Then
                         While ((ElapsedTime.TimerValue() - SampleTime) * 1000 < DesiredSampleRate)
-                            WaitTime = DesiredSampleRate - (ElapsedTime.TimerValue() - SampleTime)
+                            WaitTime = DesiredSampleRate - (ElapsedTime.TimerValue() - SampleTime) * 1000
                             Thread.Sleep(WaitTime)
                             ' Sleep(0) gives up the rest of the time slice to other ready threads,
                             ' such as the status dialog.

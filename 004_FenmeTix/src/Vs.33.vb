@@ -823,9 +823,9 @@ Public Property ResultSelect() As Integer
                 ' Splitting on "_" and "." makes the last token the extension and the token before
                 ' it the index. "img_7.png" gives {"img", "7", "png"}, so 7 is read.
                 Dim s4 As String() = s2.Split(s)
-                ' A name with fewer than three tokens, such as "img.png", is skipped. For every
-                ' other match the token before the extension must be numeric, or CInt throws.
-                If (s4.Length > 2) Then
+                ' A name with fewer than three tokens, such as "img.png", or whose token before the
+                ' extension is not a number, is skipped.
+                If (s4.Length > 2) AndAlso IsNumeric(s4(s4.Length - 2)) Then
                     If (CInt(s4(s4.Length - 2)) > max) Then max = CInt(s4(s4.Length - 2))
                 End If
 

@@ -130,6 +130,7 @@ Partial Public Class Vs
             iReturnTool.RelativeToolName = RelativeToolName
             iReturnTool.relXpos = relXpos
             iReturnTool.relYpos = relYpos
+            iReturnTool.SearchRadiusRange = SearchRadiusRange
             iReturnTool.ShowResults = ShowResults
             iReturnTool.SigmaFilter = SigmaFilter
             iReturnTool.toolShape = toolShape

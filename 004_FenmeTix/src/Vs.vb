@@ -591,10 +591,9 @@ Partial Public Class Vs
                         Dim PointA As Single = CSng(edgeLocator.pfEdgeLocs(0))
                         Dim PointB As Single = CSng(edgeLocator.pfEdgeLocs(edgeLocator.iNumEdges - 1))
 
-                        ' The mid point is offset by the tool's left end in X, not measured only
-                        ' along the edge list. Example: xPos 100, width 40 and edges at 10 and 30
-                        ' give 80 + 10 + 10 = 100.
-                        Dim MidPos As Single = (xPos - width / 2) + PointA + ((PointB - PointA) / 2)
+                        ' The mid point is measured along the edge list, as the last point is.
+                        ' Example: edges at 10 and 30 give 10 + 10 = 20.
+                        Dim MidPos As Single = PointA + ((PointB - PointA) / 2)
 
                         sIns(eAsize.oWidth) = MidPos  ' Calculate the distance from the start of the Edge Tool to 
                         ' the middle point of the first point and last point found. 

@@ -3015,7 +3015,7 @@ TopU:
         Dim rotateMatrix As New Drawing2D.Matrix
         rotateMatrix.RotateAt(CType(-vsBaseTool.Results.ResultSelected.Theta, Single), New PointF(CType(vsBaseTool.Results.ResultSelected.Xpos, Single), CType(vsBaseTool.Results.ResultSelected.Ypos, Single)), Drawing2D.MatrixOrder.Append)
         Dim DeltaPoint() As Drawing.PointF = New Drawing.PointF() {New Drawing.PointF}
-        DeltaPoint(0).X = CType(vsBaseTool.Results.ResultSelected.Xpos - xOff, Single)
+        DeltaPoint(0).X = CType(xOff - vsBaseTool.Results.ResultSelected.Xpos, Single)
         DeltaPoint(0).Y = CType(yOff - vsBaseTool.Results.ResultSelected.Ypos, Single)
         rotateMatrix.TransformVectors(DeltaPoint)
 

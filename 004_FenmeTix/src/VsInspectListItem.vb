@@ -342,9 +342,10 @@ Public Class VsInspectListItem
 
     Private Sub cbInspectType_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbInspectType.SelectedValueChanged
         If Not iTool Is Nothing Then
-            If Not iTool.oInsSources(tIdx) Is Nothing Then
+            If Not iTool.oInsSources(tIdx) Is Nothing AndAlso cbInspectType.SelectedIndex >= 0 Then
                 ' SelectedIndex is used as a position in rListIdx, so the items must keep the
-                ' order of rListNames, as cbInspectType_DropDown adds them.
+                ' order of rListNames, as cbInspectType_DropDown adds them. Typed text selects
+                ' no item and changes nothing.
                 iTool.ilResultIndex(tIdx) = rListIdx(cbInspectType.SelectedIndex)
             End If
         End If

@@ -238,18 +238,21 @@ Public Class dlgAreaCalibration
 
     Private Sub UpdateTool()
 
-        ' All five boxes are parsed with CType, so any empty or non-numeric entry raises
-        ' InvalidCastException before vsToolChanged is raised. Fields assigned before the bad one
-        ' keep their new values.
-        localCalObject.xPos = CType(Me.txtCenterX.Text, Double)
-        localCalObject.yPos = CType(Me.txtCenterY.Text, Double)
-        localCalObject.width = CType(Me.txtWidth.Text, Double)
-        localCalObject.height = CType(Me.txtHeight.Text, Double)
-        localCalObject.DarkSquares = Me.chkDarkObject.Checked
-        localCalObject.Threshold = CType(Me.txtLevel.Text, Integer)
-        ' A level outside 0 to 255 is stored in localCalObject.Threshold first, and only then does
-        ' TrackBar1 reject it.
-        Me.TrackBar1.Value = CType(Me.txtLevel.Text, Integer)
+        ' All five boxes are parsed with CType. An empty or non-numeric entry, or a level outside
+        ' the trackbar's 0 to 255, is reported and vsToolChanged is not raised. Fields assigned
+        ' before the bad one keep their new values; the level is stored only once TrackBar1 took it.
+        Try
+            localCalObject.xPos = CType(Me.txtCenterX.Text, Double)
+            localCalObject.yPos = CType(Me.txtCenterY.Text, Double)
+            localCalObject.width = CType(Me.txtWidth.Text, Double)
+            localCalObject.height = CType(Me.txtHeight.Text, Double)
+            localCalObject.DarkSquares = Me.chkDarkObject.Checked
+            Me.TrackBar1.Value = CType(Me.txtLevel.Text, Integer)
+            localCalObject.Threshold = CType(Me.txtLevel.Text, Integer)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Update Tool Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         RaiseEvent vsToolChanged()
     End Sub
 

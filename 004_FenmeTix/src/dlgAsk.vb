@@ -35,13 +35,13 @@ Public Class dlgAsk
     Private Sub txtPrompt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPrompt.KeyPress
         ' Enter takes the same path as clicking OK, and only while OK is enabled.
         If e.KeyChar = Chr(13) AndAlso btnOK.Enabled Then btnOK_Click(sender, e)
-        ' Space and dot become an underscore added at the end of the text. Dot is tested before
-        ' the punctuation list because the list also holds it.
+        ' Space and dot become an underscore at the caret, in place of any selected text. Dot is
+        ' tested before the punctuation list because the list also holds it.
         If e.KeyChar = Chr(32) Then
-            txtPrompt.AppendText("_")
+            txtPrompt.SelectedText = "_"
             e.Handled = True
         ElseIf e.KeyChar = Chr(46) Then
-            txtPrompt.AppendText("_")
+            txtPrompt.SelectedText = "_"
             e.Handled = True
         ElseIf (InStr("!@#$%^&*():;'|\=+-~`,.<>*-+{}[]/?", e.KeyChar.ToString) > 0) Then
             e.Handled = True

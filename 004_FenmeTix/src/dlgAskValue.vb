@@ -38,13 +38,13 @@ Public Class dlgAskValue
     Private Sub txtPrompt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPrompt.KeyPress
         ' Enter takes the same path as clicking OK.
         If e.KeyChar = Chr(13) Then btnOK_Click(sender, e)
-        ' Space and dot become an underscore added at the end of the text. Dot must stay ahead of
-        ' the list check, or it would be dropped instead.
+        ' Space and dot become an underscore at the caret, in place of any selected text. Dot must
+        ' stay ahead of the list check, or it would be dropped instead.
         If e.KeyChar = Chr(32) Then
-            txtPrompt.AppendText("_")
+            txtPrompt.SelectedText = "_"
             e.Handled = True
         ElseIf e.KeyChar = Chr(46) Then
-            txtPrompt.AppendText("_")
+            txtPrompt.SelectedText = "_"
             e.Handled = True
         ElseIf (InStr("!@#$%^&*():;'|\=+-~`,.<>*-+{}[]/?", e.KeyChar.ToString) > 0) Then
             e.Handled = True

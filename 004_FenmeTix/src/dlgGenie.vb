@@ -57,10 +57,10 @@ Public Class dlgGenie
     End Sub
 
     ''' <summary>
-    ''' One handler serves all eighteen address boxes. Clear also raises TextChanged, so the clear
-    ''' buttons set the flag too. The binning check boxes are not wired here.
+    ''' One handler serves all eighteen address boxes and the six binning check boxes. Clear also
+    ''' raises TextChanged, so the clear buttons set the flag too.
     ''' </summary>
-    Private Sub txtMAC1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMAC1.TextChanged, txtMAC2.TextChanged, txtMAC3.TextChanged, txtMAC4.TextChanged, txtMAC5.TextChanged, txtMAC6.TextChanged, txtRej1.TextChanged, txtRej2.TextChanged, txtRej3.TextChanged, txtRej4.TextChanged, txtRej5.TextChanged, txtRej6.TextChanged, txtRej7.TextChanged, txtRej8.TextChanged, txtRej9.TextChanged, txtRej10.TextChanged, txtRej11.TextChanged, txtRej12.TextChanged
+    Private Sub txtMAC1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMAC1.TextChanged, txtMAC2.TextChanged, txtMAC3.TextChanged, txtMAC4.TextChanged, txtMAC5.TextChanged, txtMAC6.TextChanged, txtRej1.TextChanged, txtRej2.TextChanged, txtRej3.TextChanged, txtRej4.TextChanged, txtRej5.TextChanged, txtRej6.TextChanged, txtRej7.TextChanged, txtRej8.TextChanged, txtRej9.TextChanged, txtRej10.TextChanged, txtRej11.TextChanged, txtRej12.TextChanged, chkBin1.CheckedChanged, chkBin2.CheckedChanged, chkBin3.CheckedChanged, chkBin4.CheckedChanged, chkBin5.CheckedChanged, chkBin6.CheckedChanged
         GenieModified = True
     End Sub
 

@@ -52,16 +52,15 @@ Public Class dlgPrompt
 
         ' Replace space characters with an underscore.
         If e.KeyChar = " " Then
-            ' AppendText always adds at the end of the text, not at the caret, whatever is
-            ' selected.
-            txtPrompt.AppendText("_")
+            ' The underscore goes in at the caret, in place of any selected text.
+            txtPrompt.SelectedText = "_"
             e.Handled = True
             Exit Sub
         End If
 
         ' Replace periods with an underscore.
         If e.KeyChar = "." Then
-            txtPrompt.AppendText("_")
+            txtPrompt.SelectedText = "_"
             e.Handled = True
             Exit Sub
         End If

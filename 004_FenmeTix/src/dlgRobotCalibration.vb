@@ -250,13 +250,20 @@ Public Class dlgRobotCalibration
     ''' </summary>
     Private Sub UpdateTool()
 
-        localCalObject.xPos = CDbl(txtCenterX.Text)
-        localCalObject.yPos = CDbl(txtCenterY.Text)
-        localCalObject.width = CDbl(txtWidth.Text)
-        localCalObject.height = CDbl(txtHeight.Text)
-        localCalObject.DarkSquares = chkDarkObject.Checked
-        localCalObject.Threshold = CInt(txtLevel.Text)
-        TrackBar1.Value = CInt(txtLevel.Text)
+        ' An empty or non-numeric box, or a level outside the trackbar's 0 to 255, is reported and
+        ' vsToolChanged is not raised. The level is stored only once the trackbar took it.
+        Try
+            localCalObject.xPos = CDbl(txtCenterX.Text)
+            localCalObject.yPos = CDbl(txtCenterY.Text)
+            localCalObject.width = CDbl(txtWidth.Text)
+            localCalObject.height = CDbl(txtHeight.Text)
+            localCalObject.DarkSquares = chkDarkObject.Checked
+            TrackBar1.Value = CInt(txtLevel.Text)
+            localCalObject.Threshold = CInt(txtLevel.Text)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Update Tool Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         RaiseEvent vsToolChanged()
     End Sub
 

@@ -265,15 +265,20 @@ Public Class dlgRobotCalibration2
     ''' UpdateCalibration - Updates the current robot/Camera calibration from the form.
     ''' </summary>
     Private Sub UpdateTool()
-        localCalObject.xPos = CType(txtCenterX.Text, Single)
-        localCalObject.yPos = CType(txtCenterY.Text, Single)
-        localCalObject.width = CType(txtWidth.Text, Single)
-        localCalObject.height = CType(txtHeight.Text, Single)
-        localCalObject.DarkSquares = chkDarkObject.Checked
-        ' The level must be an integer from 0 to 255. It is stored before the trackbar is set, so
-        ' a larger value is kept even though the trackbar assignment then throws.
-        localCalObject.Threshold = CInt(txtLevel.Text)
-        TrackBar1.Value = CInt(txtLevel.Text)
+        ' An empty or non-numeric box, or a level outside the trackbar's 0 to 255, is reported and
+        ' vsToolChanged is not raised. The level is stored only once the trackbar took it.
+        Try
+            localCalObject.xPos = CType(txtCenterX.Text, Single)
+            localCalObject.yPos = CType(txtCenterY.Text, Single)
+            localCalObject.width = CType(txtWidth.Text, Single)
+            localCalObject.height = CType(txtHeight.Text, Single)
+            localCalObject.DarkSquares = chkDarkObject.Checked
+            TrackBar1.Value = CInt(txtLevel.Text)
+            localCalObject.Threshold = CInt(txtLevel.Text)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Update Tool Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         RaiseEvent vsToolChanged()
     End Sub
 

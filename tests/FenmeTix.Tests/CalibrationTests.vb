@@ -93,6 +93,17 @@ Public Class CalibrationTests
         run.Click("FileCalibrationConfigMenuItem")
         run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
         Assert.Equal(0.25, mm(0), 6)
+        ' Exported with copies of its calibration files, the project still calibrates from the file
+        ' chosen.
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgExport)(
+            Sub(f)
+                f.chkCalibration.Checked = True
+                f.chkCalibrationLinks.Checked = True
+                f.AcceptButton.PerformClick()
+            End Sub))
+        run.Answers.Enqueue(Path.Combine(run.Dir, "exported.pvp"))
+        run.Click("FileExportVisionProjectMenuItem")
+        Assert.Equal(saved, RunningProgram.GlobalValue(Of String())("vsCurrentCalFile")(1))
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Click("ViewLoadEditMenuItem")
     End Sub

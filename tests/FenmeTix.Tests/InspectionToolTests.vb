@@ -42,11 +42,11 @@ Public Class InspectionToolTests
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
-    ' Sets up the inspect list's first row in its setup dialog: the source and the limits of its X.
+    ' Sets up the inspect list's last row in its setup dialog: the source and the limits of its X.
     Private Sub SetUpList(ByVal list As String, ByVal source As String, ByVal min As String, ByVal max As String)
         run.Answers.Enqueue(New Action(Of FenmeTix.dlgVsInspectListSetup)(
             Sub(f)
-                Dim row As Control = RunningProgram.Member(Of Control)(f, "VsInspectListItem1")
+                Dim row As Control = RunningProgram.Member(Of Control)(f, "VsInspectListItem12")
                 Dim dropDown As MethodInfo = GetType(ComboBox).GetMethod("OnDropDown", RunningProgram.Flags)
                 Dim toolName As ComboBox = RunningProgram.Member(Of ComboBox)(row, "cbToolName")
                 dropDown.Invoke(toolName, {EventArgs.Empty})
@@ -71,6 +71,14 @@ Public Class InspectionToolTests
         steps.SetProperty("check", "FrameSource", LocatingToolTests.PropertyName("part"))
         SetUpList("check", LocatingToolTests.PropertyName("part"), "300", "340")
         Dim status As Func(Of Integer) = Function() steps.RunTool("check").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().InspectStatus
+        Assert.Equal(0, status())
+        ' Saved with 21 flags, as older projects hold them, the list runs as before once opened.
+        ReDim Preserve CType(LocatingToolTests.Tool("check"), FenmeTix.Vs.InspectList).ilResultEnable(20)
+        Dim file As String = Path.Combine(run.Dir, "list.pvp")
+        run.Answers.Enqueue(file)
+        run.Click("FileSaveAsMenuItem")
+        run.Answers.Enqueue(file)
+        run.Click("FileLoadVisionToolsMenuItem")
         Assert.Equal(0, status())
         steps.LoadImage("part.png", 60, New Point(420, 240))
         steps.RunTool("part")
@@ -200,19 +208,48 @@ Public Class InspectionToolTests
         steps.SetProperty("edge", "width", 100.0F)
         steps.SetProperty("edge", "InspectType", FenmeTix.Vs.EdgeFinder.EFInspectType.GRAY_AVERAGE)
         Assert.InRange(steps.RunTool("edge").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).First().InspectActual, 110.0F, 145.0F)
+        ' A bar from x = 310 to 330 has its middle 50 along the path, which starts at x = 270.
+        steps.LoadImage("bar.png", 20, New Point(320, 240))
+        steps.SetProperty("edge", "InspectType", FenmeTix.Vs.EdgeFinder.EFInspectType.DISTANCE_TO_MID_POINT)
+        Assert.InRange(steps.RunTool("edge").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).First().InspectActual, 48.0F, 52.0F)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
-    ' Run as the process runs it, a light recorder on a part that is not found fails.
+    ' Run as the process runs it, a light recorder, a sensor window or a point finder on a part that
+    ' is not found fails.
     <Fact>
-    Public Sub LightRecorderOnAPartThatIsNotFoundFails()
+    Public Sub ToolsOnAPartThatIsNotFoundFail()
         run.Click("FileBlankProjectMenuItem")
         steps.LoadImage("empty.png", 0)
         run.CreateTool("Connectivity", "part")
         steps.SetProperty("part", "maxResults", 1)
         run.CreateTool("Light Recorder", "light")
-        steps.SetProperty("light", "RelativeToolName", LocatingToolTests.PropertyName("part"))
+        run.CreateTool("Sensor Windows", "sensor")
+        run.CreateTool("Find Point", "point")
+        For Each name As String In {"light", "sensor", "point"}
+            steps.SetProperty(name, "RelativeToolName", LocatingToolTests.PropertyName("part"))
+        Next
         Assert.Equal(-4015, steps.RunAsProcess("light"))
+        Assert.Equal(-4015, steps.RunAsProcess("sensor"))
+        Assert.Equal(-1, steps.RunAsProcess("point"))
+        run.Click("FileBlankProjectMenuItem")
+    End Sub
+
+    ' An acquisition that saves each image numbers it after the highest number saved; another file
+    ' under its prefix is passed over.
+    <Fact>
+    Public Sub AcquisitionSavesEachImageUnderTheNextNumber()
+        run.Click("FileBlankProjectMenuItem")
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(run.Dir, "saved")).FullName
+        File.WriteAllText(Path.Combine(folder, "img_old.bmp"), "")
+        run.CreateTool("Acquisition", "grab")
+        steps.SetProperty("grab", "AcquirePath", "saved")
+        steps.SetProperty("grab", "AcquirePrefix", "img")
+        steps.SetProperty("grab", "AcquireMaxSaveImages", -1)
+        steps.SetProperty("grab", "AcquireMode", FenmeTix.Vs.Acquire.AcquireModeEnum.ACQUIRE_AND_SAVE)
+        steps.RunTool("grab")
+        steps.RunTool("grab")
+        Assert.True(File.Exists(Path.Combine(folder, "img_00002.bmp")))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
@@ -225,8 +262,13 @@ Public Class InspectionToolTests
         steps.SetProperty("color", "Threshold", 77)
         run.CreateTool("Image Process", "turned")
         steps.SetProperty("turned", "angle", 30.0F)
+        run.CreateTool("Sensor Windows", "sensor")
+        steps.SetProperty("sensor", "PixelChangeAmount", 33)
+        steps.SetProperty("sensor", "VideoGain", 1.5F)
+        run.CreateTool("Arc Fitter", "arc")
+        steps.SetProperty("arc", "SearchRadiusRange", 7.0F)
         Dim toolDef As Object = run.Get(Of Control)("vsToolDef")
-        For Each name As String In {"color", "turned"}
+        For Each name As String In {"color", "turned", "sensor", "arc"}
             run.Answers.Enqueue(name & "2")
             run.Main.Invoke(Sub()
                                 CallByName(toolDef, "VsSelectNode", CallType.Method, name, LocatingToolTests.Tool(name).Type)
@@ -235,6 +277,9 @@ Public Class InspectionToolTests
         Next
         Assert.Equal(77, CType(LocatingToolTests.Tool("color2"), FenmeTix.Vs.PixelWindowColor).Threshold)
         Assert.Equal(30.0F, LocatingToolTests.Tool("turned2").angle)
+        Dim sensor As FenmeTix.Vs.SensorWindow = CType(LocatingToolTests.Tool("sensor2"), FenmeTix.Vs.SensorWindow)
+        Assert.Equal({33.0F, 1.5F}, {CSng(sensor.PixelChangeAmount), sensor.VideoGain})
+        Assert.Equal(7.0F, CType(LocatingToolTests.Tool("arc2"), FenmeTix.Vs.ArcFitter).SearchRadiusRange)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class

@@ -61,21 +61,25 @@ Public Class LocatingToolTests
     Public Sub BlobToolFindsEachSpotAndListsItInTheResults()
         run.Click("FileBlankProjectMenuItem")
         LoadImage("spots.png", 40, New Point(120, 120), New Point(320, 220), New Point(520, 370))
-        ' Enter in the name box while it is empty leaves the prompt open; the name typed is taken.
+        ' Enter in the name box while it is empty leaves the prompt open; the name typed is taken,
+        ' with a space typed at the caret made an underscore there.
         Dim openAfterEnter As Boolean
         run.Answers.Enqueue(New Action(Of FenmeTix.dlgPrompt)(
             Sub(f)
                 Dim box As TextBox = RunningProgram.Member(Of TextBox)(f, "txtPrompt")
-                GetType(Control).GetMethod("OnKeyPress", RunningProgram.Flags).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+                Dim press As Action(Of Char) = Sub(c) GetType(Control).GetMethod("OnKeyPress", RunningProgram.Flags).Invoke(box, {New KeyPressEventArgs(c)})
+                press(ChrW(13))
                 openAfterEnter = f.DialogResult = DialogResult.None
-                box.Text = "spots"
+                box.Text = "myspots"
+                box.Select(2, 0)
+                press(" "c)
                 RunningProgram.Member(Of Button)(f, "btnOK").PerformClick()
             End Sub))
         run.CreateTool("Connectivity", Nothing)
         Assert.True(openAfterEnter)
         ' A new blob tool asks for no results until its maximum is set in the property grid.
-        SetProperty("spots", "maxResults", 10)
-        Dim found As FenmeTix.ObmeRelInterface.IVisionTool = RunTool("spots")
+        SetProperty("my_spots", "maxResults", 10)
+        Dim found As FenmeTix.ObmeRelInterface.IVisionTool = RunTool("my_spots")
         Dim centres As String() = found.Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Select(Function(r) $"{Math.Round(r.Xpos)},{Math.Round(r.Ypos)}").OrderBy(Function(c) c).ToArray()
         Assert.Equal({"120,120", "320,220", "520,370"}, centres)
         Dim grid As ListView = RunningProgram.Member(Of ListView)(run.Get(Of Control)("vsResults"), "lvResults")
@@ -128,6 +132,9 @@ Public Class LocatingToolTests
         SetProperty("side", "xPos", 200.0F)
         SetProperty("side", "angle", 90.0F)
         SetProperty("side", "RelativeToolName", PropertyName("part"))
+        ' Placed again once linked, it stands where it was put.
+        SetProperty("side", "xPos", 200.0F)
+        Assert.Equal(200.0F, Tool("side").xPos, 1)
         Assert.InRange(RunTool("side").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().Xpos, 199.0, 200.0)
 
         LoadImage("part.png", 200, New Point(360, 240))

@@ -107,22 +107,26 @@ Public Class ProjectTests
         EditPreferences("10.0.0.9", "btnCancel")
         Assert.Equal("127.0.0.1", RunningProgram.GlobalValue(Of String)("IpAddress"))
         ' A timestamp pattern typed a letter at a time passes through ones that are no date format:
-        ' their sample is blank.
-        Dim sample As String = Nothing
+        ' their sample is blank. One of fractions of a second shows them.
+        Dim sample As String = Nothing, fraction As String = Nothing
         run.Answers.Enqueue(New Action(Of Form)(
             Sub(f)
                 Dim pattern As Control = RunningProgram.Controls(f).First(Function(c) c.Name = "txtTimestampFormat")
+                Dim example As Control = RunningProgram.Controls(f).First(Function(c) c.Name = "txtTimestampExample")
                 Dim typed As String = pattern.Text
                 Try
                     pattern.Text = "b"
-                    sample = RunningProgram.Controls(f).First(Function(c) c.Name = "txtTimestampExample").Text
+                    sample = example.Text
                 Catch ex As FormatException
                 End Try
+                pattern.Text = "fffffff"
+                fraction = example.Text
                 pattern.Text = typed
                 CType(RunningProgram.Controls(f).First(Function(c) c.Name = "btnCancel"), Button).PerformClick()
             End Sub))
         run.Click("FilePreferencesMenuItem")
         Assert.Equal("", sample)
+        Assert.Matches("^[0-9]{7}$", fraction)
 
         Dim dwm As ActiproSoftware.DockableWindow.DWManager = run.Get(Of ActiproSoftware.DockableWindow.DWManager)("DWM")
         Dim shown As Func(Of String()) = Function() CType(run.Main.Invoke(Function() dwm.ToolWindows.Cast(Of ActiproSoftware.DockableWindow.DWToolWindow).Where(Function(w) w.Active).Select(Function(w) w.Key).OrderBy(Function(k) k).ToArray()), String())
