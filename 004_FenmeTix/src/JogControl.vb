@@ -87,8 +87,9 @@ Partial Public Class JogControl
             End If
             gplRob = 1
 
-            ' The system speed slider is loaded from the device each time the form is rebuilt.
-            tbRunSpeed.Value = CInt(ReadDataId(601, 0, 0, 0, Stt))
+            ' The system speed slider is loaded from the device each time the form is rebuilt. A
+            ' failed read gives 0, which shows as the slider's minimum.
+            tbRunSpeed.Value = Math.Max(tbRunSpeed.Minimum, CInt(ReadDataId(601, 0, 0, 0, Stt)))
 
         Else
             For Each ctl As Control In Me.Controls

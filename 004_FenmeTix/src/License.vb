@@ -75,7 +75,7 @@ Partial Public Class FinderTemplate
 
     ''' <summary>
     ''' Writes the template to Path plus the lower-cased tool name with a ".tp" extension. A failed
-    ''' save is only logged, and the bitmap copy below is still attempted.
+    ''' save is logged and returned, and the bitmap copy below is still attempted.
     ''' </summary>
     Public Function SaveTool(ByVal Path As String) As Integer Implements ObmeRelInterface.IVisionTool.SaveTool
         Dim Err As Integer
@@ -108,6 +108,7 @@ Partial Public Class FinderTemplate
             ' Copy errors are logged and swallowed, and the caller is not told.
             LogFile.WriteLine("Template.SaveTool: File Copy Operation Failed: Src:" & oStr & " Dest:" & nStr & " err:" & e.Message)
         End Try
+        Return Err
     End Function
 
     Public Function Contains(ByVal Point As System.Drawing.PointF) As Boolean Implements ObmeRelInterface.IVisionTool.Contains

@@ -572,7 +572,7 @@ Module ModuleFTP
 
                 Case Resource.RemoteMemory, Resource.PFileMemory, Resource.CFileMemory
                     FtpRemoveFile(fileName, False)
-                    Return False
+                    Return True
 
             End Select
         Catch ex As Exception

@@ -661,15 +661,13 @@ Public Class Process
     Dim node As TreeNode
 
     For Each processNode In tvProcess.Nodes
-      If processNode.Tag = CType(Nodetype, ToolType) Then
-        For Each node In processNode.Nodes
-          If node.Text.ToLower = NodeName.ToLower Then
-            node.EnsureVisible()
-            tvProcess.SelectedNode = node
-            Exit Sub
-          End If
-        Next
-      End If
+      For Each node In processNode.Nodes
+        If node.Tag = CType(Nodetype, ToolType) AndAlso vsGetNameFromProperty(node.Text).ToLower = NodeName.ToLower Then
+          node.EnsureVisible()
+          tvProcess.SelectedNode = node
+          Exit Sub
+        End If
+      Next
     Next
   End Sub
 

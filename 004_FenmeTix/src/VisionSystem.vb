@@ -345,9 +345,10 @@ endLoad:
                             splitArray = newProject.CalFileNameList(i).Split(".")
                             'Now the calibration file name is fixed, copy the file to the export directory
                             Dim calPath As String = getFileNamePath(fileName)
-                            ' A calibration path that does not begin with a backslash is replaced
-                            ' by the directory of projectName as the copy source.
-                            If InStr(calPath, "\") <> 1 Then
+                            ' A calibration path that begins neither with a backslash nor with a
+                            ' drive letter is replaced by the directory of projectName as the
+                            ' copy source.
+                            If InStr(calPath, "\") <> 1 And InStr(calPath, ":") <> 2 Then
                                 calPath = getFileNamePath(projectName)
                             End If
 
@@ -469,12 +470,15 @@ endLoad:
             End If
 
         Else
-            ' Saving to the current project writes the tool, process and calibration lists but
-            ' leaves TemplateData unset.
+            ' Saving to the current project writes the same lists and template data as Save As.
             Dim vsNewProject As New VsGlobal.ProjectDefinitionV2
             vsNewProject.ProcessList = vsProcessList
             vsNewProject.VisionToolList = vsToolList
             vsNewProject.CalFileNameList = vsCurrentCalFile
+            vsNewProject.TemplateData = New String(2) {}
+            vsNewProject.TemplateData(0) = vsLastTemplateDescription
+            vsNewProject.TemplateData(1) = vsLastTemplateSteps
+            vsNewProject.TemplateData(2) = vsLastPrefix
 
             VsGlobal.SaveProject(vsNewProject, VsCurrentProject)
             VsCurrentProject = VsCurrentProject

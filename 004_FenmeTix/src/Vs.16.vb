@@ -623,6 +623,7 @@ Partial Public Class Vs
 
                     tAngle = 0
                     tError = CDbl(-1)
+                    oLastResult = -4015
 
                     Results.Results.Clear()
                 End If

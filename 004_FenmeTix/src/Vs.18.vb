@@ -318,16 +318,18 @@ Partial Public Class Vs
                 vstrec.dHeight = TrHeight
 
                 If IsCameraColor(vsCamI) Then
-                    ' A failed read on either camera type is only written to the console. The scan
-                    ' then runs on whatever bBuffer already holds.
+                    ' A failed read on either camera type is written to the console and returned as
+                    ' a failure, so nothing is scanned.
                     If vsCamI.ReadColorRect(vsCamI.oCamImage, vstrec, 1, bBuffer) = 0 Then
                     Else
                         System.Console.WriteLine("ReadRect failed")
+                        Return -1
                     End If
 
                 Else
                     If vsCamI.ReadRect(vstrec, 1, bBuffer) <> 0 Then
                         System.Console.WriteLine("ReadRect failed")
+                        Return -1
 
                     End If
                 End If

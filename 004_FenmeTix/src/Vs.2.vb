@@ -167,9 +167,9 @@ Partial Public Class Vs
                         readRect = New ObmeRel.vbVsToolRect
                         readRect.dCenter = New Double(1) {}
                         firstTemplate = Templates(0)
-                        ' The read size comes from the first template's pixel rectangle.
-                        templateRect.Width = CInt(pvTemplates(0).tPixelRect.dWidth)
-                        templateRect.Height = CInt(pvTemplates(0).tPixelRect.dHeight)
+                        ' The read size comes from the shown template's pixel rectangle.
+                        templateRect.Width = CInt(pvTemplates(iOpr(2)).tPixelRect.dWidth)
+                        templateRect.Height = CInt(pvTemplates(iOpr(2)).tPixelRect.dHeight)
                         ' Centre and extent are chosen so the read spans pixels 0 to size-1. For a
                         ' width of 64, the centre is 31.5 and dWidth is 63.
                         readRect.dCenter(0) = templateRect.Width / 2 - 0.5

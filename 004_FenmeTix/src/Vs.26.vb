@@ -634,6 +634,12 @@ Err_Handler:
             xcopy.InspectType = InspectType
             xcopy.InspectMax = InspectMax
             xcopy.InspectMin = InspectMin
+            xcopy.maxResults = maxResults
+            xcopy.ProcessMode = ProcessMode
+            xcopy.ImageMode = ImageMode
+            xcopy.SetThreshold = SetThreshold
+            xcopy.SetNumOfErosions = SetNumOfErosions
+            xcopy.SetMinBlobArea = SetMinBlobArea
             xcopy.AngleOffset = AngleOffset
             xcopy.xOffset = xOffset
             xcopy.yOffset = yOffset

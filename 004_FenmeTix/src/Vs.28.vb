@@ -571,11 +571,9 @@ Partial Public Class Vs
                                     Dim iSourceCount As Integer = oInsSources(iSource).Results.ResultCount
                                     ' A source must report either one result per master object
                                     ' or a single result shared by all objects. Anything else
-                                    ' fails the source with -4025. The comparison uses iCount
-                                    ' after the maxResults cap: with 5 master objects,
-                                    ' maxResults 3 and a source holding 5 results, this error
-                                    ' path is taken.
-                                    If iSourceCount = iCount Then
+                                    ' fails the source with -4025. The comparison uses the
+                                    ' master's own count, before the maxResults cap.
+                                    If iSourceCount = oSourceTool.Results.ResultCount Then
                                         oInsSources(iSource).Results.ResultSelect = i
                                     ElseIf iSourceCount = 1 Then
                                         oInsSources(iSource).Results.ResultSelect = 1

@@ -417,8 +417,7 @@ Public Property ResultSelect() As Integer
             Try
 
                 ' Operations not listed below, including NONE, return 0. Any exception is caught
-                ' and discarded, so the caller gets whatever value was assigned before it was
-                ' thrown.
+                ' and returned as -1.
                 PerformOperation = 0
 
                 Select Case Operation
@@ -740,6 +739,7 @@ Public Property ResultSelect() As Integer
                 End Select
 
             Catch ex As Exception
+                PerformOperation = -1
             Finally
 
             End Try

@@ -17,11 +17,11 @@ Partial Public Class Vs
             Dim RetPt As New PointF()
 
             ' Once a run has finished, later calls return the stored flags until ClearLinks or a
-            ' button handler clears isComplete. This cached value is not masked to 16 bits the way
-            ' a full run's return is.
+            ' button handler clears isComplete. Like a full run's return, only the low 16 bits
+            ' are returned.
             If isComplete Then
 
-                Return oLastResult
+                Return oLastResult And &HFFFF
 
             Else
 
@@ -35,8 +35,8 @@ Partial Public Class Vs
             ' *****************************************
             Try
                 ' The previous finder is released before a new one is built from the current xPos,
-                ' yPos, width and height. If construction throws, the error is only logged and the
-                ' run continues.
+                ' yPos, width and height. If construction throws, the error is logged and the run
+                ' fails with -1.
                 blobFinder.Dispose()
 
                 tToolRect = New ObmeRel.vbVsToolRect
@@ -54,6 +54,7 @@ Partial Public Class Vs
             Catch ex As Exception
 
                 LogFile.WriteLine("Connectivity.Doit: " & ex.Message)
+                Return -1
             End Try
 
             ' *****************************************
@@ -237,6 +238,7 @@ Partial Public Class Vs
                 Catch ex As Exception
                     LogFile.WriteLine("Connectivity.Doit.Execute:" & ex.Message)
                     outputDebug()
+                    oLastResult = -1
 
                 End Try
 
@@ -501,8 +503,8 @@ Partial Public Class Vs
                     Results.Results = CType(sortList.Clone(), ArrayList)
 
             End Select
-            ' The run is marked complete even when building or executing the finder threw, so
-            ' later calls return the stored flags.
+            ' The run is marked complete even when executing the finder threw, so later calls
+            ' return the stored flags.
             isComplete = True
 
             ' Only the low 16 bits reach the caller. Flags &H10040 return &H40, which is 64.

@@ -443,7 +443,8 @@ Partial Public Class Vs
         End Function
 
         Public Function Clone() As FenmeTix.ObmeRelInterface.IVisionTool Implements FenmeTix.ObmeRelInterface.IVisionTool.Clone
-            Dim tempT As New SensorWindow(vsCamI, eGraphic)
+            Dim tempT As New LightRecorder(vsCamI, eGraphic)
+            tempT.RecordTime = RecordTime : tempT.DesiredSampleRate = DesiredSampleRate : tempT.GrayMode = GrayMode
             tempT.Name = Name : tempT.angle = angle : tempT.camera = camera : tempT.DisplayMode = DisplayMode : tempT.height = height
             tempT.AngleOffset = AngleOffset : tempT.xOffset = xOffset : tempT.yOffset = yOffset : tempT.relAngle = relAngle : tempT.RelativeToolName = RelativeToolName : tempT.relXpos = relXpos : tempT.relYpos = relYpos : tempT.ShowResults = ShowResults : tempT.toolShape = toolShape : tempT.width = width : tempT.xPos = xPos : tempT.yPos = yPos : Return tempT
         End Function

@@ -2214,10 +2214,10 @@ TopU:
         Try
             If (vsCameraType = VisionEnviron.AcquireHardware.ITEC_PULSESTICK) Then
                 Dim Rc As Integer = vsEnvInfo.Inq
-                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iSelectedResolution = vsUsbCamera.DirectShowCameraMode(vsCamNum)
-                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iWidth = vsUsbCamera.FrameWidth(vsCamNum)
-                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iHeight = vsUsbCamera.FrameHeight(vsCamNum)
-                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).yReverseOrder = vsUsbCamera.UserIntData(vsCamNum) And 1
+                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iSelectedResolution = vsUsbCamera.DirectShowCameraMode(CamNum)
+                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iWidth = vsUsbCamera.FrameWidth(CamNum)
+                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).iHeight = vsUsbCamera.FrameHeight(CamNum)
+                vsEnvInfo.DirectShowCameras(vsUsbCamera.DirectShowCameraIndex(CamNum)).yReverseOrder = vsUsbCamera.UserIntData(CamNum) And 1
                 vsEnvInfo.Set()
             End If
 

@@ -538,8 +538,6 @@ Partial Public Class a
                 If OpenFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                     activeProjectFile = OpenFileDialog1.FileName
 
-                    VsProjectModified = False
-
                     oActiveProject = LoadProject(activeProjectFile, isRemote, False)
                     If oActiveProject Is Nothing Then
                         MessageBox.Show("Project Load Failure", "Error Loading Project File", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -550,6 +548,8 @@ Partial Public Class a
             End If
 
             If Not oActiveProject Is Nothing Then
+                ' The merged tools and processes are unsaved changes of the open project.
+                VsProjectModified = True
                 g = vsWindow1.vsPanel.CreateGraphics
 
                 For Each toolToImport As ObmeRelInterface.IVisionTool In oActiveProject.VisionToolList

@@ -295,10 +295,14 @@ Public Class dlgAreaCalibration
             strCalName = Me.OpenFileDialog1.FileName
 
             Dim vsCalib As CalibLoadStore = New CalibLoadStore
-            ' The type is VsNone while the file loads and VsCameraOnly afterwards; no result from
-            ' LoadCalib is checked here.
+            ' The type is VsNone while the file loads and VsCameraOnly afterwards. A file that
+            ' does not load is reported and the camera's calibration is reset.
             VsCalType(vsCamNum) = VsCalTypes.VsNone
-            vsCalib.LoadCalib(vsCamI.oCamImage, CType(strCalName, String))
+            If vsCalib.LoadCalib(vsCamI.oCamImage, CType(strCalName, String)) <> 0 Then
+                MessageBox.Show(vsCalib.ErrorString(), "Calibration Load Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                VsResetCalibration(vsCamNum)
+                Exit Sub
+            End If
             vsCurrentCalFile(vsCamNum) = strCalName
             VsGlobal.VsCalType(vsCamNum) = VsCalTypes.VsCameraOnly
 

@@ -36,8 +36,8 @@ Public Class dlgAskValue
     End Sub
 
     Private Sub txtPrompt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPrompt.KeyPress
-        ' Enter takes the same path as clicking OK.
-        If e.KeyChar = Chr(13) Then btnOK_Click(sender, e)
+        ' Enter takes the same path as clicking OK, and only while OK is enabled.
+        If e.KeyChar = Chr(13) AndAlso btnOK.Enabled Then btnOK_Click(sender, e)
         ' Space and dot become an underscore at the caret, in place of any selected text. Dot must
         ' stay ahead of the list check, or it would be dropped instead.
         If e.KeyChar = Chr(32) Then

@@ -314,7 +314,11 @@ Public Class dlgRobotCalibration
                 ' The type is None while loading, then CameraOnly. It rises to Area only when the
                 ' .tmx load reports a robot calibration through bRobot.
                 vsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsNone
-                oCalLoadStore.LoadCalib(VsGlobal.vsCamI.oCamImage, FullFileName)
+                If oCalLoadStore.LoadCalib(VsGlobal.vsCamI.oCamImage, FullFileName) <> 0 Then
+                    MessageBox.Show(oCalLoadStore.ErrorString(), "Calibration Load Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    VsGlobal.VsResetCalibration(VsGlobal.vsCamNum)
+                    Exit Sub
+                End If
                 vsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsCameraOnly
                 vsRobTransI(VsGlobal.vsCamNum) = LoadRobotCalibration(PathString & FileNameString & ".tmx", False, bRobot)
                 If bRobot Then vsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsArea

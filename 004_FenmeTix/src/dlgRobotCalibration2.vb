@@ -326,8 +326,13 @@ Public Class dlgRobotCalibration2
             Dim tmpVsType As Boolean
             'Set cal type to none prior to loading file.
             VsGlobal.VsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsNone
-            ' Attempt to load the given file
-            calLoadStore.LoadCalib(VsGlobal.vsCamI.oCamImage, filenamePath)
+            ' Attempt to load the given file. One that does not load is reported and the camera's
+            ' calibration is reset.
+            If calLoadStore.LoadCalib(VsGlobal.vsCamI.oCamImage, filenamePath) <> 0 Then
+                MessageBox.Show(calLoadStore.ErrorString(), "Calibration Load Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                VsGlobal.VsResetCalibration(VsGlobal.vsCamNum)
+                Exit Sub
+            End If
             ' Update the global camera calibrtaion status.
             VsGlobal.VsCalType(VsGlobal.vsCamNum) = VsGlobal.VsCalTypes.VsCameraOnly
             ' Load the robot vision calibration

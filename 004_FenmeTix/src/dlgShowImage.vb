@@ -186,6 +186,7 @@ Partial Public Class dlgShowImage
                         For i = 0 To 255
                             GrphData1(3, i) = CType(Hist.plData(i), Single)
                         Next
+                        Hist.Dispose()
                         ' Graph the color seperations on a multigraph.
                         PGraph1.gplDrawGraph(PlotX, GrphData1, 255)
                     End If

@@ -68,6 +68,7 @@ Public Class wzRecordLocate
         isLiveVideo = False
         If lRestult < 0 Then
             MessageBox.Show(VsCamI.ErrorString, "Acquire Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         Else
             lRestult = vsEnv.Display(VsCamI.oCamImage, 0, -1)
 

@@ -68,10 +68,9 @@ Public Class wzRecordUpstreamLocate
                     MessageBoxButtons.OK, MessageBoxIcon.Stop)
             End If
             vsCamI.EraseToolGraphics(vsCamI.oCamImage)
+            ' The blob is looked for only in a newly acquired image.
+            retval = FindBlob()
         End If
-
-        ' This runs even when the acquire failed, on whatever image oCamImage holds.
-        retval = FindBlob()
 
         ' The belt start is sent whether or not a blob was found.
         vcmd.CmdOut = "recbeltstart"

@@ -39,6 +39,10 @@ Public Class InspectionToolTests
         steps.SetProperty("code", "width", 400.0F)
         steps.SetProperty("code", "height", 200.0F)
         Assert.Equal("PART-4711", steps.RunTool("code").Results.Results.Cast(Of FenmeTix.Vs.VisionResult).Single().vsStringData)
+        ' A window that runs past the picture's bottom edge, where the camera reads no pixels, reads no code.
+        steps.SetProperty("code", "height", 400.0F)
+        steps.SetProperty("code", "yPos", 340.0F)
+        Assert.Empty(steps.RunTool("code").Results.Results)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
@@ -83,6 +87,13 @@ Public Class InspectionToolTests
         steps.LoadImage("part.png", 60, New Point(420, 240))
         steps.RunTool("part")
         Assert.Equal(-1, status())
+        ' Two parts, with the list checking only the first: the part's two results are still one for
+        ' each of its objects.
+        steps.SetProperty("part", "maxResults", 2)
+        steps.SetProperty("check", "maxResults", 1)
+        steps.LoadImage("part.png", 60, New Point(320, 120), New Point(320, 360))
+        steps.RunTool("part")
+        Assert.Equal(0, status())
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
@@ -121,6 +132,12 @@ Public Class InspectionToolTests
                 Assert.Same(LocatingToolTests.Tool("parts"), RunningProgram.GlobalValue(Of Object)("vsCurrentTool"))
                 wizard.Close()
             End Sub)
+        ' Saved under a name and then saved again, the project keeps the template's description.
+        Dim project As String = Path.Combine(run.Dir, "parts.pvp")
+        run.Answers.Enqueue(project)
+        run.Click("FileSaveAsMenuItem")
+        run.Click("FileSaveVisionToolsMenuItem")
+        Assert.Contains("Finds the parts.", File.ReadAllText(project))
         ' File > New Vision Project > Edit tool in last application wizard opens it again.
         run.Click("RunAppWizardMenuItem")
         run.Main.Invoke(Sub() Application.OpenForms.OfType(Of FenmeTix.dlgAppWizard).Single().Close())
@@ -215,8 +232,8 @@ Public Class InspectionToolTests
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
-    ' Run as the process runs it, a light recorder, a sensor window or a point finder on a part that
-    ' is not found fails.
+    ' Run as the process runs it, a light recorder, a sensor window, a point finder or an image
+    ' process on a part that is not found fails.
     <Fact>
     Public Sub ToolsOnAPartThatIsNotFoundFail()
         run.Click("FileBlankProjectMenuItem")
@@ -226,12 +243,14 @@ Public Class InspectionToolTests
         run.CreateTool("Light Recorder", "light")
         run.CreateTool("Sensor Windows", "sensor")
         run.CreateTool("Find Point", "point")
-        For Each name As String In {"light", "sensor", "point"}
+        run.CreateTool("Image Process", "process")
+        For Each name As String In {"light", "sensor", "point", "process"}
             steps.SetProperty(name, "RelativeToolName", LocatingToolTests.PropertyName("part"))
         Next
         Assert.Equal(-4015, steps.RunAsProcess("light"))
         Assert.Equal(-4015, steps.RunAsProcess("sensor"))
         Assert.Equal(-1, steps.RunAsProcess("point"))
+        Assert.Equal(-4015, steps.RunAsProcess("process"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
@@ -267,8 +286,12 @@ Public Class InspectionToolTests
         steps.SetProperty("sensor", "VideoGain", 1.5F)
         run.CreateTool("Arc Fitter", "arc")
         steps.SetProperty("arc", "SearchRadiusRange", 7.0F)
+        run.CreateTool("Light Recorder", "light")
+        steps.SetProperty("light", "RecordTime", 5.0F)
+        run.CreateTool("Inspect Region", "region")
+        steps.SetProperty("region", "SetThreshold", 99)
         Dim toolDef As Object = run.Get(Of Control)("vsToolDef")
-        For Each name As String In {"color", "turned", "sensor", "arc"}
+        For Each name As String In {"color", "turned", "sensor", "arc", "light", "region"}
             run.Answers.Enqueue(name & "2")
             run.Main.Invoke(Sub()
                                 CallByName(toolDef, "VsSelectNode", CallType.Method, name, LocatingToolTests.Tool(name).Type)
@@ -280,6 +303,8 @@ Public Class InspectionToolTests
         Dim sensor As FenmeTix.Vs.SensorWindow = CType(LocatingToolTests.Tool("sensor2"), FenmeTix.Vs.SensorWindow)
         Assert.Equal({33.0F, 1.5F}, {CSng(sensor.PixelChangeAmount), sensor.VideoGain})
         Assert.Equal(7.0F, CType(LocatingToolTests.Tool("arc2"), FenmeTix.Vs.ArcFitter).SearchRadiusRange)
+        Assert.Equal(5.0F, CType(LocatingToolTests.Tool("light2"), FenmeTix.Vs.LightRecorder).RecordTime)
+        Assert.Equal(99, CType(LocatingToolTests.Tool("region2"), FenmeTix.Vs.InspectRegion).SetThreshold)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class

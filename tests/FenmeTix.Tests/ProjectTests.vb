@@ -44,6 +44,13 @@ Public Class ProjectTests
         Assert.Equal(2, Tools().Count)
         Assert.Equal(saved, Described())
         Assert.Equal(file, RunningProgram.GlobalValue(Of String)("VsCurrentProject"))
+        ' Imported into the open project, its tools are changes that closing asks to save.
+        Dim before As Integer = run.Messages.Count
+        run.Answers.Enqueue(file)
+        run.Click("FileImportVisionProjectMenuItem")
+        Assert.Equal(4, Tools().Count)
+        run.Click("FileCloseProjectMenuItem")
+        Assert.Contains(run.Messages.Skip(before), Function(m) m.StartsWith("Project Modified"))
 
         IO.File.WriteAllText(Path.Combine(run.Dir, "damaged.pvp"), "<SOAP-ENV:Envelope>")
         Open(Path.Combine(run.Dir, "damaged.pvp"))
@@ -151,6 +158,23 @@ Public Class ProjectTests
         Dim rows As String() = CType(run.Main.Invoke(Function() grid.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()), String())
         Assert.NotEmpty(rows)
         Assert.All(rows, Sub(r) Assert.Equal("parts (Connectivity)", r))
+        ' Run a number of times from the process's menu: Enter with no number leaves its box open.
+        Dim manager As Control = run.Get(Of Control)("vsProcessManager")
+        Dim openAfterEnter As Boolean
+        run.Answers.Enqueue(New Action(Of FenmeTix.dlgAskValue)(
+            Sub(f)
+                Dim box As TextBox = RunningProgram.Member(Of TextBox)(f, "txtPrompt")
+                box.Text = ""
+                GetType(Control).GetMethod("OnKeyPress", RunningProgram.Flags).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+                openAfterEnter = f.DialogResult = DialogResult.None
+                f.DialogResult = DialogResult.Cancel
+            End Sub))
+        run.Main.Invoke(Sub()
+                            Dim tree As TreeView = RunningProgram.Member(Of TreeView)(manager, "tvProcess")
+                            tree.SelectedNode = tree.Nodes(0)
+                            RunningProgram.Member(Of MenuItem)(manager, "FileRunFixedMenuItem").PerformClick()
+                        End Sub)
+        Assert.True(openAfterEnter)
         run.Click("FileBlankProjectMenuItem")
     End Sub
 End Class
