@@ -255,7 +255,7 @@ Public Class InspectionToolTests
     End Sub
 
     ' An acquisition that saves each image numbers it after the highest number saved; another file
-    ' under its prefix is passed over.
+    ' under its prefix is passed over. An area of interest's save fails where there is no folder.
     <Fact>
     Public Sub AcquisitionSavesEachImageUnderTheNextNumber()
         run.Click("FileBlankProjectMenuItem")
@@ -269,6 +269,11 @@ Public Class InspectionToolTests
         steps.RunTool("grab")
         steps.RunTool("grab")
         Assert.True(File.Exists(Path.Combine(folder, "img_00002.bmp")))
+        ' An area of interest that saves into a folder that isn't there fails.
+        run.CreateTool("Area Of Interest", "area")
+        steps.SetProperty("area", "Operation", FenmeTix.Vs.AreaOfInterest.oprMode.SAVE_TO_DISK)
+        steps.SetProperty("area", "FilePath", "missing")
+        Assert.Equal(-1, steps.RunAsProcess("area"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
