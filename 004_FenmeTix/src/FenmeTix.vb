@@ -4,7 +4,7 @@ Imports ActiproSoftware.Shared.Imaging.Win32
 Imports ActiproSoftware.DockableWindow
 Imports Logging
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "

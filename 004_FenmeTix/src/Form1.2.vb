@@ -1,7 +1,7 @@
 Imports ObmeRel
 Imports PVCOMM
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits Form
 
 

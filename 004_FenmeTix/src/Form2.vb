@@ -12,7 +12,7 @@ Imports System.Security.Principal
 Imports System.Threading
 Imports TcpGplEdit
 
-Partial Public Class a
+Partial Public Class MainForm
 
     Inherits System.Windows.Forms.Form
 

@@ -11,7 +11,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 Imports ObmeRel
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 

@@ -22,7 +22,7 @@ Imports System.Threading
 
 #End Region
 'Sends results for Visionserver
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Private Sub pvComm_ProcessGetResults(ByVal ProcessName As String, ByVal ResultIndex As Integer, ByVal RobotLoc As PVCOMM.VisionServer.PvLocation, ByRef Results As PVCOMM.VisionServer.PvResults) Handles pvComms.ProcessGetResults, pvRemote.ProcessGetResults

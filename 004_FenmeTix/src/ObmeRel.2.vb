@@ -13,7 +13,7 @@ Imports System.Runtime.InteropServices.Marshal
 Imports System.Security.Cryptography
 Imports Logging
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
     Private vsToolDef           As ToolDefinitionControl
     Private vsResults           As VisionResultsControl

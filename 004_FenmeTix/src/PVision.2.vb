@@ -9,7 +9,7 @@ Imports FenmeTix.ModuleGlobal
 Imports VsVariables
 Imports System.Drawing.Image
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
     Private twPropertyDisplay As ActiproSoftware.DockableWindow.DWToolWindow
     Private twToolBox As ActiproSoftware.DockableWindow.DWToolWindow

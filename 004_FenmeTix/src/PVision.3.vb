@@ -17,7 +17,7 @@ Imports TCPGPLEDIT
 Imports PVCOMM
 Imports REMOTESERVER
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports FenmeTix.ObmeRelInterface
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 #Region "Vision Object Access"

@@ -12,7 +12,7 @@ Module Startup
 
 
   Public Sub Main()
-    Dim frmMain As a
+    Dim frmMain As MainForm
 
     Dim CurrentDomain As AppDomain = AppDomain.CurrentDomain
     AddHandler CurrentDomain.UnhandledException, New UnhandledExceptionEventHandler(AddressOf unhand_me)
@@ -146,7 +146,7 @@ Module Startup
       End If
     Next asm
 
-    frmMain = New a
+    frmMain = New MainForm
 
     If Not isStartError Then
       Try

@@ -6,7 +6,7 @@ Imports ObmeRel
 Imports System.IO
 Imports vb = Microsoft.VisualBasic
 
-Partial Public Class a
+Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form
     Private vsProcessManager As Process
     Private calAreaForm As FenmeTix.dlgAreaCalibration

@@ -7,7 +7,7 @@ Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.ComponentModel
 
-Partial Public Class a
+Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form
 	Friend WithEvents ilGplComm As System.Windows.Forms.ImageList
 	Friend WithEvents TimerHeartBeat As System.Windows.Forms.Timer

@@ -10,7 +10,7 @@ Imports System.Drawing
 
 #End Region
 
-Partial Public Class a
+Partial Public Class MainForm
 
 #Region " Windows Form Designer generated code "
 
@@ -22,7 +22,7 @@ Partial Public Class a
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(a))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MainForm))
         Me.TimerSplash = New System.Windows.Forms.Timer(Me.components)
         Me.tbMain = New System.Windows.Forms.ToolBar
         Me.tbNewProject = New System.Windows.Forms.ToolBarButton

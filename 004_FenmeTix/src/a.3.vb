@@ -8,7 +8,7 @@ Imports System.IO
 Imports ActiproSoftware.UIStudio
 Imports PvManual
 
-Partial Public Class a
+Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form
 
 

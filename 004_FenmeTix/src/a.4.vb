@@ -2,7 +2,7 @@ Imports ObmeRel
 Imports Logging
 Imports System.IO
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 

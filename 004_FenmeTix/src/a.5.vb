@@ -9,7 +9,7 @@ Imports Microsoft.Win32
 #End Region
 
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits Form
 
 

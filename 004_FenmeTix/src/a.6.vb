@@ -7,7 +7,7 @@ Imports pvCOMM
 Imports vb = Microsoft.VisualBasic
 Imports rs = REMOTESERVER
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 #Region " Remote Variables "

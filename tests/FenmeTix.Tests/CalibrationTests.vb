@@ -41,7 +41,7 @@ Public Class CalibrationTests
         Dim edge As Integer() = CType(run.Main.Invoke(
             Function()
                 Dim cal As FenmeTix.ObmeRelInterface.IVisionTool = RunningProgram.GlobalValue(Of FenmeTix.ObmeRelInterface.IVisionTool)("vsCurrentTool")
-                Dim outline As Rectangle = CType(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("RectangleVis2PC").Invoke(Nothing, {CDbl(cal.xPos), CDbl(cal.yPos), CDbl(cal.width), CDbl(cal.height)}), Rectangle)
+                Dim outline As Rectangle = CType(GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("RectangleVis2PC").Invoke(Nothing, {CDbl(cal.xPos), CDbl(cal.yPos), CDbl(cal.width), CDbl(cal.height)}), Rectangle)
                 Using shot As New Bitmap(1, 5), g As Graphics = Graphics.FromImage(shot)
                     g.CopyFromScreen(panel.PointToScreen(New Point(outline.X + outline.Width \ 4, outline.Y - 2)), Point.Empty, shot.Size)
                     Return Enumerable.Range(0, 5).Select(Function(y) shot.GetPixel(0, y).ToArgb()).ToArray()
@@ -83,7 +83,7 @@ Public Class CalibrationTests
 
         ' Reset, the camera counts pixels; the saved file, chosen in the calibration configuration,
         ' calibrates it again.
-        Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
+        Dim reset As MethodInfo = GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Main.Invoke(Sub() camera.MMPerPixel(pixel, mm))
         Assert.Equal(1.0, mm(0), 6)
@@ -220,7 +220,7 @@ Public Class CalibrationTests
     Public Sub RobotCalibrationOfTheDiscGivesTheVisionToRobotTransform()
         run.Click("SelectCamera3MenuItem")
         Dim wizard As FenmeTix.dlgCamCalUpward = Connected("RobotAreaMountedMenuItem")
-        Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
+        Dim reset As MethodInfo = GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
         Try
             Dim camera As ObmeRel.CamImage = RunningProgram.GlobalValue(Of ObmeRel.CamImage)("vsCamI")
             run.Main.Invoke(Sub()

@@ -49,7 +49,7 @@ Public Class LocatingToolTests
 
     ' The name the property grid lists a tool under, as in "part (Connectivity)".
     Friend Shared Function PropertyName(ByVal name As String) As String
-        Return CStr(GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(name)}))
+        Return CStr(GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("vsGetPropertyName").Invoke(Nothing, {Tool(name)}))
     End Function
 
     ' Sets a property as the property grid does.

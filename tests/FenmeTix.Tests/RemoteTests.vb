@@ -107,7 +107,7 @@ Public Class RemoteTests
         Assert.Equal(10 - (part.Ypos - 100) * 0.2, robot(1), 3)
         Assert.Equal(20 + (part.Xpos - 100) * 0.2, robot(2), 3)
         Assert.Equal(part.Theta + 90, robot(6), 3)
-        Dim reset As MethodInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
+        Dim reset As MethodInfo = GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetMethod("VsResetCalibration")
         run.Main.Invoke(Sub() reset.Invoke(Nothing, {1}))
         run.Click("FileBlankProjectMenuItem")
     End Sub

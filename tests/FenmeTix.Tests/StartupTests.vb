@@ -41,7 +41,7 @@ Public Class RunningProgram
         CalibrationTests.DrawDiscPictures(Directory.CreateDirectory(Path.Combine(Dir, "camera", "cam3")).FullName)
         Environment.SetEnvironmentVariable("OBMEREL_CAMERA_FOLDER", Path.Combine(Dir, "camera"))
         Directory.SetCurrentDirectory(Dir)
-        program = New Thread(Sub() GetType(FenmeTix.a).Assembly.EntryPoint.Invoke(Nothing, Nothing))
+        program = New Thread(Sub() GetType(FenmeTix.MainForm).Assembly.EntryPoint.Invoke(Nothing, Nothing))
         program.SetApartmentState(ApartmentState.STA)
         program.Start()
         watcher = New Thread(AddressOf Answer) With {.IsBackground = True}
@@ -58,8 +58,8 @@ Public Class RunningProgram
         Do Until stopping
             Thread.Sleep(100)
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If TypeOf f Is FenmeTix.a AndAlso f.Visible Then Main = f
-                If Not f.Modal OrElse TypeOf f Is FenmeTix.a Then Continue For
+                If TypeOf f Is FenmeTix.MainForm AndAlso f.Visible Then Main = f
+                If Not f.Modal OrElse TypeOf f Is FenmeTix.MainForm Then Continue For
                 If Not f.Visible Then Continue For
                 Dim answer As Object = Nothing
                 Dim boxes As Control() = Controls(f).Where(Function(c) c.Visible AndAlso TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList).Take(1).ToArray()
@@ -123,8 +123,8 @@ Public Class RunningProgram
 
     ' A field of the program's modules VsGlobal or ModuleGlobal.
     Public Shared Function GlobalValue(Of T)(ByVal name As String) As T
-        Dim field As FieldInfo = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.VsGlobal").GetField(name, Flags)
-        If field Is Nothing Then field = GetType(FenmeTix.a).Assembly.GetType("FenmeTix.ModuleGlobal").GetField(name, Flags)
+        Dim field As FieldInfo = GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.VsGlobal").GetField(name, Flags)
+        If field Is Nothing Then field = GetType(FenmeTix.MainForm).Assembly.GetType("FenmeTix.ModuleGlobal").GetField(name, Flags)
         Return CType(field.GetValue(Nothing), T)
     End Function
 

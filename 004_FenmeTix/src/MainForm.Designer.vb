@@ -1,4 +1,4 @@
-Partial Class a
+Partial Class MainForm
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents MenuItem15 As System.Windows.Forms.MenuItem

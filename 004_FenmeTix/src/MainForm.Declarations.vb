@@ -1,6 +1,6 @@
 Imports ObmeRel
 
-Partial Public Class a
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
     Implements iVsm
     Dim twWeb() As ActiproSoftware.DockableWindow.DWToolWindow
