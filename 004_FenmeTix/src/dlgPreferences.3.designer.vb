@@ -1,4 +1,0 @@
-Partial Public Class dlgPreferences
-    Inherits System.Windows.Forms.Form
-
-End Class
