@@ -268,7 +268,7 @@ Partial Public Class Vs
 
             ' The default return is code 0. Known names return -4013 when the first template
             ' is missing, and unknown names return -4017.
-            PropertyQuery = CType(0, ErrorCodes)
+            PropertyQuery = ErrorCodes.Success
 
             ' Set the default template to the first template on the collection
             Dim xTemplate As FinderTemplate = Templates.Item(0)
@@ -294,7 +294,7 @@ Partial Public Class Vs
                 Case "scorehiresmin"
                     ' Return the HiRes MinScore of the first template in the template collection
                     If xTemplate Is Nothing Then
-                        PropertyQuery = CType(-4013, ErrorCodes)
+                        PropertyQuery = ErrorCodes.UnknownTool
                         Exit Function
                     End If
                     If Mode = PropertyAcess.VsGET Then
@@ -305,7 +305,7 @@ Partial Public Class Vs
                 Case "scoreloresmin"
                     ' Return the LoRes MinScore of the first template in the template collection
                     If xTemplate Is Nothing Then
-                        PropertyQuery = CType(-4013, ErrorCodes)
+                        PropertyQuery = ErrorCodes.UnknownTool
                         Exit Function
                     End If
                     If Mode = PropertyAcess.VsGET Then
@@ -321,7 +321,7 @@ Partial Public Class Vs
                         PercentageClipped = Value
                     End If
                 Case Else
-                    PropertyQuery = CType(-4017, ErrorCodes)
+                    PropertyQuery = ErrorCodes.PropertyNotFound
             End Select
 
         End Function

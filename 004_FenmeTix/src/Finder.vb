@@ -744,8 +744,8 @@ Partial Public Class Vs
                                 _vsTmp.ObjectErrorCodeString = "Success"
                             Else
                                 _vsTmp.InspectStatus = -1
-                                _vsTmp.ObjectErrorCode = -4024
-                                _vsTmp.ObjectErrorCodeString = CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                                _vsTmp.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
+                                _vsTmp.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                             End If
 
                             Me.Results.Results.Add(_vsTmp)
@@ -906,8 +906,8 @@ retry:
                     _vsTmp.ObjectErrorCodeString = "Success"
                 Else
                     _vsTmp.InspectStatus = -1
-                    _vsTmp.ObjectErrorCode = -4024
-                    _vsTmp.ObjectErrorCodeString = CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                    _vsTmp.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
+                    _vsTmp.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                 End If
 
                 Me.Results.Results.Add(_vsTmp)

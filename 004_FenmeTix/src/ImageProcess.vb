@@ -179,7 +179,7 @@ Partial Public Class Vs
                 If (Results.ResultCount <> 0) Then
                     ' -4024 is reported by name as NoResultFound; every other nonzero-count code
                     ' is shown through the CountRotPixels flag names.
-                    If Results.ResultErrorCode = -4024 Then
+                    If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then
                         Return PVCOMM.VisionServer.ErrorCodes.NoResultFound.ToString
                     Else
                         ' Enum ToString prints the name when the value matches a member, otherwise

@@ -51,7 +51,7 @@ Partial Public Class MainForm
                     value = t
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "camera"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
@@ -157,7 +157,7 @@ Partial Public Class MainForm
                 ImageLoad.pcFileName = value
                 rc = ImageLoad.LoadImageData(vsCamI.oCamImage)
                 If (rc) Then
-                    status = -4015
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                 Else
                     vsEnv.Display(vsCamI.oCamImage, 0, -1)
                     vsCamI.EraseToolGraphics(vsCamI.oCamImage)
@@ -167,33 +167,33 @@ Partial Public Class MainForm
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = GetCamCalTrans(1, rCal.cam)
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "pixeltommtrans"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = GetCamCalTrans(0, rCal.cam)
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case SystemObject.ToLower = "robottocamera"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = GetRobCalTrans(1, rCal.cam)
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "cameratorobot"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = GetRobCalTrans(0, rCal.cam)
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case SystemObject.ToLower = "cameraframesize"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = vsFrameWidth & "," & vsFrameHeight
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "execute"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
@@ -210,15 +210,15 @@ Partial Public Class MainForm
                             value = rCal.CalErrorNum
                             VsCalType(rCal.cam) = VsCalTypes.VsManual
                         Case Else
-                            status = -4020
+                            status = PVCOMM.VisionServer.ErrorCodes.InvalideCalType
                     End Select
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "calmanual"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
                 'these get handled after calibration
@@ -227,47 +227,47 @@ Partial Public Class MainForm
                     value = rCal.ResultRMS
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "resultmaxerror"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = rCal.ResultMaxError
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "resultnumcornersfound"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = rCal.ResultNumCornersFound
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "resultnumcornersused"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = rCal.ResultNumCornersUsed
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "calerrornumber"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = rCal.CalErrorNum
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "calerrorstring"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
                     value = rCal.CalErrorStr
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case SystemObject.ToLower = "calsave"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 Else
                     Dim cLs As New ObmeRel.CalibLoadStore
                     'before saving check if param are passed
@@ -307,7 +307,7 @@ Partial Public Class MainForm
                     value = rCal.SaveStatus
                     status = 0
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "pixelpermm"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then
@@ -320,7 +320,7 @@ Partial Public Class MainForm
                     vsCamI.PixelPerMM(fp, mm)
                     value = Format(mm(0), "###0.000")
                 Else
-                    status = -4018
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case SystemObject.ToLower = "dxpixpermm"
                 If (access = VisionServer.PropertyAcess.GetProperty) Then

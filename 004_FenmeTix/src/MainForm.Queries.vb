@@ -102,7 +102,7 @@ Partial Public Class MainForm
                 End If
                 retval = cmd.SaveImageData(vsCamI.oCamImage)
                 If retval <> 0 Then
-                    status = &HFFFFF051
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                 Else
                     vsEnv.Display(vsCamI.oCamImage, 0, -1)
                     vsCamI.EraseToolGraphics(vsCamI.oCamImage)
@@ -118,7 +118,7 @@ Partial Public Class MainForm
                 envinfo = New VisionEnviron.EnvironInfo(vsEnv.oVisionEnv)
                 ret = envinfo.Inq()
                 If ret <> 0 Then
-                    status = &HFFFFF051
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                     value = "Vision Environment Information not available"
                 Else
                     value = "Version:" & FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location).ProductVersion & ","
@@ -148,16 +148,16 @@ Partial Public Class MainForm
                         Case LoadResults.Success
 
                         Case LoadResults.CalFileNotFound
-                            status = &HFFFFF04A
+                            status = PVCOMM.VisionServer.ErrorCodes.LoadCalFileNotFound
                         Case LoadResults.Failed
-                            status = &HFFFFF04B
+                            status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
 
                         Case LoadResults.ProjectNotSaved
-                            status = &HFFFFF049
+                            status = PVCOMM.VisionServer.ErrorCodes.LoadProjectNotSaved
                     End Select
 
                 Catch ex As Exception
-                    status = &HFFFFF04B
+                    status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
                 End Try
 
             Case InStr(SystemObject.ToLower, "closeproject") = 1
@@ -165,14 +165,14 @@ Partial Public Class MainForm
                     vsCloseProject(True)
                     status = 0
                 Catch ex3 As Exception
-                    status = &HFFFFF051
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                 End Try
             Case InStr(SystemObject.ToLower, "clearcal") = 1
                 Try
                     VsResetCalibration(CInt(value))
                     status = 0
                 Catch ex2 As Exception
-                    status = &HFFFFF051
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                 End Try
 
             Case InStr(SystemObject.ToLower, "importproject") = 1
@@ -180,7 +180,7 @@ Partial Public Class MainForm
                     vsImportProject(value, True)
 
                 Catch ex4 As Exception
-                    status = &HFFFFF04B
+                    status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
                 End Try
 
             Case InStr(SystemObject.ToLower, "loadimage") = 1
@@ -188,7 +188,7 @@ Partial Public Class MainForm
                 lsi.pcFileName = value
                 retval = lsi.LoadImageData(vsCamI.oCamImage)
                 If retval <> 0 Then
-                    status = &HFFFFF051
+                    status = PVCOMM.VisionServer.ErrorCodes.Failed
                 Else
                     vsEnv.Display(vsCamI.oCamImage, 0, -1)
                     vsCamI.EraseToolGraphics(vsCamI.oCamImage)
@@ -203,7 +203,7 @@ Partial Public Class MainForm
                     vsCurrentCalFile(icam) = value
                     retval = VsGlobal.FileLoadRobotCalibration(Me, "", vsCurrentCalFile(icam), icam, False, True, True)
                     If retval <> 0 Then
-                        status = &HFFFFF050
+                        status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                     End If
                 End If
 
@@ -212,7 +212,7 @@ Partial Public Class MainForm
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
                     value = GetCamCalTrans(1, icam)
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case InStr(SystemObject.ToLower, "pixeltommtrans") = 1
@@ -220,7 +220,7 @@ Partial Public Class MainForm
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
                     value = GetCamCalTrans(0, icam)
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case InStr(SystemObject.ToLower, "mmtopixel") = 1
@@ -234,19 +234,19 @@ Partial Public Class MainForm
 
                     value = vsCurrentProject
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case InStr(SystemObject.ToLower, "projectversion") = 1
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
                     value = vsVersion & "," & vsVersionInfo & "," & vsVersionLastUpdated
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
             Case InStr(SystemObject.ToLower, "lastprocesstime") = 1
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
                     value = Format(vsLastProcessTime, "0.0000")
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                     value = ""
                 End If
             Case InStr(SystemObject.ToLower, "project") = 1
@@ -258,7 +258,7 @@ Partial Public Class MainForm
                         value = "*Untitled*"
                     End If
                 Else
-                    status = &HFFFFF04E
+                    status = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                 End If
 
             Case Else
@@ -466,7 +466,7 @@ Partial Public Class MainForm
                     End Select
 
                 Else
-                    Status = &HFFFFF04F
+                    Status = PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
                 End If
         End Select
     End Sub

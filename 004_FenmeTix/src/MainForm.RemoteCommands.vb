@@ -287,7 +287,7 @@ Partial Public Class MainForm
                     ReturnStatus = 0
                 Else : ReDim cmdData(0)
                     cmdData(0) = ""
-                    ReturnStatus = -4016
+                    ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
             Case "topmost"
                 If cmdData.Length = 1 Then
@@ -360,12 +360,12 @@ Partial Public Class MainForm
                         Case Else
                             ReDim cmdData(0)
                             cmdData(0) = ""
-                            ReturnStatus = -4016
+                            ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                     End Select
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    ReturnStatus = -4016
+                    ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
             Case "zoom"
                 If cmdData.Length = 1 Then
@@ -392,7 +392,7 @@ Partial Public Class MainForm
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    ReturnStatus = -4016
+                    ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
 
             Case "layout"
@@ -409,16 +409,16 @@ Partial Public Class MainForm
                         Case Else
                             ReDim cmdData(0)
                             cmdData(0) = ""
-                            ReturnStatus = -4016
+                            ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                     End Select
 
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    ReturnStatus = -4016
+                    ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
             Case Else
-                ReturnStatus = -4016 'Command Does not exist
+                ReturnStatus = PVCOMM.VisionServer.ErrorCodes.InvalidArguments 'Command Does not exist
         End Select
         rc.Status = ReturnStatus
         rc.CmdData = cmdData
@@ -442,12 +442,12 @@ Partial Public Class MainForm
                     Catch ex As Exception
                         ReDim cmdData(0)
                         cmdData(0) = ""
-                        Status = -4016
+                        Status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                     End Try
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    Status = -4016
+                    Status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
 
                 End If
 
@@ -468,20 +468,20 @@ Partial Public Class MainForm
                             Case LoadResults.CalFileNotFound
                                 ReDim cmdData(0)
                                 cmdData(0) = ""
-                                Status = -4022
+                                Status = PVCOMM.VisionServer.ErrorCodes.LoadCalFileNotFound
 
 
                             Case LoadResults.Failed
                                 ReDim cmdData(0)
                                 cmdData(0) = ""
-                                Status = -4021
+                                Status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
 
 
                             Case LoadResults.ProjectNotSaved
 
                                 ReDim cmdData(0)
                                 cmdData(0) = ""
-                                Status = -4023
+                                Status = PVCOMM.VisionServer.ErrorCodes.LoadProjectNotSaved
 
                             Case Else
                                 'AllOK
@@ -489,13 +489,13 @@ Partial Public Class MainForm
                     Catch ex As Exception
                         ReDim cmdData(0)
                         cmdData(0) = ""
-                        Status = -4021
+                        Status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
                         Exit Try 'Changes status to pv_Load Failed.
                     End Try
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    Status = -4016
+                    Status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
 
 
@@ -514,13 +514,13 @@ Partial Public Class MainForm
                     Catch ex As Exception
                         ReDim cmdData(0)
                         cmdData(0) = ""
-                        Status = -4021
+                        Status = PVCOMM.VisionServer.ErrorCodes.InvalidProjectName
 
                     End Try
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    Status = -4016
+                    Status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
 
             Case "image"
@@ -532,7 +532,7 @@ Partial Public Class MainForm
                     Dim retVal As Integer
                     retVal = fileLoad.LoadImageData(vsCamI.oCamImage)
                     If retVal <> 0 Then
-                        Status = -4015
+                        Status = PVCOMM.VisionServer.ErrorCodes.Failed
                     Else
                         'Display Image
                         vsEnv.Display(vsCamI.oCamImage, 0, -1)
@@ -546,7 +546,7 @@ Partial Public Class MainForm
                 Else
                     ReDim cmdData(0)
                     cmdData(0) = ""
-                    Status = -4016
+                    Status = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                 End If
         End Select
     End Sub

@@ -46,7 +46,7 @@ Partial Public Class MainForm
 
 
         VsResultOffset = 0
-        VsVisionResult.ObjectErrorCode = -4012
+        VsVisionResult.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.UnknownProcessName
         ' Index 0 is rejected without searching any process.
         If ResultIndex = 0 Then
             'invalid result index 
@@ -148,7 +148,7 @@ Partial Public Class MainForm
         Dim VsVisionTool As ObmeRelInterface.IVisionTool
         Dim VsResult As New PVCOMM.VisionServer.PvResults
 
-        VsResult.Status = -4015
+        VsResult.Status = PVCOMM.VisionServer.ErrorCodes.Failed
         Try
             For Each VsProcess In VsGlobal.vsProcessList
                 ' Same lookup as VsToolGetResults: case-insensitive and first matching process. An

@@ -51,7 +51,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ' The remote caller always gets a filled structure. An error status, an index of -1
             ' and zeroed coordinates stand in for a result.
-            Results.Status = -4091
+            Results.Status = PVCOMM.VisionServer.ErrorCodes.UnknownError
             Results.Index = -1
             Results.Xpos = 0
             Results.Ypos = 0
@@ -126,7 +126,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ' The error reply reports a count of 0 in Index, which matches how Index carries the
             ' count on success.
-            Results.Status = -4091
+            Results.Status = PVCOMM.VisionServer.ErrorCodes.UnknownError
             Results.Index = 0
             Results.Xpos = 0
             Results.Ypos = 0

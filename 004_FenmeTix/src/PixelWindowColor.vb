@@ -538,7 +538,7 @@ Property RelativeToolName() As String
                     ' NoPassingPartOnImage is reported by the name of ErrorCodes value -4024.
                     ' Other codes are named as CountRotPixels result flags.
                     If Results.ResultErrorCode = VisionServer.ErrorCodes.NoPassingPartOnImage Then
-                        Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                        Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                     Else
                         Return CType(Results.ResultErrorCode, ObmeRel.CountRotPixels.ResultFlags).ToString
                     End If

@@ -434,7 +434,7 @@ Public Property ResultSelect() As Integer
                         ' The math and copy modes both need a destination tool, and -4013 is
                         ' returned without touching any image when none is linked.
                         If (oVt(1) Is Nothing) Then
-                            PerformOperation = -4013
+                            PerformOperation = ErrorCodes.UnknownTool
                             Exit Function
 
                         End If
@@ -494,7 +494,7 @@ Public Property ResultSelect() As Integer
 
                     Case oprMode.COPY_TO_BUFFER
                         If (oVt(1) Is Nothing) Then
-                            PerformOperation = -4013
+                            PerformOperation = ErrorCodes.UnknownTool
                             Exit Function
 
                         End If

@@ -741,7 +741,7 @@ Partial Public Class Vs
         Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements IVisionTool.PropertyQuery
             ' Always returns this one error code. No property is readable or writable through
             ' this path.
-            Return CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+            Return PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
         End Function
 
         Public Function GetResultList(ByRef ResultNames() As String, ByRef ResultIndex() As Integer) As Integer Implements IVisionTool.GetResultList

@@ -195,7 +195,7 @@ Partial Public Class Vs
                 ' Top_To_Bottom, MedianFilter, Convert_UPCE_TO_EAN13, InspectLabel and every
                 ' symbology switch land here and return -4017.
                 Case Else
-                    PropertyQuery = CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+                    PropertyQuery = PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
             End Select
         End Function
 
@@ -735,8 +735,8 @@ Partial Public Class Vs
                 ' -4024 is named from the server ErrorCodes enum. Every other code is
                 ' formatted as CountRotPixels.ResultFlags, and a value with no matching name
                 ' comes out as digits.
-                If Results.ResultErrorCode = -4024 Then
-                    Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then
+                    Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                 Else
                     Return CType(Results.ResultErrorCode, ObmeRel.CountRotPixels.ResultFlags).ToString
                 End If

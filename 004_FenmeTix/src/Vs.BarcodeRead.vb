@@ -41,8 +41,8 @@ Partial Public Class Vs
                 notFound.sData = New Single(2) {}
                 notFound.iData = New Integer(2) {}
                 notFound.InspectStatus = -1
-                notFound.ObjectErrorCode = -4024
-                notFound.ObjectErrorCodeString = CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                notFound.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
+                notFound.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                 Results.Results.Add(notFound)
             End If
 

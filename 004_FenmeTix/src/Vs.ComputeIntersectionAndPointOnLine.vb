@@ -377,7 +377,7 @@ Partial Public Class Vs
 
         Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements IVisionTool.PropertyQuery
             ' Every query gets the same error code back, whatever Mode and Name are.
-            Return CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+            Return PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
         End Function
 
         Public Function GetResultList(ByRef ResultNames() As String, ByRef RIndex() As Integer) As Integer Implements IVisionTool.GetResultList

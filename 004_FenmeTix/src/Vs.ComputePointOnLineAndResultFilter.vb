@@ -184,7 +184,7 @@ Partial Public Class Vs
         Public Function PropertyQuery(ByVal Mode As PropertyAcess, ByVal Name As String, ByRef Value As String) As ErrorCodes Implements IVisionTool.PropertyQuery
             ' This always returns the same fixed error code, whatever the Mode or Name. Value is
             ' never written.
-            Return CType(-4017, ErrorCodes)
+            Return ErrorCodes.PropertyNotFound
         End Function
 
 #End Region

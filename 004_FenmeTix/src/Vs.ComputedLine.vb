@@ -716,7 +716,7 @@ Partial Public Class Vs
                     rs.Ypos = yPos
                     rs.Theta = angle
                     rs.InspectStatus = -1
-                    rs.ObjectErrorCode = -4024
+                    rs.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
                     rs.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VS_nonType.ToString
                     oResult.Results.Add(rs)
                 End If
@@ -729,7 +729,7 @@ Partial Public Class Vs
                     rs.Ypos = yPos
                     rs.Theta = angle
                     rs.InspectStatus = -1
-                    rs.ObjectErrorCode = -4024
+                    rs.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
                     rs.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VS_nonType.ToString
                     oResult.Results.Add(rs)
                 End If

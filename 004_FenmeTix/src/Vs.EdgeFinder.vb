@@ -497,8 +497,8 @@ Partial Public Class Vs
                 notFound.sData = New Single(0) {}
                 notFound.iData = New Integer(0) {}
                 notFound.InspectStatus = -1
-                notFound.ObjectErrorCode = -4024
-                notFound.ObjectErrorCodeString = CType(-4024, ErrorCodes).ToString()
+                notFound.ObjectErrorCode = ErrorCodes.VISION_TOOL_NO_RESULTS
+                notFound.ObjectErrorCodeString = ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
                 Results.Results.Add(notFound)
             End If
 
@@ -660,7 +660,7 @@ Partial Public Class Vs
         ''' the conversion; an unknown name returns -4017.
         ''' </summary>
         Public Function PropertyQuery(ByVal Mode As PropertyAcess, ByVal Name As String, ByRef Value As String) As ErrorCodes Implements ObmeRelInterface.IVisionTool.PropertyQuery
-            Dim rc As ErrorCodes = CType(0, ErrorCodes)
+            Dim rc As ErrorCodes = ErrorCodes.Success
             Select Case Name
                 Case "edgethreshold"
                     If Mode = CType(0, PropertyAcess) Then
@@ -681,7 +681,7 @@ Partial Public Class Vs
                         InspectMax = CSng(Value)
                     End If
                 Case Else
-                    rc = CType(-4017, ErrorCodes)
+                    rc = ErrorCodes.PropertyNotFound
             End Select
             Return rc
         End Function

@@ -180,8 +180,8 @@ Partial Public Class Vs
                                         oResult.ObjectIndex = oRelTool.Results.ResultSelected.ObjectIndex
                                     End If
                                     ReDim oResult.sData(12)
-                                    oResult.ObjectErrorCode = -4024
-                                    oResult.ObjectErrorCodeString = CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                                    oResult.ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS
+                                    oResult.ObjectErrorCodeString = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                                     oResult.InspectStatus = -1
                                     Results.Results.Add(oResult)
                                 End If
@@ -866,7 +866,7 @@ Partial Public Class Vs
 
         Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements ObmeRelInterface.IVisionTool.PropertyQuery
 
-            Dim ErrorCode As PVCOMM.VisionServer.ErrorCodes = CType(0, PVCOMM.VisionServer.ErrorCodes)
+            Dim ErrorCode As PVCOMM.VisionServer.ErrorCodes = PVCOMM.VisionServer.ErrorCodes.Success
 
             Select Case Name
                 Case "autothresh"
@@ -936,7 +936,7 @@ Partial Public Class Vs
                                 ObjectColor = ObjectType.DARK_OBJECT
                             Case Else
                                 ' Any other value leaves ObjectColor unchanged and reports -4016.
-                                ErrorCode = CType(-4016, PVCOMM.VisionServer.ErrorCodes)
+                                ErrorCode = PVCOMM.VisionServer.ErrorCodes.InvalidArguments
                         End Select
                     End If
 
@@ -952,7 +952,7 @@ Partial Public Class Vs
                 Case Else
                     ' Names are matched exactly as the lower-case strings above, and an unknown
                     ' name returns -4017.
-                    ErrorCode = CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+                    ErrorCode = PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
             End Select
 
             Return ErrorCode

@@ -424,7 +424,7 @@ MaskChecked:
                 If Results.ResultCount <> 0 Then
                     ' Code -4024 is named through the VisionServer error codes. All other codes
                     ' are named as Finder result flags.
-                    If Results.ResultErrorCode = -4024 Then Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString()
+                    If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
                     Dim ft As ObmeRel.Finder.ResultFlags = Results.ResultErrorCode
                     Return ft.ToString
                 Else

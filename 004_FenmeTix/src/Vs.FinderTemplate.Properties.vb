@@ -232,7 +232,7 @@ Partial Public Class FinderTemplate
 
     Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements ObmeRelInterface.IVisionTool.PropertyQuery
         ' No properties are served through this query, and every call returns the same error code.
-        Return CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+        Return PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
     End Function
 
     Public Function GetResultList(ByRef ResultNames() As String, ByRef ResultIndex() As Integer) As Integer Implements ObmeRelInterface.IVisionTool.GetResultList

@@ -623,7 +623,7 @@ Partial Public Class Vs
 
                     tAngle = 0
                     tError = CDbl(-1)
-                    oLastResult = -4015
+                    oLastResult = PVCOMM.VisionServer.ErrorCodes.Failed
 
                     Results.Results.Clear()
                 End If

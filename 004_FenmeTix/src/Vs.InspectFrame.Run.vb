@@ -873,7 +873,7 @@ SkipCoordinates:
                     Else
                         ' InspectEval is read-only. A write returns the error code -4018 and
                         ' changes nothing.
-                        PropertyQuery = CType(-4018, PVCOMM.VisionServer.ErrorCodes)
+                        PropertyQuery = PVCOMM.VisionServer.ErrorCodes.PropertyNoAccess
                     End If
 
 

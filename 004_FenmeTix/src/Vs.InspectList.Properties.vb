@@ -176,7 +176,7 @@ Partial Public Class Vs
                         End Select
                     End If
                 Case Else
-                    RetCode = CType(-4017, ErrorCodes)
+                    RetCode = ErrorCodes.PropertyNotFound
             End Select
             Return RetCode
 

@@ -497,8 +497,8 @@ Partial Public Class Vs
             Get
                 ' -4024 is named from the VisionServer error codes. Any other value is shown
                 ' as a combination of ResultFlags names.
-                If Results.ResultErrorCode = -4024 Then
-                    Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString()
+                If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then
+                    Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
                 End If
                 Dim resultFlags As ObmeRel.SelfInspectRegion.ResultFlags = CType(Results.ResultErrorCode, ObmeRel.SelfInspectRegion.ResultFlags)
                 Return resultFlags.ToString()
@@ -578,11 +578,11 @@ Partial Public Class Vs
                                     ElseIf iSourceCount = 1 Then
                                         oInsSources(iSource).Results.ResultSelect = 1
                                     Else
-                                        iErrorCode = -4025
+                                        iErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_RESULTS_MISMATCH
                                         bPassed = False
                                         isPassed(iSource) = 0
                                         isActual(iSource) = 0
-                                        sErrorString = CType(-4025, PVCOMM.VisionServer.ErrorCodes).ToString()
+                                        sErrorString = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_RESULTS_MISMATCH.ToString()
                                         Continue For
                                     End If
 

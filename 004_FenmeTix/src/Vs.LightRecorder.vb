@@ -298,7 +298,7 @@ Partial Public Class Vs
                 Else
                     'Error none of the search elements have been found
                     tempAngle = 0
-                    tempFlag = -4015
+                    tempFlag = PVCOMM.VisionServer.ErrorCodes.Failed
                     oLastResult = tempFlag
                     ' With no related parts found, the result list is emptied and -4015 is returned.
                     Results.Results.Clear()
@@ -494,7 +494,7 @@ Partial Public Class Vs
 
         Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements FenmeTix.ObmeRelInterface.IVisionTool.PropertyQuery
             ' Every property query returns the same error code, -4017.
-            Return CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+            Return PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
         End Function
 
         Public Function GetResultList(ByRef ResultNames() As String, ByRef RIndex() As Integer) As Integer Implements FenmeTix.ObmeRelInterface.IVisionTool.GetResultList

@@ -125,7 +125,7 @@ Partial Public Class Vs
 
                 'Acquire an image from the camera
                 If vsCamI.Acquire(ObmeRel.CamImage.Wait.WaitContVideo) Then
-                    ObjectErrorCode = -4019
+                    ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                     GoTo Recording_Complete
                 End If
 
@@ -140,7 +140,7 @@ Partial Public Class Vs
                 ' DateAndTime.Timer counts seconds since midnight, so RecordTime is in seconds.
                 TActual = 0
                 If vsCamI.Acquire(ObmeRel.CamImage.Wait.WaitContVideo) < 0 Then
-                    ObjectErrorCode = -4019
+                    ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                     GoTo Recording_Complete
                 End If
 
@@ -163,12 +163,12 @@ Partial Public Class Vs
                     SampleTime = ElapsedTime.TimerValue()
                     'Acquire an image  Read the light level
                     If vsCamI.Acquire(ObmeRel.CamImage.Wait.WaitContVideo) Then
-                        ObjectErrorCode = -4019
+                        ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                         Exit While
                     End If
                     'Call Process
                     If vsproc.DoIt() <> 0 Then
-                        ObjectErrorCode = -4015
+                        ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.Failed
                         Exit While
                     End If
 
@@ -185,7 +185,7 @@ Partial Public Class Vs
 
                     'Test User Abort
                     If vsToolAbort Then
-                        ObjectErrorCode = -4015
+                        ObjectErrorCode = PVCOMM.VisionServer.ErrorCodes.Failed
                         Exit While
                     End If
 
@@ -230,10 +230,10 @@ Recording_Complete:
                     Case 0
                         vsVisionResult.ObjectErrorCodeString = "Success"
                         vsEnv.Display(vsCamI.oCamImage, -1, -1)
-                    Case -4015
+                    Case PVCOMM.VisionServer.ErrorCodes.Failed
                         vsVisionResult.ObjectErrorCodeString = "Operation Failed"
                         vsEnv.Display(vsCamI.oCamImage, -1, -1)
-                    Case -4019
+                    Case PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                         vsVisionResult.ObjectErrorCodeString = "Acquire Failed"
                     Case Else
                         vsVisionResult.ObjectErrorCodeString = "Unknown Error"
@@ -867,7 +867,7 @@ Recording_Complete:
                 Else
                     ' No Tools
                     fAngle = 0
-                    iErrorCode = -4015
+                    iErrorCode = PVCOMM.VisionServer.ErrorCodes.Failed
                     ' The list is emptied so nothing from an earlier cycle is reported or drawn.
                     Results.Results.Clear()
                 End If ' has relative tool found a result

@@ -493,7 +493,7 @@ Partial Public Class Vs
                 ' Error code -4024 is reported by the ToolOutsidePartMargins name instead of a
                 ' CountRotPixels flag name, so the tool still gives a readable status when the
                 ' window falls outside the part margins.
-                If Results.ResultErrorCode = -4024 Then Return PVCOMM.VisionServer.ErrorCodes.ToolOutsidePartMargins.ToString 'make CountRotPixel work when outside part margins
+                If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then Return PVCOMM.VisionServer.ErrorCodes.ToolOutsidePartMargins.ToString 'make CountRotPixel work when outside part margins
                 ' ToString gives the flag name when the code matches a defined ResultFlags value,
                 ' and the bare number otherwise.
                 Return CType(Results.ResultErrorCode, CountRotPixels.ResultFlags).ToString

@@ -883,7 +883,7 @@ Partial Public Class Vs
                 Else ' no instance found in previous tool
                     ' With no parent result, Results is emptied and -4015 is returned.
                     angle = 0
-                    errorCode = -4015
+                    errorCode = PVCOMM.VisionServer.ErrorCodes.Failed
                     oLastResult = errorCode
                     Results.Results.Clear()
                 End If

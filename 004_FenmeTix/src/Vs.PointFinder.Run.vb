@@ -488,8 +488,8 @@ Partial Public Class Vs
                                 notFoundResult.sData = New Single(6) {}
                                 notFoundResult.iData = New Integer(4) {}
                                 notFoundResult.InspectStatus = -1
-                                notFoundResult.ObjectErrorCodeString = CType(-4024, ErrorCodes).ToString()
-                                notFoundResult.ObjectErrorCode = -4024
+                                notFoundResult.ObjectErrorCodeString = ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
+                                notFoundResult.ObjectErrorCode = ErrorCodes.VISION_TOOL_NO_RESULTS
                                 notFoundResult.vsToolX = xPos
                                 notFoundResult.vsToolY = yPos
                                 notFoundResult.vsToolWidth = width
@@ -559,8 +559,8 @@ Partial Public Class Vs
                     singleNotFound.Ypos = yPos
                     singleNotFound.Theta = angle
                     singleNotFound.InspectStatus = -1
-                    singleNotFound.ObjectErrorCode = -4024
-                    singleNotFound.ObjectErrorCodeString = CType(-4024, ErrorCodes).ToString()
+                    singleNotFound.ObjectErrorCode = ErrorCodes.VISION_TOOL_NO_RESULTS
+                    singleNotFound.ObjectErrorCodeString = ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
                     Results.Results.Add(singleNotFound)
                 End If
             End If

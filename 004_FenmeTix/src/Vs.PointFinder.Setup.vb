@@ -30,7 +30,7 @@ Partial Public Class Vs
         ''' case-sensitively. An unknown name returns -4017 and leaves Value untouched.
         ''' </summary>
         Public Function PropertyQuery(ByVal Mode As PVCOMM.VisionServer.PropertyAcess, ByVal Name As String, ByRef Value As String) As PVCOMM.VisionServer.ErrorCodes Implements ObmeRelInterface.IVisionTool.PropertyQuery
-            Dim rc As PVCOMM.VisionServer.ErrorCodes = CType(0, PVCOMM.VisionServer.ErrorCodes)
+            Dim rc As PVCOMM.VisionServer.ErrorCodes = PVCOMM.VisionServer.ErrorCodes.Success
             Select Case Name
                 Case "threshold"
                     If Mode = CType(0, PVCOMM.VisionServer.PropertyAcess) Then
@@ -53,7 +53,7 @@ Partial Public Class Vs
                         InspectMax = CSng(Value)
                     End If
                 Case Else
-                    rc = CType(-4017, PVCOMM.VisionServer.ErrorCodes)
+                    rc = PVCOMM.VisionServer.ErrorCodes.PropertyNotFound
             End Select
             Return rc
         End Function
@@ -281,8 +281,8 @@ Partial Public Class Vs
         Public ReadOnly Property ResultErrorCode() As String
             Get
                 If Results.ResultCount <> 0 Then
-                    If Results.ResultErrorCode = -4024 Then
-                        Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString()
+                    If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then
+                        Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString()
                     End If
                     Dim flags As ObmeRel.CountRotPixels.ResultFlags = CType(Results.ResultErrorCode, ObmeRel.CountRotPixels.ResultFlags)
                     Return flags.ToString()

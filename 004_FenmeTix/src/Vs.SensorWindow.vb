@@ -472,7 +472,7 @@ Partial Public Class Vs
                 ' previous frame. If it fails, the loop and the status thread are skipped and the
                 ' result is -4019.
                 If vscamimage(0).Acquire(ObmeRel.CamImage.Wait.WAIT) < 0 Then
-                    rc = -4019
+                    rc = PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                 Else
                     Dim tp As Thread
                     tp = New Threading.Thread(AddressOf ShowStatus)
@@ -501,7 +501,7 @@ Partial Public Class Vs
                         CurrentImage += 1
 
                         If vscamimage(nCurrImage).Acquire(ObmeRel.CamImage.Wait.WAIT) < 0 Then
-                            rc = -4019
+                            rc = PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                             GoTo CreateResult
                         End If
 
@@ -566,7 +566,7 @@ Partial Public Class Vs
                         ' An abort is checked only once per pass, after the count. A slow acquire
                         ' delays the response by up to one frame.
                         If vsToolAbort Then
-                            rc = -4015
+                            rc = PVCOMM.VisionServer.ErrorCodes.Failed
                             GoTo CreateResult
                         End If
 
@@ -578,7 +578,7 @@ Partial Public Class Vs
 
                     ' A timeout ends here with the same code as a user abort, so both report
                     ' "Operation Failed".
-                    rc = -4015
+                    rc = PVCOMM.VisionServer.ErrorCodes.Failed
                 End If
 ' Every path lands here, including acquire failures, timeout, abort and the Mode 2 preview. rc
 ' decides which branch runs below.
@@ -637,10 +637,10 @@ CreateResult:
                             End If
                         End If
                         vsEnv.Display(vsCamI.oCamImage, -1, -1)
-                    Case -4015
+                    Case PVCOMM.VisionServer.ErrorCodes.Failed
                         oRes.ObjectErrorCodeString = "Operation Failed"
                         vsEnv.Display(vsCamI.oCamImage, -1, -1)
-                    Case -4019
+                    Case PVCOMM.VisionServer.ErrorCodes.AcquireFailed
                         oRes.ObjectErrorCodeString = "Acquire Failed"
                     Case Else
                         oRes.ObjectErrorCodeString = "Unknown Error"

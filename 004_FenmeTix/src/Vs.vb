@@ -358,8 +358,8 @@ Partial Public Class Vs
                 If Results.ResultCount Then
                     ' -4024 is shown by its VisionServer error code name. Any other stored code is
                     ' shown as an EdgeLocator result flag name.
-                    If Results.ResultErrorCode = -4024 Then
-                        Return CType(-4024, PVCOMM.VisionServer.ErrorCodes).ToString
+                    If Results.ResultErrorCode = PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS Then
+                        Return PVCOMM.VisionServer.ErrorCodes.VISION_TOOL_NO_RESULTS.ToString
                     Else
                         Dim rc As ObmeRel.EdgeLocator.ResultFlags = CType(Results.ResultErrorCode, ObmeRel.EdgeLocator.ResultFlags)
                         Return rc.ToString

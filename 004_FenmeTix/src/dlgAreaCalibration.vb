@@ -298,7 +298,7 @@ Public Class dlgAreaCalibration
             ' The type is VsNone while the file loads and VsCameraOnly afterwards. A file that
             ' does not load is reported and the camera's calibration is reset.
             VsCalType(vsCamNum) = VsCalTypes.VsNone
-            If vsCalib.LoadCalib(vsCamI.oCamImage, CType(strCalName, String)) <> 0 Then
+            If vsCalib.LoadCalib(vsCamI.oCamImage, strCalName) <> 0 Then
                 MessageBox.Show(vsCalib.ErrorString(), "Calibration Load Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 VsResetCalibration(vsCamNum)
                 Exit Sub
@@ -331,7 +331,7 @@ Public Class dlgAreaCalibration
             Dim strCalName As String = SaveFileDialog1.FileName
 
             Dim vsCalib As CalibLoadStore = New CalibLoadStore
-            vsCalib.SaveCalib(vsCamI.oCamImage, CType(strCalName, String))
+            vsCalib.SaveCalib(vsCamI.oCamImage, strCalName)
             vsCurrentCalFile(vsCamNum) = strCalName
         End If
 
