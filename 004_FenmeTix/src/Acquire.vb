@@ -135,8 +135,10 @@ Partial Public Class Vs
                 Else
                     vsLoadStoreImage.pcFileName = FlatFieldFilename
                 End If
-                If (vsLoadStoreImage.SaveImageData(vsCamFlatField.oCamImage) < 0) Then
+                Dim iSaveResult As Integer = vsLoadStoreImage.SaveImageData(vsCamFlatField.oCamImage)
+                If (iSaveResult < 0) Then
                     'Flat Field not saved.
+                    Return iSaveResult
                 End If
             End If
         End Function
