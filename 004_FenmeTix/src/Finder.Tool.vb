@@ -54,6 +54,7 @@ Partial Public Class Vs
             Dim gdTool As New VsDraw
             Call gdTool.Rectangle(eGraphic, xPos, yPos, width, height, dalpha, toolColor, toolColor)
             Call DrawResults(oMode)
+            pnToolColor.Dispose()
 
             ' Handle mode draws grips only. In normal mode the relative tool is re-run for one
             ' result, and result 1 is selected.
@@ -510,6 +511,7 @@ Partial Public Class Vs
                     If Not dlgStatusObj Is Nothing Then
                         dlgStatusObj.Close()
                     End If
+                    MessageBox.Show("Finder Exception: " & vex.Message, "Finder Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End Set
