@@ -201,14 +201,14 @@ Partial Public Class MainForm
                     status = 0
                     Select Case rCal.CalType
                         Case RemoteCal.RemoteCalType.AreaSquareCal
-                            TargetCalibration(rCal)
+                            Dim calOk As Boolean = TargetCalibration(rCal)
                             value = rCal.CalErrorNum
-                            VsCalType(rCal.cam) = VsCalTypes.VsCameraOnly
+                            If calOk Then VsCalType(rCal.cam) = VsCalTypes.VsCameraOnly
 
                         Case RemoteCal.RemoteCalType.Manual
                             ManualMMperPixelCal(rCal)
                             value = rCal.CalErrorNum
-                            VsCalType(rCal.cam) = VsCalTypes.VsManual
+                            If rCal.CalErrorNum = 0 Then VsCalType(rCal.cam) = VsCalTypes.VsManual
                         Case Else
                             status = PVCOMM.VisionServer.ErrorCodes.InvalideCalType
                     End Select
@@ -279,7 +279,7 @@ Partial Public Class MainForm
                     'select camera 
                     SelectCamera(rCal.cam)
                     rc = cLs.SaveCalib(vsCamI.oCamImage, rCal.FileName)
-                    vsCurrentCalFile(rCal.cam) = rCal.FileName
+                    If rc = 0 Then vsCurrentCalFile(rCal.cam) = rCal.FileName
                     rCal.SaveStatus = rc
                     status = rCal.SaveStatus
                     'save robot transformation if it exists
@@ -295,7 +295,7 @@ Partial Public Class MainForm
                         TRfn = TRfn & sa(ii) & "\"
                     Next
 
-                    If vsCalType(vsCamNum) <> VsCalTypes.VsNone Then
+                    If rc = 0 AndAlso vsCalType(vsCamNum) <> VsCalTypes.VsNone Then
                         Dim v As New ToCam
                         v.RobTrans = vsRobTransI(vsCamNum)
                         v.CalType = vsCalType(vsCamNum)
@@ -393,7 +393,7 @@ Partial Public Class MainForm
             Case SystemObject.ToLower = "executearmcal"
                 'perform a robot arm calibration
                 status = RemoteRobotCalibration(rCal)
-                VsCalType(rCal.CamIdx) = VsCalTypes.VsArm
+                If status = 0 Then VsCalType(rCal.CamIdx) = VsCalTypes.VsArm
             Case Else
                 Dim pli As String() = value.Split(",")
                 pvRemote_RemoteCommand(SystemObject, pli, rc)
@@ -507,6 +507,8 @@ Partial Public Class MainForm
 
         Catch ex As Exception
             Logging.LogFile.WriteLine("ManualMMperPixelCal: " & ex.Message)
+            RC.CalErrorNum = 256
+            RC.CalErrorStr = ex.Message
         End Try
 
     End Sub
