@@ -60,9 +60,9 @@ Public Class GPL_WebBrowser
         ' InStr returns 0 only when "http" appears nowhere in the text, so anything containing it
         ' is sent to the browser unchanged.
         If InStr(url, "http") = 0 Then
-            ' An empty entry opens the controller's root page without checking that IpAddress is
+            ' An empty entry opens the controller's root page once IpAddress is
             ' set.
-            If url.Length = 0 Then
+            If url.Length = 0 And IpAddress.Length <> 0 Then
                 browser.Navigate("http://" & IpAddress & "/")
             Else
                 If IpAddress.Length = 0 Then
