@@ -261,7 +261,7 @@ Partial Public Class Vs
                 ' unchanged; with zero flags InspectionResult keeps the value the caller passed
                 ' in.
                 If tWindow.iResultFlags <> 0 Then           'Error occurred set to error
-                    [sIns](iInspect.oInsStt) = 0 'Error
+                    [sIns](iInspect.oInsStt) = 1 'Error
                     InspectionResult = tWindow.iResultFlags 'Error defined in PrecisionVision
                     Exit Sub
                 End If
