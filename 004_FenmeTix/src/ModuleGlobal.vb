@@ -228,8 +228,9 @@ Module ModuleGlobal
             FileName = FileName & (vsMultiInstanceIndex + 1)
         End If
 
+        Dim stream As System.IO.StreamWriter = Nothing
         Try
-            Dim stream As System.IO.StreamWriter = _
+            stream = _
             System.IO.File.CreateText(FileName)
             Dim tmp As String = ""
             ' Header lines begin with an apostrophe rather than "*", so LoadPreferences skips
@@ -342,6 +343,9 @@ Module ModuleGlobal
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(Err.Description, "File Error", Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If (Not stream Is Nothing) Then
+                stream.Close()
+            End If
         End Try
     End Sub
     Public Sub LoadPreferences(ByVal ResFile As String)
@@ -579,8 +583,6 @@ Module ModuleGlobal
     Public Sub LogResults(ByVal FileName As String, ByVal vsToolList As ArrayList)
         If Not vsLogResults Then Exit Sub
 
-        Dim tmp As String = ""
-        tmp = GetOutputString(vsToolList, False, True)
         ' The file is opened outside the Try, so a failure to open reaches the caller and logging
         ' stays enabled.
         Dim fs As System.IO.StreamWriter = System.IO.File.AppendText(FileName)
@@ -655,8 +657,8 @@ Module ModuleGlobal
                     Next
                 End If
             Next
-        Catch
-
+        Catch ex As Exception
+            Throw
         End Try
         Return tmp
     End Function
