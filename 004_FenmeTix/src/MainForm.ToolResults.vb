@@ -131,7 +131,9 @@ Partial Public Class MainForm
         ' the result's Xpos, Ypos and Theta, not the Rob* values returned to the caller.
         If vsDisableResultFrame <> 0 Then
             vsDrawObjects = New VsDraw
-            vsDrawObjects.Frame(vsWindow1.vsPanel.CreateGraphics, VsVisionResult.Xpos, VsVisionResult.Ypos, VsVisionResult.Theta, Color.Green)
+            Using _FrameGraphics As Graphics = vsWindow1.vsPanel.CreateGraphics
+                vsDrawObjects.Frame(_FrameGraphics, VsVisionResult.Xpos, VsVisionResult.Ypos, VsVisionResult.Theta, Color.Green)
+            End Using
         End If
 
         Return VsResult
@@ -626,6 +628,7 @@ Partial Public Class MainForm
                 ElseIf (vsCameraType = ObmeRel.VisionEnviron.AcquireHardware.VsMindVision) Then
                 End If
                 _eiEnvironInfo.yDetachAttachGenieIfAcquireFailure = -1
+                _ReturnValue = _eiEnvironInfo.Set()
 
             Case AppAction.FileLock
                 LockUnlockApplication()
