@@ -224,10 +224,10 @@ Partial Public Class MainForm
                 End If
 
             Case InStr(SystemObject.ToLower, "mmtopixel") = 1
-                icam = CInt(SystemObject.Substring(14, 1))
+                icam = CInt(SystemObject.Substring(9, 1))
 
             Case InStr(SystemObject.ToLower, "pixeltomm") = 1
-                icam = CInt(SystemObject.Substring(14, 1))
+                icam = CInt(SystemObject.Substring(9, 1))
 
             Case InStr(SystemObject.ToLower, "projectpath") = 1
                 If access = PVCOMM.VisionServer.PropertyAcess.read Then
@@ -545,8 +545,8 @@ Partial Public Class MainForm
         Dim workArea As System.Drawing.Rectangle = System.Windows.Forms.Screen.GetWorkingArea(Me)
 
         Dim temp As Point
-        temp.X = CInt((workArea.Width / 2) - ((Me.Width / 2)))
-        temp.Y = CInt((workArea.Height / 2) - ((Me.Height / 2)))
+        temp.X = CInt(workArea.X + (workArea.Width / 2) - ((Me.Width / 2)))
+        temp.Y = CInt(workArea.Y + (workArea.Height / 2) - ((Me.Height / 2)))
         Me.Location = temp
     End Sub
 
