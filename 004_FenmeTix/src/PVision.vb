@@ -227,7 +227,7 @@ Partial Public Class MainForm
             FileSaveVisionToolsMenuItem.Enabled = True
         Else
             sbModified.Text = "Modified: No"
-            tbSaveProject.Enabled = True
+            tbSaveProject.Enabled = False
             FileSaveVisionToolsMenuItem.Enabled = False
         End If
 
