@@ -38,6 +38,7 @@ Public Class PropertySlider
 
         'update control
         txtValue.Text = CStr(hsScroll.Value)
+        If isExposure Then lblTime.Text = CStr(Format((1000.0# * (1.0# / (2.0# ^ Math.Abs(hsScroll.Value)))), "0.00") & "ms")
 
         rtn = 0
         Try
@@ -133,6 +134,7 @@ Public Class PropertySlider
     ''' released.
     ''' </summary>
     Private Sub hsScroll_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles hsScroll.Scroll
+        hsScroll.Value = e.NewValue
         UpdateValue()
     End Sub
 #End Region

@@ -130,6 +130,7 @@ Public Class UeyePropertySlider
     End Sub
 
     Private Sub hsScroll_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles hsScroll.Scroll
+        hsScroll.Value = e.NewValue
         UpdateValue()
     End Sub
 End Class

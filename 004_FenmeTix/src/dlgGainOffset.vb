@@ -62,6 +62,7 @@ Public Class dlgGainOffset
     End Sub
 
     Private Sub HSGain_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HSGain.Scroll
+        HSGain.Value = e.NewValue
         ' Both fields are rewritten because SetCamera reads its values from the text boxes.
         txtGain.Text = CStr(HSGain.Value / 100).ToString
         txtOffset.Text = HSOffset.Value.ToString
@@ -69,6 +70,7 @@ Public Class dlgGainOffset
     End Sub
 
     Private Sub HSOffset_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HSOffset.Scroll
+        HSOffset.Value = e.NewValue
         txtGain.Text = CStr(HSGain.Value / 100).ToString
         txtOffset.Text = HSOffset.Value.ToString
         SetCamera()

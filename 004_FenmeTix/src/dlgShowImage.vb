@@ -199,32 +199,38 @@ Partial Public Class dlgShowImage
     End Sub
 
     Private Sub tbRed_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbRed.Scroll
+        tbRed.Value = e.NewValue
         ' While continuous mode runs, the next tick picks up the new scroll value.
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub
 
     Private Sub tbGreen_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbGreen.Scroll
+        tbGreen.Value = e.NewValue
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub
 
     Private Sub tbBlue_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbBlue.Scroll
+        tbBlue.Value = e.NewValue
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub
 
     Private Sub tbGain_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbGain.Scroll
+        tbGain.Value = e.NewValue
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub
 
     Private Sub tbOffset_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbOffset.Scroll
+        tbOffset.Value = e.NewValue
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub
 
     Private Sub tbExposure_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles tbExposure.Scroll
+        tbExposure.Value = e.NewValue
         If Timer1.Enabled Then Exit Sub
         UpdateDisplay()
     End Sub

@@ -100,6 +100,7 @@ Public Class dlgThreshold
         PerformOperation(PVMode.BackupImage, 0, 0)
     End Sub
     Private Sub HSGain_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HSthreshold.Scroll
+        HSthreshold.Value = e.NewValue
         Me.txtThreshold.Text = CStr(Me.HSthreshold.Value)
         Select Case vsThreshMode
             Case PvtMode.Binary

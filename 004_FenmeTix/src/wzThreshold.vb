@@ -105,6 +105,7 @@ Public Class wzThreshold
     Private Sub TrackBar1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) _
                                                                     Handles Trackbar1.Scroll
         Dim rc As Integer
+        Trackbar1.Value = e.NewValue
         noUpdate = True
         localCalObject.vsEnableThresholdTimer = False
         txtLevel.Text = CStr(Trackbar1.Value)
