@@ -106,6 +106,7 @@ Public Class PropertySliderRGB : Inherits System.Windows.Forms.UserControl
     ''' image.
     ''' </summary>
     Private Sub hsScroll_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles hsScroll.Scroll
+        hsScroll.Value = e.NewValue
         UpdateValue()
     End Sub
 End Class
