@@ -182,7 +182,7 @@ Module RobotCalibrationSteps
         acPrevButtonName(0) = "Test Current"
         acNextButtonName(0) = "Start New"
         acLabelDesc(0) = ""
-        acLocateButton(0) = True
+        acLocateButton(0) = False
         acLocateButtonName(0) = ""
         acCurrentPosition(0) = 0
         acDynamicThresh(0) = False
