@@ -6,15 +6,12 @@ dotnet build FenmeTix.slnx -nologo -v q
 export MONO_IOMAP=all
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 status=0
-# The main program reads a first argument without a dash as its instance number, so the tests are
-# reached through a path that has one.
-ln -sfn "$PWD" /tmp/vision-tests
 # Mono's runner can hang as it unloads the tests' domain after they ran (its timer thread, aborted
 # while sorting, ends the process from inside the unload): a run that hangs is run once more. So is
 # one that aborts, as libgdiplus can when the finalizer thread frees a font while a form draws.
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   for try in 1 2; do
-    rc=0; timeout 900 xvfb-run -a mono "$runner" "/tmp/vision-tests/$dll" -noshadow || rc=$?
+    rc=0; timeout 900 xvfb-run -a mono "$runner" "$dll" -noshadow || rc=$?
     [ $rc -ne 124 ] && [ $rc -ne 134 ] && break
   done
   [ $rc -eq 0 ] || status=1

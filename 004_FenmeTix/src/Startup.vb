@@ -48,7 +48,7 @@ Module Startup
       For ArgCount = 1 To System.Environment.GetCommandLineArgs.Length - 1 ' Index zero is the program itself,
         ' index 1 is the first option in the command line, etc, see below
         arg = System.Environment.GetCommandLineArgs(ArgCount)
-        If InStr(arg, "-", Microsoft.VisualBasic.CompareMethod.Binary) = 0 Then
+        If InStr(arg, "-", Microsoft.VisualBasic.CompareMethod.Binary) = 0 AndAlso IsNumeric(arg) Then
           vsMultiInstanceIndex = CInt(arg) - 1
           If vsMultiInstanceIndex < 0 Then
             vsMultiInstanceIndex = 0
