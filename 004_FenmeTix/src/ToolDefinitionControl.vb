@@ -48,8 +48,9 @@ Public Class ToolDefinitionControl
         Console.WriteLine("ToolDef " & oldName & "|" & newName)
         InitControl()
         Dim cn As TreeNode = Nothing
-        For Each cn In tvToolBox.Nodes
-            If cn.Tag = vsCurrentTool.Type Then
+        For Each rn As TreeNode In tvToolBox.Nodes
+            If rn.Tag = vsCurrentTool.Type Then
+                cn = rn
                 Exit For
             End If
         Next
@@ -73,6 +74,7 @@ Public Class ToolDefinitionControl
         ' pass ends the loop only if AddRootNode created a root for that type. Finder templates
         ' leave at once without selecting anything.
         Do
+            If CType(VisionNode.Tag, ToolType) = ToolType.VsFinderTemplate Then Exit Do
             For Each node In tvToolBox.Nodes
                 Dim nodeType As ToolType = CType(VisionNode.Tag, ToolType)
                 If nodeType = ToolType.VsFinderTemplate Then
@@ -200,7 +202,9 @@ UpdateBar:
         ' Acts only when the Train button was enabled by the last toolbar update.
         If tbTrain.Enabled = True Then
             ExecuteAppAction(AppAction.FileTrainTool)
+            Return True
         End If
+        Return False
     End Function
 
     ''' <summary>
