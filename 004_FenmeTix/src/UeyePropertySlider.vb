@@ -88,8 +88,15 @@ Public Class UeyePropertySlider
 
     Public Sub GplUpdateValue()
         iRtn = vsEnvInfo.Inq()
-        ' This value is not clamped; one outside Minimum..Maximum throws to the caller.
-        hsScroll.Value = vsEnvInfo.UEyeCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).tProperties(propertyIndex).lCurrentValue
+        ' Clamped first, because setting hsScroll.Value outside Minimum..Maximum throws.
+        Dim curValue As Integer = vsEnvInfo.UEyeCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).tProperties(propertyIndex).lCurrentValue
+        If (curValue > hsScroll.Maximum) Then
+            curValue = hsScroll.Maximum
+        End If
+        If (curValue < hsScroll.Minimum) Then
+            curValue = hsScroll.Minimum
+        End If
+        hsScroll.Value = curValue
         txtValue.Text = hsScroll.Value
         Try
             If (isExposure) Then
@@ -122,10 +129,10 @@ Public Class UeyePropertySlider
             End If
 
             ' Raised after every successful scroll step, not only on release; if any step above
-            ' throws, no event is raised and the error is dropped.
+            ' throws, no event is raised and the error is logged.
             RaiseEvent GplScrollBarRelease()
         Catch ex As Exception
-
+            LogFile.WriteLine("UeyePropertySlider: " & ex.Message)
         End Try
     End Sub
 
