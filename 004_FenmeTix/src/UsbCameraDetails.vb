@@ -148,6 +148,7 @@ Public Class UsbCameraDetails
                 End If
             End If
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -175,6 +176,7 @@ Public Class UsbCameraDetails
             End If
 
 
+            chkName.ResetForeColor()
             If chkName.Checked Then
                 iIdx = vsUsbCamera.DirectShowCameraIndex(GplID)
                 iMode = vsUsbCamera.DirectShowCameraMode(GplID)
@@ -219,6 +221,7 @@ Public Class UsbCameraDetails
                 txtResolution.Enabled = False
                 btnSelect.Enabled = False
                 chkColor.Enabled = False
+                chkReverse.Enabled = False
                 vsUsbCamera.UserStrData(GplID) = ""
             End If
 
