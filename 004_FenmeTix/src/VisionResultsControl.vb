@@ -200,6 +200,7 @@ Public Class VisionResultsControl
                 sw.Close()
             Catch
                 sw.Close()
+                Throw
             End Try
         End If
     End Sub
