@@ -270,6 +270,12 @@ Partial Public Class VisionToolBox
     End Sub
 
     Private Sub createMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles createMenuItem.Click
+        ' Check if system is Locked
+        If isLocked Then
+            MessageBox.Show("System Locked", "Access Denied", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
+        End If
+
         If tvToolBox.SelectedNode Is Nothing Then Exit Sub
         ' Create always passes an empty name and noPrompt False, the same as a double-click does.
         RaiseEvent VsCreateTool("", CInt(tvToolBox.SelectedNode.Tag), False)
