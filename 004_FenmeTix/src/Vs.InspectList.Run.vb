@@ -1006,11 +1006,10 @@ Partial Public Class Vs
                     Next
 
                 Else
-                    ' With no reference results the list is left empty. oLastResult is not changed
-                    ' here, so Doit returns the value left from an earlier run, or 0 after a
-                    ' run-mode ClearLinks.
+                    ' With no reference results the list is left empty and Doit returns -1.
                     localAngle = 0
                     objectErrorCode = -1
+                    oLastResult = objectErrorCode
                     Me.Results.Results.Clear()
 
                 End If

@@ -586,6 +586,7 @@ Partial Public Class Vs
                     ' is made.
                     oAngle = 0
                     ErrorCode = -1
+                    oLastResult = ErrorCode
                     Results.Results.Clear()
                 End If
 

@@ -530,9 +530,10 @@ Partial Public Class Vs
                     Next
                 Else
                     ' With no upstream objects there is nothing to measure. The result list is
-                    ' emptied and the previous flags are returned.
+                    ' emptied and -1 is returned.
                     oAngle = 0
                     oError = -1
+                    oLastResult = oError
                     Results.Results.Clear()
                 End If
             Else

@@ -21,6 +21,11 @@ Public Class InspectionToolTests
         Assert.Equal(3600.0F, CType(steps.RunTool("window"), FenmeTix.Vs.PixelWindow).ResultPixelCount)
         steps.SetProperty("window", "PixelMode", FenmeTix.Vs.PixelWindow.iPixelMode.GRAY_STATS)
         Assert.Equal(3600 * 255 / (107 * 107), CType(steps.RunTool("window"), FenmeTix.Vs.PixelWindow).ResultMean, 2)
+        ' Placed on a part, with no part in the image, the window run as a process reports a failure.
+        run.CreateTool("Connectivity", "part")
+        steps.SetProperty("window", "RelativeToolName", LocatingToolTests.PropertyName("part"))
+        steps.LoadImage("empty.png", 0)
+        Assert.NotEqual(0, steps.RunAsProcess("window"))
         run.Click("FileBlankProjectMenuItem")
     End Sub
 
