@@ -380,7 +380,7 @@ Partial Public Class Vs
                 ' any state.
                 If vsToolBusy Then
                     rc = -1
-                    Exit Function
+                    Return rc
                 End If
 
                 vsToolBusy = True
@@ -630,6 +630,7 @@ CreateResult:
                                     0, _
                                     vsCamI.oCamImage)
                             sCopy.DoIt()
+                            sCopy.Dispose()
 
                             ' For a color camera the copied frame is replaced by a fresh acquire.
                             If IsCameraColor(vsCamI) Then
