@@ -732,9 +732,9 @@ Partial Public Class Vs
                     Dim ImgWidth, ImgHeight As Single
                     Dim VsDrawTemp As New VsDraw()
                     VsDrawTemp.GetBufferArea(vsCamI, ImgWidth, ImgHeight)
-                    ' The Y default is also derived from the buffer width: a width of 640 with
-                    ' index 2 gives 160.
-                    FramePatternYPitch = ImgWidth / Value / 2
+                    ' The Y default is derived from the buffer height: a height of 480 with
+                    ' index 2 gives 120.
+                    FramePatternYPitch = ImgHeight / Value / 2
                 End If
 
             End Set
