@@ -104,6 +104,8 @@ Partial Public Class Vs
             ' Four points per frame: 0 is the origin, 1 is the X arrow tip, 2 is the Y arrow tip
             ' and 3 is the anchor for the frame number.
             ReDim oPoints(3)
+            Dim oFont As New Font("Verdana", 10)
+            Dim oBrush As New SolidBrush(Drawing.Color.Blue)
             i = 1
             Dim oXloc As Integer
             Dim oYloc As Integer
@@ -146,7 +148,9 @@ Partial Public Class Vs
 
                     ' The arrowhead goes on the end cap, and each line is drawn from p1, so the
                     ' heads point outward at the X and Y tips.
-                    myP.CustomEndCap = New AdjustableArrowCap(3, 4)
+                    Dim oCap As New AdjustableArrowCap(3, 4)
+                    myP.CustomEndCap = oCap
+                    oCap.Dispose()
 
 
                     eGraphic.DrawLine(myP, p1.X, p1.Y, p3.X, p3.Y)
@@ -157,35 +161,38 @@ Partial Public Class Vs
                     ' rotated.
                     myMat.RotateAt(-angle, p2, Drawing2D.MatrixOrder.Append)
                     eGraphic.Transform = myMat
-                    eGraphic.DrawString("X", New Font("Verdana", 10), New SolidBrush(Drawing.Color.Blue), New Drawing.PointF(p2.X, p2.Y - 8))
+                    eGraphic.DrawString("X", oFont, oBrush, New Drawing.PointF(p2.X, p2.Y - 8))
                     ' The reset must follow every label. Otherwise the next frame's lines, which
                     ' are already rotated, would be rotated a second time.
                     eGraphic.ResetTransform()
 
 
+                    myMat.Dispose()
                     myMat = New Matrix
                     myMat.RotateAt(-angle, p3, Drawing2D.MatrixOrder.Append)
                     eGraphic.Transform = myMat
-                    eGraphic.DrawString("Y", New Font("Verdana", 10), New SolidBrush(Drawing.Color.Blue), New Drawing.PointF(p3.X - 8, p3.Y - 20))
+                    eGraphic.DrawString("Y", oFont, oBrush, New Drawing.PointF(p3.X - 8, p3.Y - 20))
                     eGraphic.ResetTransform()
 
 
+                    myMat.Dispose()
                     myMat = New Matrix
                     myMat.RotateAt(-angle, p4, Drawing2D.MatrixOrder.Append)
                     eGraphic.Transform = myMat
                     ' The frame counter is an Integer and is turned into text by implicit
                     ' conversion.
-                    eGraphic.DrawString(i, New Font("Verdana", 10), New SolidBrush(Drawing.Color.Blue), New Drawing.PointF(p4.X - 8, p4.Y - 8))
+                    eGraphic.DrawString(i, oFont, oBrush, New Drawing.PointF(p4.X - 8, p4.Y - 8))
                     eGraphic.ResetTransform()
+                    myMat.Dispose()
+                    myP.Dispose()
 
 
                     ' Only SQUARE draws a target. CIRCLE, NONE and any other value draw nothing.
-                    ' The square gets the unrotated grid origin oX, oY together with the angle,
-                    ' not the rotated points.
+                    ' The square gets the rotated grid origin together with the angle.
                     Select Case TargetDisplayType
                         Case FixedFrame.TargetType.SQUARE
                             Dim rect As New VsDraw
-                            rect.Rectangle(eGraphic, oX, oY, TargetDisplaySize, TargetDisplaySize, angle, Drawing.Color.Orange, Drawing.Color.Orange)
+                            rect.Rectangle(eGraphic, oPoints(0).X, oPoints(0).Y, TargetDisplaySize, TargetDisplaySize, angle, Drawing.Color.Orange, Drawing.Color.Orange)
                         Case FixedFrame.TargetType.CIRCLE
                         Case FixedFrame.TargetType.NONE
                         Case Else
@@ -195,6 +202,9 @@ Partial Public Class Vs
                     i = i + 1
                 Next oYloc
             Next oXloc
+            oMat.Dispose()
+            oFont.Dispose()
+            oBrush.Dispose()
         End Sub
         ''' <summary>
         ''' Places the rotate handle to the right of the origin and returns that distance. A single
