@@ -443,6 +443,7 @@ Partial Public Class Vs
             Points(1, 1) = tPointArray(0).Y
 
             tmatrix.Reset()
+            tmatrix.Dispose()
 
 
         End Sub
