@@ -508,6 +508,7 @@ Partial Public Class Vs
             Points(1, 0) = RPT(0).X
             Points(1, 1) = RPT(0).Y
             TM.Reset()
+            TM.Dispose()
         End Sub
 
 #End Region
