@@ -99,6 +99,7 @@ Partial Public Class Vs
                     ' The value is read back after the modal dialog closes, and then the tool
                     ' reruns in edit mode so the display reflects the new threshold.
                     SetThreshold = dlgThresh.PvThreshValue
+                    dlgThresh.Dispose()
                     ' Execute the visionR2_4 function that displays any results.
                     Doit(OperationMode.VsEditMode, ReturnMode.VsReturnOne, False)
             End Select
