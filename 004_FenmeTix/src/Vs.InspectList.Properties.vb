@@ -118,6 +118,10 @@ Partial Public Class Vs
             oIns.width = Me.width
             oIns.xPos = Me.xPos
             oIns.yPos = Me.yPos
+            oIns.ilResultIndex = CType(Me.ilResultIndex.Clone(), Integer())
+            oIns.ilResultMin = CType(Me.ilResultMin.Clone(), Single())
+            oIns.ilResultMax = CType(Me.ilResultMax.Clone(), Single())
+            oIns.ilResultEnable = CType(Me.ilResultEnable.Clone(), Boolean())
             Return oIns
 
         End Function
@@ -137,6 +141,7 @@ Partial Public Class Vs
 
                     dlgIL.initForm(Me)
                     dlgIL.ShowDialog()
+                    dlgIL.Dispose()
                     ' Runs once in edit mode after the modal setup dialog closes, so changes made
                     ' in the dialog take effect immediately.
                     Me.Doit(OperationMode.VsEditMode, ReturnMode.VsReturnOne, False)
