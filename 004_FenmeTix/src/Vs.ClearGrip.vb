@@ -459,6 +459,7 @@ Partial Public Class Vs
                     ' tool is then re-run in edit mode to show the effect.
                     dlg.ShowDialog()
                     EdgeThreshold = dlg.PvThreshValue
+                    dlg.Dispose()
                     Me.Doit(OperationMode.VsEditMode, ReturnMode.VsReturnOne, False)
             End Select
         End Function
