@@ -1150,7 +1150,10 @@ Partial Public Class Vs
             lg = New LinearGradientBrush(localBounds, oBrushColor, oBrushColor, System.Drawing.Drawing2D.LinearGradientMode.Horizontal)
 
             eGraphic.FillRectangle(lg, localBounds) 'Draw text box
-            eGraphic.DrawRectangle(New Pen(pColor), localBounds) 'draw border
+            lg.Dispose()
+            Using borderPen As New Pen(pColor)
+                eGraphic.DrawRectangle(borderPen, localBounds) 'draw border
+            End Using
 
 
             ' The transform is cleared so the handles and targets below are drawn unrotated and
