@@ -98,7 +98,7 @@ Partial Public Class Vs
                     ' A second call while a recording runs leaves the flags as the running call
                     ' set them, so that call still owns them.
                     ObjectErrorCode = -1
-                    Exit Function
+                    Return ObjectErrorCode
                 End If
                 ' Busy is raised before any work, and both the normal end and the Catch block
                 ' lower it again. Without that, every later call would be refused.
@@ -211,9 +211,9 @@ Partial Public Class Vs
                 End While
 
 Recording_Complete:
-                ' After three full samples iFirstTime is 6, so the array is cut to indices 0 to 4.
+                ' After three full samples iFirstTime is 6, so the array is cut to indices 0 to 5.
                 ' With no samples it stays 0 and keeps one element.
-                If iFirstTime > 1 Then iFirstTime = iFirstTime - 2
+                If iFirstTime > 1 Then iFirstTime = iFirstTime - 1
                 ReDim Preserve vsVisionResult.sData(iFirstTime)
 
                 vsEnv.Display(vsCamI.oCamImage, -1, -1)
@@ -1012,6 +1012,7 @@ Recording_Complete:
                         xp.Rectangle(eGraphic, xCen, yCen, swidth, sHeight, 0, Color.Yellow, Color.Yellow)
                     End If
                 Next
+                Results.ResultSelect = OldResult
             End If
         End Function
 
@@ -1069,7 +1070,7 @@ Recording_Complete:
 
             vsSenseWindow.xOffset = xOffset
             vsSenseWindow.yOffset = yOffset
-            vsSenseWindow.relAngle = relAngle
+            vsSenseWindow.relAngle = sSize(7)
             vsSenseWindow.RelativeToolName = RelativeToolName
             vsSenseWindow.relXpos = relXpos
             vsSenseWindow.relYpos = relYpos
