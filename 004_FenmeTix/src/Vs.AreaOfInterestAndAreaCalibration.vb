@@ -115,7 +115,7 @@ Partial Public Class Vs
                     ' path is left as is.
                     If InStr(Path, "\\") = 0 And InStr(Path, "//") = 0 Then
                         If InStr(Path, ":") = 0 Then
-                            Path.TrimStart("\")
+                            Path = Path.TrimStart("\"c)
                             Path = VsAppPath + Path
                         End If
                     End If
@@ -261,7 +261,7 @@ Partial Public Class Vs
                 If Not vsPath.Substring(vsPath.Length - 1, 1) = "\" Then vsPath += "\"
                 If InStr(vsPath, "\\") = 0 And InStr(vsPath, "//") = 0 Then
                     If InStr(vsPath, ":") = 0 Then
-                        vsPath.TrimStart("\")
+                        vsPath = vsPath.TrimStart("\"c)
                         vsPath = VsAppPath + vsPath
                     End If
                 End If
@@ -559,6 +559,9 @@ Partial Public Class Vs
             Dim pt As New System.Drawing.PointF
             pt = VisionToPC(xPos, yPos, width, height)
             Dim dHeight, dWidth As Double
+            rect = RectangleVis2PC(xPos, yPos, width, height)
+            dWidth = rect.Width
+            dHeight = rect.Height
             rect = New System.Drawing.Rectangle(CInt(pt.X), CInt(pt.Y), CInt(dWidth), CInt(dHeight))
             eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Blue), rect)
         End Function
@@ -580,31 +583,33 @@ Partial Public Class Vs
         Public Function Draw(ByVal oMode As OperationMode, ByVal HandlesOnly As Boolean) As Integer Implements IVisionTool.Draw
             Dim rect As New System.Drawing.Rectangle
             rect = RectangleVis2PC(xPos, yPos, width, height)
-            eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Red), rect)
+            eGraphic.DrawRectangle(System.Drawing.Pens.Red, rect)
 
             Dim pt As New System.Drawing.PointF
             pt = VisionToPC(oTopHandle.XPos, oTopHandle.Ypos, oTopHandle.Width, oTopHandle.Width)
             ' All handles are drawn as squares of this one size, whatever their own Width.
             Dim hSize As Single = CSng(getHandleSize())
+            Dim handleBrush As New System.Drawing.SolidBrush(HandleColor)
 
             Dim handleRect As New System.Drawing.Rectangle
             handleRect = RectangleVis2PC(oTopHandle.XPos, oTopHandle.Ypos, hSize, hSize)
-            eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Red), handleRect)
+            eGraphic.DrawRectangle(System.Drawing.Pens.Red, handleRect)
             ' The fill is drawn after the outline, so HandleColor covers the handle interior
             ' while the red edge stays visible.
-            eGraphic.FillRectangle(New System.Drawing.SolidBrush(HandleColor), handleRect)
+            eGraphic.FillRectangle(handleBrush, handleRect)
 
             handleRect = RectangleVis2PC(oLeftHandle.XPos, oLeftHandle.Ypos, hSize, hSize)
-            eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Red), handleRect)
-            eGraphic.FillRectangle(New System.Drawing.SolidBrush(HandleColor), handleRect)
+            eGraphic.DrawRectangle(System.Drawing.Pens.Red, handleRect)
+            eGraphic.FillRectangle(handleBrush, handleRect)
 
             handleRect = RectangleVis2PC(oRightHandle.XPos, oRightHandle.Ypos, hSize, hSize)
-            eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Red), handleRect)
-            eGraphic.FillRectangle(New System.Drawing.SolidBrush(HandleColor), handleRect)
+            eGraphic.DrawRectangle(System.Drawing.Pens.Red, handleRect)
+            eGraphic.FillRectangle(handleBrush, handleRect)
 
             handleRect = RectangleVis2PC(oBottomHandle.XPos, oBottomHandle.Ypos, hSize, hSize)
-            eGraphic.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Red), handleRect)
-            eGraphic.FillRectangle(New System.Drawing.SolidBrush(HandleColor), handleRect)
+            eGraphic.DrawRectangle(System.Drawing.Pens.Red, handleRect)
+            eGraphic.FillRectangle(handleBrush, handleRect)
+            handleBrush.Dispose()
         End Function
 
         Public Function DrawResults(ByVal oMode As OperationMode) As Integer Implements IVisionTool.DrawResults
