@@ -589,14 +589,14 @@ Partial Public Class Vs
                             ' fails. ctr < 2 caps this at two attempts. Triggered and DS acquires
                             ' are never retried.
                             If vsCameraType <> ObmeRel.VisionEnviron.AcquireHardware.ACQ_HARDWARE_DS Then
-                                If iRet < 0 And ctr < 2 And TriggerEnable = False Then Continue Do
+                                If iRet < 0 And ctr < 2 And TriggerEnable = False Then dlgTriggerStatus.Dispose() : Continue Do
                             End If
                             ' This timestamp drives the save-interval check further down.
                             oLastAcquireTime = DateAndTime.Now
                         End If
                         Exit Do
                     Loop
-                    If TriggerEnable = True Then dlgTriggerStatus.Dispose()
+                    dlgTriggerStatus.Dispose()
                     ' Finishing an acquire ends live-video state.
                     isLiveVideo = False
 
