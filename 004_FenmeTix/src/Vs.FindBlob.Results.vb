@@ -619,7 +619,7 @@ FinishBlob:
                     tRes.Theta = 0.0#
                     tRes.InspectStatus = inspectResult
                     tRes.ObjectErrorCodeString = (blobFinder.iResultFlags).ToString
-                    If Not (oRelTool Is Nothing) Then
+                    If Not (oRelTool Is Nothing) AndAlso oRelTool.Results.ResultCount > 0 Then
                         tRes.ObjectID = oRelTool.Results.ObjectID
                         tRes.ObjectIndex = oRelTool.Results.ObjectIndex
                     End If
