@@ -166,6 +166,7 @@ Partial Public Class Vs
 
                     ' The threshold is read back whatever way the dialog was closed.
                     EdgeThreshold = oThreshold.PvThreshValue
+                    oThreshold.Dispose()
 
                     '-----Zero Output values - return to default-----------
                     Doit(OperationMode.VsEditMode, ReturnMode.VsReturnOne, False)

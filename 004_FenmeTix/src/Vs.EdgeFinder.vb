@@ -650,6 +650,7 @@ Partial Public Class Vs
                     dlg.PvDoit()
                     dlg.ShowDialog()
                     EdgeThreshold = dlg.PvThreshValue
+                    dlg.Dispose()
                     isComplete = False
                     Doit(ObmeRelInterface.OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
             End Select

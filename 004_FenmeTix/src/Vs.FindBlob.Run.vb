@@ -851,6 +851,7 @@ Partial Public Class Vs
                     ' *************************************************
 
                     Threshold = dlgThreshd.PvThreshValue
+                    dlgThreshd.Dispose()
 
                     ' ******************************************
                     ' Now we need to do the real Draw function

@@ -997,6 +997,7 @@ ErrorExit:
                             ' The dialog value is read back however the dialog was closed. The
                             ' tool then runs once in edit mode to show the new threshold.
                             Threshold = tForm.PvThreshValue
+                            tForm.Dispose()
                             Doit(OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
                         Case OperateMode.EDGE_THRESH 'Threshold Mode
                             Dim tForm As New dlgThreshold
@@ -1006,6 +1007,7 @@ ErrorExit:
                             tForm.ShowDialog()
 
                             Threshold = tForm.PvThreshValue
+                            tForm.Dispose()
                             Doit(OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
                     End Select
             End Select

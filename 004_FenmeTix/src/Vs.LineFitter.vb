@@ -769,6 +769,7 @@ Partial Public Class Vs
                     oThreshold.PvDoit()
                     oThreshold.ShowDialog()
                     EdgeThreshold = oThreshold.PvThreshValue
+                    oThreshold.Dispose()
                     isComplete = False
                     Doit(ObmeRelInterface.OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
             End Select

@@ -56,6 +56,7 @@ Partial Public Class Vs
                     ' The dialog value is copied back however the dialog was closed, and the tool
                     ' is then rerun in edit mode to show the new threshold.
                     Me.Threshold = oResult.PvThreshValue
+                    oResult.Dispose()
                     Me.Doit(ObmeRelInterface.OperationMode.VsEditMode, ReturnMode.VsReturnOne, False)
             End Select
         End Function

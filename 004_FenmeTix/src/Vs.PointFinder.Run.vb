@@ -727,6 +727,7 @@ Partial Public Class Vs
                     dlg.PvDoit()
                     dlg.ShowDialog()
                     Threshold = dlg.PvThreshValue
+                    dlg.Dispose()
                     Doit(ObmeRelInterface.OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
             End Select
         End Function

@@ -520,6 +520,7 @@ Public Class dlgCamCalUpward
                 tempDlg.PvDoit()
                 tempDlg.ShowDialog()
                 localCalObject.Threshold = tempDlg.PvThreshValue
+                tempDlg.Dispose()
                 vsEnv.Display(vsCamI.oCamImage, 0, -1)
                 localCalObject.vsEnableThresholdTimer = enableVideo
 
