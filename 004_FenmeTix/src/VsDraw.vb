@@ -49,7 +49,9 @@ Public Class VsDraw
         D2 = (dxy(1) - 0.5) * VsFrameScale
         o1ptx = (dPoint(0) + 0.5) * VsFrameScale
         o1pty = (dPoint(1) - 0.5) * VsFrameScale
-        eGraphic.DrawLine(New Pen(LineColor), D1, D2, o1ptx, o1pty)
+        Using linePen As New Pen(LineColor)
+            eGraphic.DrawLine(linePen, D1, D2, o1ptx, o1pty)
+        End Using
 
         ' *** Calculation for second line segment angle
         theta = (Angle + 90) * Math.PI / 180.0F  ' 90 - 180 + degree
@@ -74,7 +76,9 @@ Public Class VsDraw
         D2 = dxy(1) * VsFrameScale
         o2ptx = dPoint(0) * VsFrameScale
         o2pty = dPoint(1) * VsFrameScale
-        eGraphic.DrawLine(New Pen(LineColor), D1, D2, o2ptx, o2pty)
+        Using linePen As New Pen(LineColor)
+            eGraphic.DrawLine(linePen, D1, D2, o2ptx, o2pty)
+        End Using
     End Sub
 
     Sub Cross(ByVal eGraphic As Graphics, ByVal X As Double, ByVal Y As Double, ByVal Angle As Single, ByVal LineColor As Color)
@@ -116,7 +120,9 @@ Public Class VsDraw
         D2 = dxy(1) * VsFrameScale
         fWidth = dPoint(0) * VsFrameScale
         fHeight = dPoint(1) * VsFrameScale
-        eGraphic.DrawLine(New Pen(LineColor), D1, D2, fWidth, fHeight)
+        Using crossPen As New Pen(LineColor)
+            eGraphic.DrawLine(crossPen, D1, D2, fWidth, fHeight)
+        End Using
 
         ' Angle - 45 is 90 degrees from the first stroke's Angle + 45, so the two strokes form an
         ' X turned by Angle.
@@ -136,7 +142,9 @@ Public Class VsDraw
         D2 = dxy(1) * VsFrameScale
         fWidth = dPoint(0) * VsFrameScale
         fHeight = dPoint(1) * VsFrameScale
-        eGraphic.DrawLine(New Pen(LineColor), D1, D2, fWidth, fHeight)
+        Using crossPen As New Pen(LineColor)
+            eGraphic.DrawLine(crossPen, D1, D2, fWidth, fHeight)
+        End Using
     End Sub
 
     ' Draw a rectagle drawing with two color pen.
@@ -269,14 +277,19 @@ Public Class VsDraw
         myPen = New Pen(LineColorX, 1)
         ' An end cap only, so the arrowhead sits at the second point passed to DrawLine: filled, 5
         ' wide and 7 high.
-        myPen.CustomEndCap = New System.Drawing.Drawing2D.AdjustableArrowCap(5, 7, True)
+        Using arrowCap As New System.Drawing.Drawing2D.AdjustableArrowCap(5, 7, True)
+            myPen.CustomEndCap = arrowCap
+        End Using
         ' Both LineColorX edges are drawn from the -Width side to the +Width side (2 to 1, then 3
         ' to 4), so both arrowheads point along Angle.
-        eGraphic.DrawLine(myPen, fVector2(0), fVector2(1), fVector1(0), fVector1(1))
-        eGraphic.DrawLine(New Pen(LineColorY), fVector1(0), fVector1(1), fVector4(0), fVector4(1))
+        Using penY As New Pen(LineColorY)
+            eGraphic.DrawLine(myPen, fVector2(0), fVector2(1), fVector1(0), fVector1(1))
+            eGraphic.DrawLine(penY, fVector1(0), fVector1(1), fVector4(0), fVector4(1))
 
-        eGraphic.DrawLine(myPen, fVector3(0), fVector3(1), fVector4(0), fVector4(1))
-        eGraphic.DrawLine(New Pen(LineColorY), fVector3(0), fVector3(1), fVector2(0), fVector2(1))
+            eGraphic.DrawLine(myPen, fVector3(0), fVector3(1), fVector4(0), fVector4(1))
+            eGraphic.DrawLine(penY, fVector3(0), fVector3(1), fVector2(0), fVector2(1))
+        End Using
+        myPen.Dispose()
     End Sub
 
     Sub MidLine(ByVal eGraphic As Graphics, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal Angle As Single, _
@@ -348,17 +361,22 @@ Public Class VsDraw
         fVector1a(0) = CInt(dWidth(0) * VsFrameScale)
         fVector1a(1) = CInt(dWidth(1) * VsFrameScale)
 
-        eGraphic.DrawLine(New Pen(LineColorX), fVector2(0), fVector2(1), fVector1(0), fVector1(1))
-        eGraphic.DrawLine(New Pen(LineColorY), fVector1(0), fVector1(1), fVector4(0), fVector4(1))
+        Using penX As New Pen(LineColorX), penY As New Pen(LineColorY)
+            eGraphic.DrawLine(penX, fVector2(0), fVector2(1), fVector1(0), fVector1(1))
+            eGraphic.DrawLine(penY, fVector1(0), fVector1(1), fVector4(0), fVector4(1))
 
-        eGraphic.DrawLine(New Pen(LineColorX), fVector3(0), fVector3(1), fVector4(0), fVector4(1))
-        eGraphic.DrawLine(New Pen(LineColorY), fVector3(0), fVector3(1), fVector2(0), fVector2(1))
+            eGraphic.DrawLine(penX, fVector3(0), fVector3(1), fVector4(0), fVector4(1))
+            eGraphic.DrawLine(penY, fVector3(0), fVector3(1), fVector2(0), fVector2(1))
+        End Using
 
         myPen = New Pen(LineColorM, 1)
-        myPen.CustomEndCap = New System.Drawing.Drawing2D.AdjustableArrowCap(5, 7, True)
-        myPen.CustomStartCap = New System.Drawing.Drawing2D.AdjustableArrowCap(5, 7, True)
+        Using arrowCap As New System.Drawing.Drawing2D.AdjustableArrowCap(5, 7, True)
+            myPen.CustomEndCap = arrowCap
+            myPen.CustomStartCap = arrowCap
+        End Using
         myPen.DashStyle = Drawing2D.DashStyle.DashDot
         eGraphic.DrawLine(myPen, fVector1a(0), fVector1a(1), fVector5(0), fVector5(1))
+        myPen.Dispose()
     End Sub
 
 
@@ -451,24 +469,32 @@ Public Class VsDraw
         ' LineColor is.
         rotateTran.RotateAt(-Angle, pointY, Drawing2D.MatrixOrder.Append)
         eGraphic.Transform = rotateTran
-        eGraphic.DrawString("X", New System.Drawing.Font("Verdana", 10), New System.Drawing.SolidBrush(Drawing.Color.Blue), New PointF(pointY.X, pointY.Y - 8))
+        Using labelFont As New System.Drawing.Font("Verdana", 10), labelBrush As New System.Drawing.SolidBrush(Drawing.Color.Blue)
+            eGraphic.DrawString("X", labelFont, labelBrush, New PointF(pointY.X, pointY.Y - 8))
+        End Using
         ' ResetTransform leaves the identity matrix, not whatever transform the caller had set on
         ' eGraphic. No caller transform survives this method or the Label methods.
         eGraphic.ResetTransform()
         '////    End of rotate text case for V3.3.2009d.
 
         '////  For Rotate text angle case for V3.3.2009d.
+        rotateTran.Dispose()
         rotateTran = New System.Drawing.Drawing2D.Matrix
         rotateTran.RotateAt(-Angle, XPoint, Drawing2D.MatrixOrder.Append)
         eGraphic.Transform = rotateTran
-        eGraphic.DrawString("Y", New System.Drawing.Font("Verdana", 10), New System.Drawing.SolidBrush(Drawing.Color.Blue), New PointF(XPoint.X - 8, XPoint.Y - 20))
+        Using labelFont As New System.Drawing.Font("Verdana", 10), labelBrush As New System.Drawing.SolidBrush(Drawing.Color.Blue)
+            eGraphic.DrawString("Y", labelFont, labelBrush, New PointF(XPoint.X - 8, XPoint.Y - 20))
+        End Using
         eGraphic.ResetTransform()
+        rotateTran.Dispose()
 
         ReDim dWidth2(1), dConvert(1, 1), fPoint(1), dWidth(1)
         ' vcolor and Vcolor are the same variable, because VB names ignore case, so the arrows use
         ' LineColor at alpha 128.
         ArrowPen = New Pen(vcolor, 3)
-        ArrowPen.CustomEndCap = New System.Drawing.Drawing2D.AdjustableArrowCap(3, 4)
+        Using arrowCap As New System.Drawing.Drawing2D.AdjustableArrowCap(3, 4)
+            ArrowPen.CustomEndCap = arrowCap
+        End Using
 
         ' The arrows are recomputed from X, Y and Angle with Cos and Sin rather than taken from
         ' the rotated points. Arrows and labels line up only while both use the same arm lengths
@@ -505,6 +531,8 @@ Public Class VsDraw
         fVectorX = ((dWidth(0) + 0) * VsFrameScale)
         fVectorY = ((dWidth(1) - 0) * VsFrameScale)
         eGraphic.DrawLine(ArrowPen, cX, cY, fVectorX, fVectorY)
+        ArrowPen.Dispose()
+        fMatrix.Dispose()
 
     End Sub
 
@@ -561,13 +589,18 @@ Public Class VsDraw
 
         eGraphic.Transform = rotateTran
         eGraphic.FillRectangle(Backbrush, backgroundRectangle)
+        Backbrush.Dispose()
 
-        If isCenter Then
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 8), New System.Drawing.SolidBrush(Vcolor), New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
-        Else
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 8), New System.Drawing.SolidBrush(Vcolor), New PointF(pointX.X, pointX.Y - 8))
-        End If
+        Using labelFont As New System.Drawing.Font("Courier New", 8), labelBrush As New System.Drawing.SolidBrush(Vcolor)
+            If isCenter Then
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
+            Else
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF(pointX.X, pointX.Y - 8))
+            End If
+        End Using
         eGraphic.ResetTransform()
+        rotateTran.Dispose()
+        fMatrix.Dispose()
         '////    End of rotate text case for V3.3.2009d.
 
     End Sub
@@ -618,13 +651,18 @@ Public Class VsDraw
 
         eGraphic.Transform = rotateTran
         eGraphic.FillRectangle(Backbrush, backgroundRectangle)
+        Backbrush.Dispose()
 
-        If isCenter Then
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 12), New System.Drawing.SolidBrush(Vcolor), New PointF((pointX.X - ((11 * LabelName.Length) / 2)), pointX.Y - 8))
-        Else
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 12), New System.Drawing.SolidBrush(Vcolor), New PointF(pointX.X, pointX.Y - 8))
-        End If
+        Using labelFont As New System.Drawing.Font("Courier New", 12), labelBrush As New System.Drawing.SolidBrush(Vcolor)
+            If isCenter Then
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF((pointX.X - ((11 * LabelName.Length) / 2)), pointX.Y - 8))
+            Else
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF(pointX.X, pointX.Y - 8))
+            End If
+        End Using
         eGraphic.ResetTransform()
+        rotateTran.Dispose()
+        fMatrix.Dispose()
         '////    End of rotate text case for V3.3.2009d.
 
     End Sub
@@ -674,11 +712,13 @@ Public Class VsDraw
         eGraphic.Transform = rotateTran
 
         ' No fill is drawn here. Text placement and alpha are the same as in Label.
-        If isCenter Then
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 8), New System.Drawing.SolidBrush(Vcolor), New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
-        Else
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", 8), New System.Drawing.SolidBrush(Vcolor), New PointF(pointX.X, pointX.Y - 8))
-        End If
+        Using labelFont As New System.Drawing.Font("Courier New", 8), labelBrush As New System.Drawing.SolidBrush(Vcolor)
+            If isCenter Then
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
+            Else
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF(pointX.X, pointX.Y - 8))
+            End If
+        End Using
         eGraphic.ResetTransform()
         '////    End of rotate text case for V3.3.2009d.
 
@@ -728,13 +768,15 @@ Public Class VsDraw
 
         eGraphic.Transform = rotateTran
 
-        If isCenter Then
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", FontSize, FontStyle.Bold), New System.Drawing.SolidBrush(Vcolor), New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
-        Else
-            ' Centred text is raised a fixed 8 units, uncentred text by FontSize. At FontSize 14
-            ' the two placements differ by 6 vertically.
-            eGraphic.DrawString(LabelName, New System.Drawing.Font("Courier New", FontSize, FontStyle.Bold), New System.Drawing.SolidBrush(Vcolor), New PointF(pointX.X, pointX.Y - FontSize))
-        End If
+        Using labelFont As New System.Drawing.Font("Courier New", FontSize, FontStyle.Bold), labelBrush As New System.Drawing.SolidBrush(Vcolor)
+            If isCenter Then
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF((pointX.X - ((7 * LabelName.Length) / 2)), pointX.Y - 8))
+            Else
+                ' Centred text is raised a fixed 8 units, uncentred text by FontSize. At FontSize 14
+                ' the two placements differ by 6 vertically.
+                eGraphic.DrawString(LabelName, labelFont, labelBrush, New PointF(pointX.X, pointX.Y - FontSize))
+            End If
+        End Using
         eGraphic.ResetTransform()
         '//    End of rotate text case for V3.3.2009d.
 
