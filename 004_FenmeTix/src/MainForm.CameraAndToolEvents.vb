@@ -96,7 +96,7 @@ Partial Public Class MainForm
         Next
 
         If oSuccess Then
-            MessageBox.Show("Camera(s) initialization complete.", "Complete.", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Camera(s) initialization complete.", "Complete.", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
         envInfo.yDetachAttachGenieIfAcquireFailure = -1
@@ -274,8 +274,7 @@ Partial Public Class MainForm
         If vsToolList Is Nothing Then Exit Function
 
         If Not noPrompt Then
-            Dim MyForm As dlgPrompt
-            MyForm = New dlgPrompt
+            Using MyForm As New dlgPrompt
             ' An empty CopyName means a new tool, and the prompt starts with no suggested name.
             If CopyName.Length > 0 Then
                 MyForm.GplSetTitle = "Copy Of (" & CopyName & "):"
@@ -314,6 +313,7 @@ Partial Public Class MainForm
             Else
                 Exit Function 'do not add to list if NO Clicked!
             End If
+            End Using
         Else
             ' With noPrompt the caller's name is used as given, with no prompt or name check.
             iVisionTool.Name = CopyName
