@@ -46,13 +46,14 @@ Partial Public Class MainForm
                 ' Each case that stores into vsGraphics replaces the shared field with a new
                 ' Graphics for the panel. The cases further down pass an inline CreateGraphics
                 ' instead and leave vsGraphics as it was.
-                vsGraphics = vsWindow1.vsPanel.CreateGraphics()
-                Dim mAcquire As New Vs.Acquire(vsCamI, vsGraphics)
-                ' With a name, the tool built just above is dropped and replaced by a clone of
-                ' the named tool. The CType throws if the object found is not of this tool's
-                ' class.
+                Dim mAcquire As Vs.Acquire
+                ' With a name, no new tool is built and a clone of the named tool is used
+                ' instead. The CType throws if the object found is not of this tool's class.
                 If VisionToolName.Length > 0 Then
                     mAcquire = CType(vsGetObjectReference(VisionToolName, CType(VisionToolType, ObmeRelInterface.ToolType)).Clone, Vs.Acquire)
+                Else
+                    vsGraphics = vsWindow1.vsPanel.CreateGraphics()
+                    mAcquire = New Vs.Acquire(vsCamI, vsGraphics)
                 End If
                 vtool = mAcquire
                 VsWindowToolDropEvent(VisionToolName, vtool, noPrompt)
