@@ -138,9 +138,11 @@ Partial Public Class MainForm
                     VsGlobal.vsCamNum = Value
                 Else
                     VsGlobal.vsCamI = Nothing
+                    If VsGlobal.vsCamNum >= 0 Then
+                        VsGlobal.vsCurrentCalFile(VsGlobal.vsCamNum) = "none"
+                    End If
                     VsGlobal.vsCamNum = -1
                     ModuleGlobal.vsWindow1.Text = "none"
-                    VsGlobal.vsCurrentCalFile(VsGlobal.vsCamNum) = "none"
                 End If
             End Set
         End Property
