@@ -41,12 +41,15 @@ Public Class dlgCalTargetConfig
   End Sub
 
   Public Function vsGetFields() As Vs.CalTarget
-    ' On a parse failure the fields before the failing one keep their new values,
-    ' FilterDistFraction is not set, and tInfo is still returned.
+    ' On a parse failure no field is changed, FilterDistFraction is not set, and tInfo is
+    ' returned as it was.
     Try
-      tInfo.SquarePixelArea = CInt(txtArea.Text)
-      tInfo.SquareSize = CSng(txtSquareSize.Text)
-      tInfo.SquarePitch = CSng(txtSquareSpacing.Text)
+      Dim sqArea As Integer = CInt(txtArea.Text)
+      Dim sqSize As Single = CSng(txtSquareSize.Text)
+      Dim sqPitch As Single = CSng(txtSquareSpacing.Text)
+      tInfo.SquarePixelArea = sqArea
+      tInfo.SquareSize = sqSize
+      tInfo.SquarePitch = sqPitch
       tInfo.FilterDistFraction = 0.3
     Catch ex As Exception
       MessageBox.Show("Target information setting failure.", "Target Configuration Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -63,27 +66,33 @@ Public Class dlgCalTargetConfig
     If noUpdate Then Exit Sub
 
     tInfo.TargetSize = Vs.CalTarget.TargetType.Small
+    noUpdate = True
     txtSquareSize.Text = tInfo.SquareSize
     txtSquareSpacing.Text = tInfo.SquarePitch
     txtArea.Text = tInfo.SquarePixelArea
+    noUpdate = False
   End Sub
 
   Private Sub rbMedium_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbMedium.CheckedChanged
     If noUpdate Then Exit Sub
 
     tInfo.TargetSize = Vs.CalTarget.TargetType.Medium
+    noUpdate = True
     txtSquareSize.Text = tInfo.SquareSize
     txtSquareSpacing.Text = tInfo.SquarePitch
     txtArea.Text = tInfo.SquarePixelArea
+    noUpdate = False
   End Sub
 
   Private Sub rbLarge_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbLarge.CheckedChanged
     If noUpdate Then Exit Sub
 
     tInfo.TargetSize = Vs.CalTarget.TargetType.Large
+    noUpdate = True
     txtSquareSize.Text = tInfo.SquareSize
     txtSquareSpacing.Text = tInfo.SquarePitch
     txtArea.Text = tInfo.SquarePixelArea
+    noUpdate = False
   End Sub
 
   ''' <summary>
