@@ -661,7 +661,7 @@ Public Class dlgCamCalUpward
                 Return True
             End If
         Catch ex As Exception
-            MessageBox.Show("Calibration Save Error", ex.Message & " " & ex.Source, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message & " " & ex.Source, "Calibration Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return True
         End Try
 
@@ -959,8 +959,8 @@ Public Class dlgCamCalUpward
             ' the graphics. Its result is not used.
             FindBlob()
 
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Locate Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -1124,7 +1124,7 @@ Public Class dlgCamCalUpward
         Catch ex As Exception
             Objs.ObjStt = -1
 
-            MessageBox.Show(ex.Source, ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, ex.Source, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
         System.Windows.Forms.Application.DoEvents()
@@ -1142,6 +1142,7 @@ Public Class dlgCamCalUpward
         localCalObject.Draw(ObmeRelInterface.OperationMode.VsEditMode, False)
         vsDrw = New VsDraw
         vsDrw.Cross(gr, x, y, 0, Color.Yellow)
+        gr.Dispose()
 
     End Sub
     ''' <summary>
@@ -1206,6 +1207,7 @@ Public Class dlgCamCalUpward
                 PostMessage(False, "Calibration stopped.")
                 Exit For
             End If
+            If PicLoc.ObjStt <> 0 Then Exit For
             MoveTo.X = PicLoc.X + SignX(i) * Offset
             MoveTo.Y = PicLoc.Y + SignY(i) * Offset
             MoveTo.Roll = PicLoc.Roll
@@ -1318,7 +1320,7 @@ Public Class dlgCamCalUpward
 
     End Function
     ''' <summary>
-    ''' Asks the controller for the picture location of vsCamNum. Any exception is swallowed, so
+    ''' Asks the controller for the picture location of vsCamNum. Any exception sets ObjStt to -1;
     ''' fields already set stay set and the rest keep their defaults.
     ''' </summary>
     Public Function GetPictureLoc(ByVal Camera As Integer) As GplLoc
@@ -1352,6 +1354,7 @@ Public Class dlgCamCalUpward
             GetPictureLoc.Roll = CDbl(JtString(7))
 
         Catch ex As Exception
+            GetPictureLoc.ObjStt = -1
         End Try
     End Function
     ''' <summary>
