@@ -17,6 +17,9 @@ Partial Public Class dlgCameraInfo
         ' Clear first so reopening or re-running does not append to old text.
         txtInfo.Clear()
         txtInfo.AppendText("Selected Camera = " & vsCamNum & vbCrLf)
+        If err <> 0 Then
+            txtInfo.AppendText("Camera Image Information not available" & vbCrLf)
+        Else
         txtInfo.AppendText("Image size is " & imgi.iBufWidth & "x" & imgi.iBufHeight & vbCrLf)
         txtInfo.AppendText("PixelToMM transform:" & vbCrLf)
         ' Only rows and columns 0 to 2 are printed, a 3x3 block.
@@ -29,6 +32,7 @@ Partial Public Class dlgCameraInfo
         For iRow = 0 To 2
             txtInfo.AppendText(imgi.dMMToPixel(iRow, 0).ToString & ", " & imgi.dMMToPixel(iRow, 1).ToString & ", " & imgi.dMMToPixel(iRow, 2).ToString & vbCrLf)
         Next
+        End If
         Console.WriteLine()
 
         ' Vision to robot calibration parameters
