@@ -96,6 +96,7 @@ Partial Class dlgGainOffset
         'HSGain
         '
         Me.HSGain.Location = New System.Drawing.Point(176, 16)
+        Me.HSGain.LargeChange = 1
         Me.HSGain.Maximum = 200
         Me.HSGain.Minimum = 50
         Me.HSGain.Name = "HSGain"
@@ -106,6 +107,7 @@ Partial Class dlgGainOffset
         'HSOffset
         '
         Me.HSOffset.Location = New System.Drawing.Point(176, 48)
+        Me.HSOffset.LargeChange = 1
         Me.HSOffset.Maximum = 127
         Me.HSOffset.Minimum = -127
         Me.HSOffset.Name = "HSOffset"
