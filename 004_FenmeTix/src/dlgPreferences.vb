@@ -234,7 +234,7 @@ Partial Public Class dlgPreferences
     ''' checked. If no button in a group is checked, that mode keeps its previous value.
     ''' </summary>
     Private Sub rbGraphics_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
-        Handles rbGOverlayOn.CheckedChanged, rbGOverlayOff.CheckedChanged, rbGOverlayAutomatic.CheckedChanged, rbVsAutomatic.CheckedChanged, rbVsOff.CheckedChanged
+        Handles rbGOverlayOn.CheckedChanged, rbGOverlayOff.CheckedChanged, rbGOverlayAutomatic.CheckedChanged, rbVsAutomatic.CheckedChanged, rbVsOff.CheckedChanged, rbVsOn.CheckedChanged
         If noUpdate Then Exit Sub
 
         If rbGOverlayOff.Checked Then
