@@ -28,6 +28,10 @@ Public Class dlgRobotCalibration
     ''' Target geometry edited in step 1 and used by TargetCalibration in step 2.
     ''' </summary>
     Private robTarget As New Vs.CalTarget
+    ''' <summary>
+    ''' Jog dialog shown by initForm, kept so that repeated resets reuse it.
+    ''' </summary>
+    Private dlgJog1 As dlgJog
 
     Public Sub New()
         MyBase.New()
@@ -42,8 +46,8 @@ Public Class dlgRobotCalibration
     End Sub
 
     ''' <summary>
-    ''' Returns the wizard to step 0. This goes through initForm, so every call also opens another
-    ''' jog dialog.
+    ''' Returns the wizard to step 0. This goes through initForm, which shows the jog dialog
+    ''' again.
     ''' </summary>
     Public Sub vsResetSteps()
         initForm()
@@ -477,8 +481,8 @@ Public Class dlgRobotCalibration
                             ' The reply is a comma-separated list: X, Y, then Z. Z is used only
                             ' when Use Z is checked, otherwise 0 is stored.
                             VisPts = tmpStr.Split(",")
-                            ' A reply with too few fields throws here and is dropped, so nothing
-                            ' is stored for the step.
+                            ' A reply with too few fields throws here and is reported, and
+                            ' nothing is stored for the step.
                             Try
                                 txtX.Text = VisPts(0)
                                 txtY.Text = VisPts(1)
@@ -491,7 +495,8 @@ Public Class dlgRobotCalibration
                                 ' position.
                                 SetCalPoints(rcCurrentPosition(rcCurrentStep), True)
                             Catch ex As Exception
-
+                                MessageBox.Show(ex.Message, "Robot Position Error", MessageBoxButtons.OK, _
+                                        MessageBoxIcon.Error)
                             End Try
 
                         End If
@@ -616,13 +621,17 @@ Public Class dlgRobotCalibration
         vertPCRect = RectangleVis2PC(x, y, width, height)
 
 
-        tmpG.DrawEllipse(New Pen(Color.White), vertPCRect)
+        Using whitePen As New Pen(Color.White)
+            tmpG.DrawEllipse(whitePen, vertPCRect)
+        End Using
 
         Dim linGrBrush As New System.Drawing.Drawing2D.LinearGradientBrush( _
          vertPCRect, Color.White, Color.Blue, _
          System.Drawing.Drawing2D.LinearGradientMode.Horizontal)
 
         tmpG.FillEllipse(linGrBrush, vertPCRect)
+        linGrBrush.Dispose()
+        tmpG.Dispose()
     End Sub
 
     Private Sub btnTeach_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -856,6 +865,7 @@ Public Class dlgRobotCalibration
 
             tmpG = vsWindow1.vsPanel.CreateGraphics
             vsWindow1.vsPanel.Refresh()
+            tmpG.Dispose()
             'find largest blob  if there is one
             Do
                 blobArea = oConnectivity.GetConnectivityDoubleFeature(ObmeRel.Connectivity.Feature.VS_CONNECTIVITY_DOUBLE_AREA)
@@ -1022,8 +1032,8 @@ Public Class dlgRobotCalibration
 #End Region
 
     Private Sub initForm()
-        ' A new modeless jog dialog, owned by this form, is opened on every init.
-        Dim dlgJog1 As New dlgJog
+        ' A modeless jog dialog, owned by this form, is created on the first init and reused after.
+        If dlgJog1 Is Nothing OrElse dlgJog1.IsDisposed Then dlgJog1 = New dlgJog
         ' For example, 30 frames per second gives CInt(166.67) = 167 ms. A frame rate of 0 makes
         ' CInt overflow and throw.
         TimerThreshold.Interval = CInt(5000 / ModuleGlobal.vsLiveFrameRate)
