@@ -198,24 +198,33 @@ Public Class dlgSelectCodeImageSettings
 #End Region
 
     ''' <summary>
-    ''' Fields are written in this fixed order, and the first box CInt cannot convert stops the
-    ''' rest. For example, with txtMinLength empty, MaxLength, GammaCorrection, MinSpaceWidth and
-    ''' ProcessLevel are written and the last six are not.
+    ''' Fields are written in this fixed order; a box CInt cannot convert is skipped and the
+    ''' others are still written.
     ''' </summary>
     Private Sub updateTextObject()
+        Dim v As Integer
         Try
-            vsBarcode.MaxLength = CInt(Me.txtMaxLength.Text)
-            vsBarcode.GammaCorrection = CInt(Me.txtGammaCorrection.Text)
-            vsBarcode.MinSpaceWidth = CInt(Me.txtMinSpaceWidth.Text)
-            vsBarcode.ProcessLevel = CInt(Me.txtProcessLevel.Text)
-            vsBarcode.MinLength = CInt(Me.txtMinLength.Text)
-            vsBarcode.QuiteZone = CInt(Me.txtQuitZone.Text)
-            vsBarcode.SkewLineJump = CInt(Me.txtSkewLineJump.Text)
-            vsBarcode.SkewTolerance = CInt(Me.txtSkewTolerance.Text)
-            vsBarcode.NoiseReduction = CInt(Me.txtNoiseReduction.Text)
-            vsBarcode.LineJump = CInt(Me.txtLineJump.Text)
+            If TryCInt(Me.txtMaxLength.Text, v) Then vsBarcode.MaxLength = v
+            If TryCInt(Me.txtGammaCorrection.Text, v) Then vsBarcode.GammaCorrection = v
+            If TryCInt(Me.txtMinSpaceWidth.Text, v) Then vsBarcode.MinSpaceWidth = v
+            If TryCInt(Me.txtProcessLevel.Text, v) Then vsBarcode.ProcessLevel = v
+            If TryCInt(Me.txtMinLength.Text, v) Then vsBarcode.MinLength = v
+            If TryCInt(Me.txtQuitZone.Text, v) Then vsBarcode.QuiteZone = v
+            If TryCInt(Me.txtSkewLineJump.Text, v) Then vsBarcode.SkewLineJump = v
+            If TryCInt(Me.txtSkewTolerance.Text, v) Then vsBarcode.SkewTolerance = v
+            If TryCInt(Me.txtNoiseReduction.Text, v) Then vsBarcode.NoiseReduction = v
+            If TryCInt(Me.txtLineJump.Text, v) Then vsBarcode.LineJump = v
         Catch ex As Exception
 
         End Try
     End Sub
+
+    Private Function TryCInt(ByVal s As String, ByRef v As Integer) As Boolean
+        Try
+            v = CInt(s)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 End Class
