@@ -143,7 +143,9 @@ Partial Public Class dlgShowImage
                 ' Convert loaded image to a TRUE RGB image
                 Dim newbit As New Bitmap(bitmp)
                 Console.WriteLine(tFileIO.iResultFlags)
+                Dim oldImg As Image = PictureBox1.Image
                 PictureBox1.Image = newbit
+                If oldImg IsNot Nothing Then oldImg.Dispose()
                 bitmp.Dispose()
 
                 If chkHistogram.Checked Then
