@@ -172,6 +172,7 @@ Partial Class dlgShowImage
         '
         'tbBlue
         '
+        Me.tbBlue.LargeChange = 1
         Me.tbBlue.Location = New System.Drawing.Point(96, 88)
         Me.tbBlue.Maximum = 120
         Me.tbBlue.Name = "tbBlue"
@@ -180,6 +181,7 @@ Partial Class dlgShowImage
         '
         'tbGreen
         '
+        Me.tbGreen.LargeChange = 1
         Me.tbGreen.Location = New System.Drawing.Point(96, 56)
         Me.tbGreen.Maximum = 120
         Me.tbGreen.Name = "tbGreen"
@@ -188,6 +190,7 @@ Partial Class dlgShowImage
         '
         'tbRed
         '
+        Me.tbRed.LargeChange = 1
         Me.tbRed.Location = New System.Drawing.Point(96, 24)
         Me.tbRed.Maximum = 120
         Me.tbRed.Name = "tbRed"
@@ -215,6 +218,7 @@ Partial Class dlgShowImage
         '
         'tbExposure
         '
+        Me.tbExposure.LargeChange = 1
         Me.tbExposure.Location = New System.Drawing.Point(104, 96)
         Me.tbExposure.Maximum = 500
         Me.tbExposure.Minimum = 1
@@ -225,6 +229,7 @@ Partial Class dlgShowImage
         '
         'tbOffset
         '
+        Me.tbOffset.LargeChange = 1
         Me.tbOffset.Location = New System.Drawing.Point(104, 64)
         Me.tbOffset.Maximum = 127
         Me.tbOffset.Minimum = -127
@@ -235,6 +240,7 @@ Partial Class dlgShowImage
         '
         'tbGain
         '
+        Me.tbGain.LargeChange = 1
         Me.tbGain.Location = New System.Drawing.Point(104, 32)
         Me.tbGain.Maximum = 200
         Me.tbGain.Minimum = 50

@@ -60,6 +60,7 @@ Partial Class dlgThreshold
         '
         'HSthreshold
         '
+        Me.HSthreshold.LargeChange = 1
         Me.HSthreshold.Location = New System.Drawing.Point(176, 16)
         Me.HSthreshold.Maximum = 255
         Me.HSthreshold.Minimum = 1

@@ -56,6 +56,7 @@ Partial Class wzThreshold
         Me.Trackbar1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
+        Me.Trackbar1.LargeChange = 1
         Me.Trackbar1.Location = New System.Drawing.Point(8, 48)
         Me.Trackbar1.Maximum = 255
         Me.Trackbar1.Minimum = 1
