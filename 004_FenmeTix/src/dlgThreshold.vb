@@ -179,6 +179,7 @@ Public Class dlgThreshold
 
         With New ObmeRel.Threshold(vsCamI.oCamImage, 7, LowerThresh, UpperThresh, tRec, vsCamI.oCamImage, 7, 0)
             .DoIt()
+            .Dispose()
         End With
     End Sub
     Private Sub EdgeThresholdImage(ByVal tRec As ObmeRel.vbVsToolRect, ByVal Thresh As Integer)
@@ -186,6 +187,7 @@ Public Class dlgThreshold
         With New ObmeRel.EdgeFilter(vsCamI.oCamImage, 7, tRec, ObmeRel.EdgeFilter.Method.CPV_EDGEFILTER_MEANABSDEV, Thresh, vsCamI.oCamImage, 7, 0)
             .iThreshold = Thresh
             .DoIt()
+            .Dispose()
         End With
     End Sub
 
