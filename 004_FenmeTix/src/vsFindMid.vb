@@ -754,7 +754,7 @@ Partial Public Class Vs
         newFindMid.camera = camera
         newFindMid.DisplayMode = DisplayMode
         newFindMid.EdgeMode = EdgeMode
-        newFindMid.DisplayMode = EdgeMode
+        newFindMid.DisplayMode = DisplayMode
         newFindMid.EdgeThreshold = EdgeThreshold
         newFindMid.height = height
         newFindMid.InspectLabel = InspectLabel
@@ -801,6 +801,7 @@ Partial Public Class Vs
                 thresholdForm.PvDoit()
                 thresholdForm.ShowDialog()
                 EdgeThreshold = thresholdForm.PvThreshValue
+                thresholdForm.Dispose()
                 Doit(ObmeRelInterface.OperationMode.VsEditMode, ObmeRelInterface.ReturnMode.VsReturnOne, False)
                 Exit Function
         End Select
