@@ -64,27 +64,33 @@ Public Class wzCalTarget
     Private Sub rbSmall_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbSmall.CheckedChanged
         If noUpdate Then Exit Sub
         tInfo.TargetSize = Vs.CalTarget.TargetType.Small
+        noUpdate = True
         txtSquareSize.Text = tInfo.SquareSize
         txtSquareSpacing.Text = tInfo.SquarePitch
         txtArea.Text = tInfo.SquarePixelArea
+        noUpdate = False
 
     End Sub
 
     Private Sub rbMedium_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbMedium.CheckedChanged
         If noUpdate Then Exit Sub
         tInfo.TargetSize = Vs.CalTarget.TargetType.Medium
+        noUpdate = True
         txtSquareSize.Text = tInfo.SquareSize
         txtSquareSpacing.Text = tInfo.SquarePitch
         txtArea.Text = tInfo.SquarePixelArea
+        noUpdate = False
 
     End Sub
 
     Private Sub rbLarge_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbLarge.CheckedChanged
         If noUpdate Then Exit Sub
         tInfo.TargetSize = Vs.CalTarget.TargetType.Large
+        noUpdate = True
         txtSquareSize.Text = tInfo.SquareSize
         txtSquareSpacing.Text = tInfo.SquarePitch
         txtArea.Text = tInfo.SquarePixelArea
+        noUpdate = False
 
     End Sub
 
