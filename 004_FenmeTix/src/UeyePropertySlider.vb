@@ -90,13 +90,7 @@ Public Class UeyePropertySlider
         iRtn = vsEnvInfo.Inq()
         ' Clamped first, because setting hsScroll.Value outside Minimum..Maximum throws.
         Dim curValue As Integer = vsEnvInfo.UEyeCameras(vsUsbCamera.DirectShowCameraIndex(vsCamNum)).tProperties(propertyIndex).lCurrentValue
-        If (curValue > hsScroll.Maximum) Then
-            curValue = hsScroll.Maximum
-        End If
-        If (curValue < hsScroll.Minimum) Then
-            curValue = hsScroll.Minimum
-        End If
-        hsScroll.Value = curValue
+        hsScroll.Value = Math.Min(Math.Max(curValue, hsScroll.Minimum), hsScroll.Maximum)
         txtValue.Text = hsScroll.Value
         Try
             If (isExposure) Then
