@@ -131,8 +131,8 @@ Partial Public Class MainForm
         ' the result's Xpos, Ypos and Theta, not the Rob* values returned to the caller.
         If vsDisableResultFrame <> 0 Then
             vsDrawObjects = New VsDraw
-            Using _FrameGraphics As Graphics = vsWindow1.vsPanel.CreateGraphics
-                vsDrawObjects.Frame(_FrameGraphics, VsVisionResult.Xpos, VsVisionResult.Ypos, VsVisionResult.Theta, Color.Green)
+            Using frameGraphics As Graphics = vsWindow1.vsPanel.CreateGraphics
+                vsDrawObjects.Frame(frameGraphics, VsVisionResult.Xpos, VsVisionResult.Ypos, VsVisionResult.Theta, Color.Green)
             End Using
         End If
 
