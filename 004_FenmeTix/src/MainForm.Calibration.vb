@@ -500,14 +500,14 @@ Partial Public Class MainForm
                 RC.CalErrorNum = 0
                 RC.CalErrorStr = "Success"
             Else
-                RC.CalErrorNum = 256
+                RC.CalErrorNum = ObmeRel.TargetCalibrate.ResultFlags.TCALIB_INVALID_PARAMETER
                 RC.CalErrorStr = "TCALIB_INVALID_PARAMETER"
             End If
 
 
         Catch ex As Exception
             Logging.LogFile.WriteLine("ManualMMperPixelCal: " & ex.Message)
-            RC.CalErrorNum = 256
+            RC.CalErrorNum = ObmeRel.TargetCalibrate.ResultFlags.TCALIB_INVALID_PARAMETER
             RC.CalErrorStr = ex.Message
         End Try
 
