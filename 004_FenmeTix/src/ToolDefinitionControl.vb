@@ -77,9 +77,6 @@ Public Class ToolDefinitionControl
             If CType(VisionNode.Tag, ToolType) = ToolType.VsFinderTemplate Then Exit Do
             For Each node In tvToolBox.Nodes
                 Dim nodeType As ToolType = CType(VisionNode.Tag, ToolType)
-                If nodeType = ToolType.VsFinderTemplate Then
-                    Exit Do
-                End If
                 If node.Tag = nodeType Then
                     bootstrapped = True
                     ' Expand fills the children through BeforeExpand before the loop below reads

@@ -198,33 +198,23 @@ Public Class dlgSelectCodeImageSettings
 #End Region
 
     ''' <summary>
-    ''' Fields are written in this fixed order; a box CInt cannot convert is skipped and the
+    ''' Fields are written in this fixed order; a box that holds no number is skipped and the
     ''' others are still written.
     ''' </summary>
     Private Sub updateTextObject()
-        Dim v As Integer
         Try
-            If TryCInt(Me.txtMaxLength.Text, v) Then vsBarcode.MaxLength = v
-            If TryCInt(Me.txtGammaCorrection.Text, v) Then vsBarcode.GammaCorrection = v
-            If TryCInt(Me.txtMinSpaceWidth.Text, v) Then vsBarcode.MinSpaceWidth = v
-            If TryCInt(Me.txtProcessLevel.Text, v) Then vsBarcode.ProcessLevel = v
-            If TryCInt(Me.txtMinLength.Text, v) Then vsBarcode.MinLength = v
-            If TryCInt(Me.txtQuitZone.Text, v) Then vsBarcode.QuiteZone = v
-            If TryCInt(Me.txtSkewLineJump.Text, v) Then vsBarcode.SkewLineJump = v
-            If TryCInt(Me.txtSkewTolerance.Text, v) Then vsBarcode.SkewTolerance = v
-            If TryCInt(Me.txtNoiseReduction.Text, v) Then vsBarcode.NoiseReduction = v
-            If TryCInt(Me.txtLineJump.Text, v) Then vsBarcode.LineJump = v
+            If IsNumeric(Me.txtMaxLength.Text) Then vsBarcode.MaxLength = CInt(Me.txtMaxLength.Text)
+            If IsNumeric(Me.txtGammaCorrection.Text) Then vsBarcode.GammaCorrection = CInt(Me.txtGammaCorrection.Text)
+            If IsNumeric(Me.txtMinSpaceWidth.Text) Then vsBarcode.MinSpaceWidth = CInt(Me.txtMinSpaceWidth.Text)
+            If IsNumeric(Me.txtProcessLevel.Text) Then vsBarcode.ProcessLevel = CInt(Me.txtProcessLevel.Text)
+            If IsNumeric(Me.txtMinLength.Text) Then vsBarcode.MinLength = CInt(Me.txtMinLength.Text)
+            If IsNumeric(Me.txtQuitZone.Text) Then vsBarcode.QuiteZone = CInt(Me.txtQuitZone.Text)
+            If IsNumeric(Me.txtSkewLineJump.Text) Then vsBarcode.SkewLineJump = CInt(Me.txtSkewLineJump.Text)
+            If IsNumeric(Me.txtSkewTolerance.Text) Then vsBarcode.SkewTolerance = CInt(Me.txtSkewTolerance.Text)
+            If IsNumeric(Me.txtNoiseReduction.Text) Then vsBarcode.NoiseReduction = CInt(Me.txtNoiseReduction.Text)
+            If IsNumeric(Me.txtLineJump.Text) Then vsBarcode.LineJump = CInt(Me.txtLineJump.Text)
         Catch ex As Exception
 
         End Try
     End Sub
-
-    Private Function TryCInt(ByVal s As String, ByRef v As Integer) As Boolean
-        Try
-            v = CInt(s)
-            Return True
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
 End Class
